@@ -1,0 +1,9 @@
+''' <summary>
+''' Checking the update state and setting the update time are separate calls.
+''' </summary>
+Public Interface IPluginUpdateTimeManager
+
+    Sub CheckUpdateState()
+    Sub SetUpdateTime()
+
+End Interface
