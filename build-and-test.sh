@@ -1,0 +1,29 @@
+#!/usr/bin/env bash
+# The one test command: installs what the build and the tests need (Debian packages), builds the
+# solution into bin/, starts the stand-ins (every stubs/*/start.sh), runs all tests under Mono and
+# Xvfb, stops the stand-ins again and ends with the line "N passed, N failed".
+set -u
+cd "$(dirname "$0")"
+root=$(pwd)
+need=""
+for p in mono-complete xvfb xauth mariadb-server; do
+  dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
+done
+if [ -n "$need" ]; then
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null || exit 1
+fi
+export LANG=de_DE.UTF-8 MONO_IOMAP=all
+dotnet build Solution.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
+for s in stubs/*/start.sh; do [ -f "$s" ] && { bash "$s" || { echo "0 passed, 1 failed"; exit 1; }; }; done
+runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+mkdir -p tests/results
+xvfb-run -a mono "$runner" bin/tests.vb.dll bin/tests.cs.dll -noshadow -parallel none \
+  -xml tests/results/results.xml
+for s in stubs/*/stop.sh; do [ -f "$s" ] && bash "$s"; done
+read -r total failed skipped < <(grep -o '<assembly [^>]*' tests/results/results.xml | awk '
+  { for (i = 1; i <= NF; i++) { split($i, kv, "="); gsub(/"/, "", kv[2]);
+      if (kv[1] == "total") t += kv[2]; if (kv[1] == "failed" || kv[1] == "errors") f += kv[2];
+      if (kv[1] == "skipped") s += kv[2] } }
+  END { print t + 0, f + 0, s + 0 }')
+echo "$((total - failed - skipped)) passed, $failed failed"
+[ "$failed" -eq 0 ] && [ "$total" -gt 0 ]
