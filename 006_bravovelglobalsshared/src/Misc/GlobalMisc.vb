@@ -385,14 +385,15 @@ Namespace Misc
                         ' Übergang zum Wert in den Stringstatus setzen
                         bIsKey = False
 
-                        nX = nX + 1
+                        nX = nX + sOpStr.Length - 1
 
                         ' prüfen ob Wert gesetzt ist, bzw ob Stringerweiterung erfolgen kann
-                        If nX < sParamStr.Length Then
+                        If nX + 1 < sParamStr.Length Then
 
-                            If sParamStr(nX) = """" Then
+                            If sParamStr(nX + 1) = """" Then
                                 ' ja, Stringerweiterung
                                 bStringStart = True
+                                nX = nX + 1
                             End If
 
                         End If

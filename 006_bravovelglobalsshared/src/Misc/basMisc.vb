@@ -242,7 +242,7 @@ Namespace Misc
                     Dim sTmp As String = Nz(oHash.Item(sKey), "")
                     ' IsNumeric and CDbl use the current culture, so the decimal separator
                     ' accepted here depends on the machine's settings.
-                    If sTmp <> "" And IsNumeric(sTmp) Then nRetVal = CDbl(sTmp)
+                    If sTmp <> "" And IsNumeric(sTmp) Then nRetVal = Val(sTmp)
 
                 End If
 
