@@ -17,10 +17,13 @@ dotnet build Solution.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 f
 for s in stubs/*/start.sh; do [ -f "$s" ] && { bash "$s" || { echo "0 passed, 1 failed"; exit 1; }; }; done
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 mkdir -p tests/results
-xvfb-run -a mono "$runner" bin/tests.vb.dll bin/tests.cs.dll -noshadow -parallel none \
-  -xml tests/results/results.xml
+rm -f tests/results/*.xml
+# One Mono process an assembly: the WinForms threads of one must not outlive into the next.
+for t in tests.vb tests.cs; do
+  xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -appdomains denied -xml tests/results/$t.xml
+done
 for s in stubs/*/stop.sh; do [ -f "$s" ] && bash "$s"; done
-read -r total failed skipped < <(grep -o '<assembly [^>]*' tests/results/results.xml | awk '
+read -r total failed skipped < <(cat tests/results/*.xml | grep -o '<assembly [^>]*' | awk '
   { for (i = 1; i <= NF; i++) { split($i, kv, "="); gsub(/"/, "", kv[2]);
       if (kv[1] == "total") t += kv[2]; if (kv[1] == "failed" || kv[1] == "errors") f += kv[2];
       if (kv[1] == "skipped") s += kv[2] } }
