@@ -77,11 +77,13 @@ namespace DevExpress.XtraSplashScreen
                 DoubleBuffered = true;
                 try
                 {
-                    var picture = new Bitmap(Math.Max(owner.ClientSize.Width, 1), Math.Max(owner.ClientSize.Height, 1));
-                    owner.DrawToBitmap(picture, new Rectangle(Point.Empty, picture.Size));
+                    var picture = new Bitmap(Math.Max(Width, 1), Math.Max(Height, 1));
                     using (var g = Graphics.FromImage(picture))
                     using (var dim = new SolidBrush(Color.FromArgb(128, Color.White)))
+                    {
+                        g.CopyFromScreen(Location, Point.Empty, picture.Size);
                         g.FillRectangle(dim, new Rectangle(Point.Empty, picture.Size));
+                    }
                     BackgroundImage = picture;
                 }
                 catch (Exception) { BackgroundImage = null; }

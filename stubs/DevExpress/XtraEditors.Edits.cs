@@ -157,7 +157,7 @@ namespace DevExpress.XtraEditors
                 case ButtonPredefines.OK: return "✓";
                 case ButtonPredefines.Plus: return "+";
                 case ButtonPredefines.Minus: return "-";
-                case ButtonPredefines.Glyph: return "•";
+                case ButtonPredefines.Glyph: return "*";
                 default: return "…";
             }
         }

@@ -87,8 +87,8 @@ namespace DevExpress.XtraLayout
         internal int CaptionWidth(Font font)
         {
             if (!TextVisible) return 0;
-            if (TextSize.Width > 0) return TextSize.Width + 5;
-            return string.IsNullOrEmpty(Text) ? 0 : TextRenderer.MeasureText(Text, font).Width + 5;
+            var measured = string.IsNullOrEmpty(Text) ? 0 : TextRenderer.MeasureText(Text, font).Width;
+            return Math.Max(TextSize.Width, measured) + 5;
         }
 
         void ISupportInitialize.BeginInit() { }
@@ -124,7 +124,7 @@ namespace DevExpress.XtraLayout
         {
             if (!TextVisible || string.IsNullOrEmpty(Text) || control == null || !control.Visible) return;
             var rect = new Rectangle(Bounds.X, Bounds.Y, CaptionWidth(font), Bounds.Height);
-            TextRenderer.DrawText(g, Text, font, rect, color, TextFormatFlags.VerticalCenter | TextFormatFlags.Left);
+            TextRenderer.DrawText(g, Text, font, rect, color, TextFormatFlags.VerticalCenter | TextFormatFlags.Left | TextFormatFlags.SingleLine);
         }
     }
 
