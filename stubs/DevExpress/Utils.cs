@@ -5,9 +5,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Globalization;
 using System.IO;
-using System.Text;
 using System.Windows.Forms;
-using System.Xml.Linq;
 
 namespace DevExpress.Utils
 {
@@ -45,9 +43,6 @@ namespace DevExpress.Utils
     public class AppearanceOptions
     {
         public bool UseTextOptions { get; set; }
-        public bool UseFont { get; set; }
-        public bool UseForeColor { get; set; }
-        public bool UseBackColor { get; set; }
     }
 
     public class TextOptions
@@ -71,15 +66,14 @@ namespace DevExpress.Utils
         public Svg.SvgImage SvgImage { get; set; }
         public Size SvgImageSize { get; set; }
         public DefaultBoolean AllowGlyphSkinning { get; set; } = DefaultBoolean.Default;
-        public Image Image { get; set; }
     }
 }
 
 namespace DevExpress.Utils.Svg
 {
     /// <summary>
-    /// An SVG document kept as its bytes, with the size its root element names. Resources hand it
-    /// in as a byte array (the converter below), code as a stream. It is not rendered.
+    /// An SVG document kept as its bytes; resources hand it in as a byte array (the converter
+    /// below), code as a stream. It is not rendered.
     /// </summary>
     [Serializable]
     [TypeConverter(typeof(SvgImageConverter))]
@@ -88,49 +82,18 @@ namespace DevExpress.Utils.Svg
         public SvgImage(Stream stream)
         {
             using (var ms = new MemoryStream()) { stream.CopyTo(ms); Data = ms.ToArray(); }
-            try
-            {
-                var root = XDocument.Load(new MemoryStream(Data)).Root;
-                Width = ParseLength((string)root?.Attribute("width"));
-                Height = ParseLength((string)root?.Attribute("height"));
-            }
-            catch (System.Xml.XmlException) { }
         }
 
         public byte[] Data { get; }
-        public double Width { get; }
-        public double Height { get; }
-
-        public static SvgImage FromStream(Stream stream) => new SvgImage(stream);
-
-        private static double ParseLength(string value)
-        {
-            if (string.IsNullOrEmpty(value)) return 0;
-            value = value.Trim().Replace("px", string.Empty);
-            return double.TryParse(value, NumberStyles.Float, CultureInfo.InvariantCulture, out var d) ? d : 0;
-        }
     }
 
     public class SvgImageConverter : TypeConverter
     {
         public override bool CanConvertFrom(ITypeDescriptorContext context, Type sourceType) =>
-            sourceType == typeof(byte[]) || sourceType == typeof(string) || base.CanConvertFrom(context, sourceType);
+            sourceType == typeof(byte[]) || base.CanConvertFrom(context, sourceType);
 
-        public override object ConvertFrom(ITypeDescriptorContext context, CultureInfo culture, object value)
-        {
-            if (value is byte[] bytes) return new SvgImage(new MemoryStream(bytes));
-            if (value is string text) return new SvgImage(new MemoryStream(Encoding.UTF8.GetBytes(text)));
-            return base.ConvertFrom(context, culture, value);
-        }
-
-        public override bool CanConvertTo(ITypeDescriptorContext context, Type destinationType) =>
-            destinationType == typeof(byte[]) || base.CanConvertTo(context, destinationType);
-
-        public override object ConvertTo(ITypeDescriptorContext context, CultureInfo culture, object value, Type destinationType)
-        {
-            if (destinationType == typeof(byte[]) && value is SvgImage svg) return svg.Data;
-            return base.ConvertTo(context, culture, value, destinationType);
-        }
+        public override object ConvertFrom(ITypeDescriptorContext context, CultureInfo culture, object value) =>
+            value is byte[] bytes ? new SvgImage(new MemoryStream(bytes)) : base.ConvertFrom(context, culture, value);
     }
 }
 
