@@ -130,18 +130,28 @@ namespace DevExpress.XtraEditors
             base.ApplyProperties();
             TextBox.ReadOnly = Properties.ReadOnly || Properties.TextEditStyle != TextEditStyles.Standard;
             TextBox.Visible = Properties.TextEditStyle != TextEditStyles.HideTextEditor;
+            // Buttons are kept and only shown or hidden, so a click handler may change them.
             buttonPanel.SuspendLayout();
-            foreach (Control c in buttonPanel.Controls.Cast<Control>().ToList()) c.Dispose();
-            foreach (var editorButton in Properties.Buttons.Where(b => b.Visible))
+            foreach (var stale in buttonPanel.Controls.Cast<Control>().Where(c => !Properties.Buttons.Contains((EditorButton)c.Tag)).ToList())
+                stale.Dispose();
+            for (var i = 0; i < Properties.Buttons.Count; i++)
             {
-                var button = new Button
+                var editorButton = Properties.Buttons[i];
+                var button = buttonPanel.Controls.Cast<Control>().FirstOrDefault(c => c.Tag == editorButton);
+                if (button == null)
                 {
-                    Text = ButtonText(editorButton), Tag = editorButton, Enabled = editorButton.Enabled,
-                    Width = editorButton.Width > 0 ? editorButton.Width : 22, Dock = DockStyle.None,
-                    Height = Math.Max(TextBox.Height, 20), Margin = Padding.Empty, TabStop = false
-                };
-                button.Click += (s, e) => OnButtonClick(editorButton);
-                buttonPanel.Controls.Add(button);
+                    button = new Button
+                    {
+                        Text = ButtonText(editorButton), Tag = editorButton,
+                        Width = editorButton.Width > 0 ? editorButton.Width : 22,
+                        Height = Math.Max(TextBox.Height, 20), Margin = Padding.Empty, TabStop = false
+                    };
+                    button.Click += (s, e) => OnButtonClick(editorButton);
+                    buttonPanel.Controls.Add(button);
+                }
+                buttonPanel.Controls.SetChildIndex(button, i);
+                button.Visible = editorButton.Visible;
+                button.Enabled = editorButton.Enabled;
             }
             buttonPanel.ResumeLayout();
         }
@@ -380,7 +390,11 @@ namespace DevExpress.XtraEditors
                 if (properties == null)
                 {
                     properties = new RepositoryItemCheckEdit();
-                    properties.Changed += (s, e) => { Text = properties.Caption; AutoCheck = !properties.ReadOnly; };
+                    properties.Changed += (s, e) =>
+                    {
+                        if (properties.Caption.Length > 0) Text = properties.Caption;
+                        AutoCheck = !properties.ReadOnly;
+                    };
                 }
                 return properties;
             }
