@@ -219,7 +219,7 @@ namespace DevExpress.XtraEditors.Repository
     public class RepositoryItemCheckEdit : RepositoryItem
     {
         private string caption = string.Empty;
-        public string Caption { get => caption; set { caption = value; OnChanged(); } }
+        public string Caption { get => caption; set { caption = value ?? string.Empty; OnChanged(); } }
     }
 
     public class RepositoryItemToggleSwitch : RepositoryItem { }
