@@ -118,10 +118,16 @@ namespace Infragistics.Win
     /// <summary>Font settings of an appearance; values kept.</summary>
     public class FontData
     {
-        public string BoldAsString { get; set; } = "Default";
+        private readonly Appearance owner;
+        private DefaultableBoolean bold;
+
+        public FontData() { }
+        internal FontData(Appearance owner) { this.owner = owner; }
+
+        public string BoldAsString { get { return bold.ToString(); } set { Bold = (DefaultableBoolean)Enum.Parse(typeof(DefaultableBoolean), value, true); } }
         public string ItalicAsString { get; set; } = "Default";
         public string UnderlineAsString { get; set; } = "Default";
-        public DefaultableBoolean Bold { get; set; }
+        public DefaultableBoolean Bold { get { return bold; } set { bold = value; owner?.OnChanged(); } }
         public DefaultableBoolean Italic { get; set; }
         public string Name { get; set; }
         public float SizeInPoints { get; set; }
@@ -132,27 +138,91 @@ namespace Infragistics.Win
     /// show them read BackColor, ForeColor, Image and the font's bold setting.</summary>
     public class Appearance
     {
-        public Appearance() { }
-        public Appearance(string key) { Key = key; }
+        public Appearance() { FontData = new FontData(this); }
+        public Appearance(string key) : this() { Key = key; }
         public string Key { get; set; }
-        public Color BackColor { get; set; } = Color.Empty;
+        private Color backColor = Color.Empty, foreColor = Color.Empty;
+        private HAlign textHAlign;
+
+        /// <summary>Raised when a value that a shown control reads changes.</summary>
+        internal event EventHandler Changed;
+        internal void OnChanged() { Changed?.Invoke(this, EventArgs.Empty); }
+
+        public Color BackColor { get { return backColor; } set { backColor = value; OnChanged(); } }
         public Color BackColor2 { get; set; } = Color.Empty;
         public Color BorderColor { get; set; } = Color.Empty;
-        public Color ForeColor { get; set; } = Color.Empty;
+        public Color ForeColor { get { return foreColor; } set { foreColor = value; OnChanged(); } }
         public GradientStyle BackGradientStyle { get; set; }
         public GradientAlignment BackGradientAlignment { get; set; }
-        public FontData FontData { get; } = new FontData();
+        public FontData FontData { get; }
         public string ForceApplyResources { get; set; } = "";
         public object Image { get; set; }
         public object ImageBackground { get; set; }
         public HAlign ImageHAlign { get; set; }
         public VAlign ImageVAlign { get; set; }
-        public HAlign TextHAlign { get; set; }
+        public HAlign TextHAlign { get { return textHAlign; } set { textHAlign = value; OnChanged(); } }
         public VAlign TextVAlign { get; set; }
         public string TextHAlignAsString { get { return TextHAlign.ToString(); } set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value, true); } }
         public string TextVAlignAsString { get { return TextVAlign.ToString(); } set { TextVAlign = (VAlign)Enum.Parse(typeof(VAlign), value, true); } }
         public TextTrimming TextTrimming { get; set; }
 
-        internal bool IsBold { get { return FontData.Bold == DefaultableBoolean.True || string.Equals(FontData.BoldAsString, "True", StringComparison.OrdinalIgnoreCase); } }
+        internal bool IsBold { get { return FontData.Bold == DefaultableBoolean.True; } }
+    }
+
+    /// <summary>An element of a control's surface; a grid answers which row and column lie under a point.</summary>
+    public class UIElement
+    {
+        private readonly Func<Point, UIElement> elementFromPoint;
+        private readonly Func<Type, object> context;
+
+        public UIElement(Func<Point, UIElement> elementFromPoint, Func<Type, object> context)
+        {
+            this.elementFromPoint = elementFromPoint;
+            this.context = context;
+        }
+
+        public UIElement ElementFromPoint(Point point) { return elementFromPoint == null ? null : elementFromPoint(point); }
+        public object GetContext(Type type) { return context == null ? null : context(type); }
+        public object GetContext(Type type, bool checkParentElementContexts) { return GetContext(type); }
+    }
+
+    /// <summary>An editor that a grid cell uses: its owner's settings give the data type, the
+    /// mask and the value list. The grid shows it with the nearest DataGridView cell.</summary>
+    public abstract class EmbeddableEditorBase
+    {
+        protected EmbeddableEditorBase(UltraWinEditors.DefaultEditorOwner owner) { Owner = owner ?? new UltraWinEditors.DefaultEditorOwner(); }
+        public UltraWinEditors.DefaultEditorOwner Owner { get; }
+        internal UltraWinEditors.DefaultEditorOwnerSettings Settings { get { return Owner.Settings; } }
+    }
+
+    public class EditorWithText : EmbeddableEditorBase
+    {
+        public EditorWithText() : base(null) { }
+        public EditorWithText(UltraWinEditors.DefaultEditorOwner owner) : base(owner) { }
+    }
+
+    public class EditorWithMask : EmbeddableEditorBase
+    {
+        public EditorWithMask() : base(null) { }
+        public EditorWithMask(UltraWinEditors.DefaultEditorOwner owner) : base(owner) { }
+    }
+
+    public class EditorWithCombo : EmbeddableEditorBase
+    {
+        public EditorWithCombo() : base(null) { }
+        public EditorWithCombo(UltraWinEditors.DefaultEditorOwner owner) : base(owner) { }
+    }
+
+    public class DateTimeEditor : EmbeddableEditorBase
+    {
+        public DateTimeEditor() : base(null) { }
+        public DateTimeEditor(UltraWinEditors.DefaultEditorOwner owner) : base(owner) { }
+    }
+
+    public class CheckEditor : EmbeddableEditorBase
+    {
+        public CheckEditor() : base(null) { }
+        public CheckEditor(UltraWinEditors.DefaultEditorOwner owner) : base(owner) { }
+        public bool ThreeState { get; set; }
     }
 }
