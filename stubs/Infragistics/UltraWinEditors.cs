@@ -356,6 +356,8 @@ namespace Infragistics.Win.UltraWinEditors
         private PictureBox Box { get { return (PictureBox)Inner; } }
 
         public object Image { get { return Box.Image; } set { Box.Image = value as Image; } }
+        /// <summary>The space around the image (a Size, as the suite has it).</summary>
+        public new Size Padding { get { return new Size(Inner.Padding.Left, Inner.Padding.Top); } set { Inner.Padding = new Padding(value.Width, value.Height, value.Width, value.Height); } }
         public Color BorderShadowColor { get; set; }
         public Color ImageTransparentColor { get; set; }
     }
