@@ -53,6 +53,7 @@ namespace Infragistics.Win.UltraWinEditors
 
         protected UltraEditorBase(Control inner)
         {
+            SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             Inner = inner;
             inner.Dock = DockStyle.Fill;
             Controls.Add(inner);
@@ -86,9 +87,13 @@ namespace Infragistics.Win.UltraWinEditors
         public bool AutoSize { get; set; }
         public Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
 
-        public override string Text { get { return Inner.Text; } set { Inner.Text = value; } }
-        public override Color BackColor { get { return Inner.BackColor; } set { Inner.BackColor = value; } }
-        public override Color ForeColor { get { return Inner.ForeColor; } set { Inner.ForeColor = value; } }
+        public override string Text { get { return Inner == null ? base.Text : Inner.Text; } set { if (Inner == null) base.Text = value; else Inner.Text = value; } }
+
+        protected override void OnBackColorChanged(EventArgs e)
+        {
+            base.OnBackColorChanged(e);
+            if (Inner != null && (BackColor.A == 255 || Inner is CheckBox || Inner is Panel || Inner is PictureBox)) Inner.BackColor = BackColor;
+        }
 
         private void ApplyAppearance()
         {

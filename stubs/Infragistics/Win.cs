@@ -124,7 +124,7 @@ namespace Infragistics.Win
         public FontData() { }
         internal FontData(Appearance owner) { this.owner = owner; }
 
-        public string BoldAsString { get { return bold.ToString(); } set { Bold = (DefaultableBoolean)Enum.Parse(typeof(DefaultableBoolean), value, true); } }
+        public string BoldAsString { get { return bold.ToString(); } set { Bold = Appearance.Parse<DefaultableBoolean>(value); } }
         public string ItalicAsString { get; set; } = "Default";
         public string UnderlineAsString { get; set; } = "Default";
         public DefaultableBoolean Bold { get { return bold; } set { bold = value; owner?.OnChanged(); } }
@@ -162,9 +162,16 @@ namespace Infragistics.Win
         public VAlign ImageVAlign { get; set; }
         public HAlign TextHAlign { get { return textHAlign; } set { textHAlign = value; OnChanged(); } }
         public VAlign TextVAlign { get; set; }
-        public string TextHAlignAsString { get { return TextHAlign.ToString(); } set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value, true); } }
-        public string TextVAlignAsString { get { return TextVAlign.ToString(); } set { TextVAlign = (VAlign)Enum.Parse(typeof(VAlign), value, true); } }
+        public string TextHAlignAsString { get { return TextHAlign.ToString(); } set { TextHAlign = Parse<HAlign>(value); } }
+        public string TextVAlignAsString { get { return TextVAlign.ToString(); } set { TextVAlign = Parse<VAlign>(value); } }
         public TextTrimming TextTrimming { get; set; }
+
+        /// <summary>An "...AsString" value; empty or unknown text means Default.</summary>
+        internal static T Parse<T>(string value) where T : struct
+        {
+            T result;
+            return Enum.TryParse(value, true, out result) ? result : default(T);
+        }
 
         internal bool IsBold { get { return FontData.Bold == DefaultableBoolean.True; } }
     }
