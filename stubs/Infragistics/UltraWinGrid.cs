@@ -435,7 +435,13 @@ namespace Infragistics.Win.UltraWinGrid
         public ColumnStyle Style
         {
             get { return style; }
-            set { style = value; if (value == ColumnStyle.ReadOnly) GridCell.ReadOnly = true; }
+            set
+            {
+                bool wasReadOnly = style == ColumnStyle.ReadOnly;
+                style = value;
+                if (value == ColumnStyle.ReadOnly) GridCell.ReadOnly = true;
+                else if (wasReadOnly) GridCell.ReadOnly = false;
+            }
         }
 
         /// <summary>The editor of this cell: a combo editor shows a DataGridViewComboBoxCell with
@@ -604,6 +610,7 @@ namespace Infragistics.Win.UltraWinGrid
     {
         private readonly Dictionary<DataGridViewRow, UltraGridRow> rows = new Dictionary<DataGridViewRow, UltraGridRow>();
         private IBindingList watchedList;
+        private readonly HashSet<DataGridViewRow> pendingRows = new HashSet<DataGridViewRow>();
         private bool layoutRaised;
         private int updating;
 
@@ -707,6 +714,7 @@ namespace Infragistics.Win.UltraWinGrid
                 layoutRaised = true;
                 InitializeLayout?.Invoke(this, new InitializeLayoutEventArgs(DisplayLayout));
             }
+            pendingRows.Clear();
             foreach (UltraGridRow row in Rows) InitializeRow?.Invoke(this, new InitializeRowEventArgs(row, false));
         }
 
@@ -750,19 +758,41 @@ namespace Infragistics.Win.UltraWinGrid
             if (list != null) list.ListChanged += OnListChanged;
         }
 
+        /// <summary>A row added to the list is initialized once the adding code is done (as the
+        /// suite creates its rows when they are first shown), a changed row again at once.</summary>
         private void OnListChanged(object sender, ListChangedEventArgs e)
         {
-            if (updating > 0 || InitializeRow == null) return;
-            if ((e.ListChangedType == ListChangedType.ItemAdded || e.ListChangedType == ListChangedType.ItemChanged)
-                && e.NewIndex >= 0 && e.NewIndex < BaseRows.Count && !BaseRows[e.NewIndex].IsNewRow)
-                InitializeRow(this, new InitializeRowEventArgs(Wrap(BaseRows[e.NewIndex]), e.ListChangedType == ListChangedType.ItemChanged));
+            if (InitializeRow == null || e.NewIndex < 0 || e.NewIndex >= BaseRows.Count || BaseRows[e.NewIndex].IsNewRow) return;
+            DataGridViewRow row = BaseRows[e.NewIndex];
+            if (e.ListChangedType == ListChangedType.ItemAdded)
+            {
+                pendingRows.Add(row);
+                if (IsHandleCreated && pendingRows.Count == 1) BeginInvoke(new MethodInvoker(InitializePendingRows));
+            }
+            else if (e.ListChangedType == ListChangedType.ItemChanged && updating == 0 && !pendingRows.Contains(row))
+                InitializeRow(this, new InitializeRowEventArgs(Wrap(row), true));
+        }
+
+        private void InitializePendingRows()
+        {
+            List<DataGridViewRow> pending = pendingRows.ToList();
+            pendingRows.Clear();
+            foreach (DataGridViewRow row in pending)
+                if (row.DataGridView == this && row.Index >= 0) InitializeRow?.Invoke(this, new InitializeRowEventArgs(Wrap(row), false));
+        }
+
+        protected override void OnHandleCreated(EventArgs e)
+        {
+            base.OnHandleCreated(e);
+            if (pendingRows.Count > 0) BeginInvoke(new MethodInvoker(InitializePendingRows));
         }
 
         internal void RaiseAfterCellUpdate(UltraGridCell cell) { AfterCellUpdate?.Invoke(this, new CellEventArgs(cell)); }
 
         private void OnCellValidating(object sender, DataGridViewCellValidatingEventArgs e)
         {
-            if (BeforeCellUpdate == null || e.RowIndex < 0 || !IsCurrentCellDirty) return;
+            if (BeforeCellUpdate == null || e.RowIndex < 0 || e.ColumnIndex < 0 || (!IsCurrentCellDirty && !IsCurrentCellInEditMode)) return;
+            if (Convert.ToString(e.FormattedValue) == Convert.ToString(BaseRows[e.RowIndex].Cells[e.ColumnIndex].FormattedValue)) return;
             var args = new BeforeCellUpdateEventArgs(Wrap(BaseRows[e.RowIndex]).Cells[e.ColumnIndex], e.FormattedValue);
             BeforeCellUpdate(this, args);
             if (args.Cancel) { e.Cancel = true; CancelEdit(); }
@@ -791,7 +821,7 @@ namespace Infragistics.Win.UltraWinGrid
         }
 
         public void BeginUpdate() { updating++; SuspendLayout(); }
-        public void EndUpdate() { if (updating > 0) updating--; ResumeLayout(); if (updating == 0) Invalidate(); }
+        public void EndUpdate() { if (updating > 0) updating--; ResumeLayout(); if (updating == 0) { InitializePendingRows(); Invalidate(); } }
 
         /// <summary>Deletes the selected rows from the grid and its bound list.</summary>
         public void DeleteSelectedRows() { DeleteSelectedRows(true); }
