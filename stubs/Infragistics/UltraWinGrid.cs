@@ -633,6 +633,7 @@ namespace Infragistics.Win.UltraWinGrid
             CellValueChanged += (s, e) => { if (e.RowIndex >= 0 && e.ColumnIndex >= 0) RaiseAfterCellUpdate(Wrap(BaseRows[e.RowIndex]).Cells[e.ColumnIndex]); };
             CurrentCellDirtyStateChanged += (s, e) => { if (CurrentCell is DataGridViewCheckBoxCell || CurrentCell is DataGridViewComboBoxCell) CommitEdit(DataGridViewDataErrorContexts.Commit); };
             DataError += (s, e) => { e.ThrowException = false; };
+            CellFormatting += OnCellFormatting;
         }
 
         public UltraGridLayout DisplayLayout { get; }
@@ -796,6 +797,14 @@ namespace Infragistics.Win.UltraWinGrid
             var args = new BeforeCellUpdateEventArgs(Wrap(BaseRows[e.RowIndex]).Cells[e.ColumnIndex], e.FormattedValue);
             BeforeCellUpdate(this, args);
             if (args.Cancel) { e.Cancel = true; CancelEdit(); }
+        }
+
+        /// <summary>A combo cell shows the text of its value's item.</summary>
+        private void OnCellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
+        {
+            if (e.RowIndex < 0 || e.ColumnIndex < 0 || !(BaseRows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewComboBoxCell)) return;
+            ValueListItem item = (Wrap(BaseRows[e.RowIndex]).Cells[e.ColumnIndex].Editor as EditorWithCombo)?.Owner.Settings.ValueList?.FindByDataValue(e.Value);
+            if (item != null) { e.Value = item.DisplayText; e.FormattingApplied = true; }
         }
 
         private void OnCellDoubleClick(object sender, DataGridViewCellEventArgs e)
