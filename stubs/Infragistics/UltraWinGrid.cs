@@ -231,7 +231,7 @@ namespace Infragistics.Win.UltraWinGrid
             if (sortIndicator == SortIndicator.Disabled) c.SortMode = DataGridViewColumnSortMode.NotSortable;
             else if (sortIndicator == SortIndicator.Ascending || sortIndicator == SortIndicator.Descending)
             {
-                if (grid.DataSource != null && grid.SortedColumn != c)
+                if (grid.DataSource != null && grid.SortedColumn != c && c.SortMode != DataGridViewColumnSortMode.NotSortable)
                     grid.Sort(c, sortIndicator == SortIndicator.Ascending ? ListSortDirection.Ascending : ListSortDirection.Descending);
             }
         }
@@ -710,6 +710,7 @@ namespace Infragistics.Win.UltraWinGrid
             foreach (DataGridViewColumn column in Columns) BandColumn(column);
             ApplyLayout();
             WatchList();
+            ClearSelection();
             if (!layoutRaised)
             {
                 layoutRaised = true;
@@ -763,7 +764,10 @@ namespace Infragistics.Win.UltraWinGrid
         /// suite creates its rows when they are first shown), a changed row again at once.</summary>
         private void OnListChanged(object sender, ListChangedEventArgs e)
         {
-            if (InitializeRow == null || e.NewIndex < 0 || e.NewIndex >= BaseRows.Count || BaseRows[e.NewIndex].IsNewRow) return;
+            if (e.NewIndex < 0 || e.NewIndex >= BaseRows.Count || BaseRows[e.NewIndex].IsNewRow) return;
+            // The DataGridView selects the first row it gets; the suite selects none.
+            if (e.ListChangedType == ListChangedType.ItemAdded && BaseRows.Count == 1) ClearSelection();
+            if (InitializeRow == null) return;
             DataGridViewRow row = BaseRows[e.NewIndex];
             if (e.ListChangedType == ListChangedType.ItemAdded)
             {
