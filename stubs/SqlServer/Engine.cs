@@ -26,18 +26,32 @@ namespace SqlServerStandIn
         private byte DoneToken => Rpc ? (byte)0xFF : (byte)0xFD;
         public byte[] TranBytes => BitConverter.GetBytes(_tranId);
 
-        private MySqlCommand Cmd(string sql) => new MySqlCommand(sql, Db) { CommandTimeout = 0 };
+        private MySqlCommand _current;
+        /// <summary>Set by an attention: the running statement is cancelled and no further one starts.</summary>
+        public volatile bool Cancelled;
+
+        private MySqlCommand Cmd(string sql)
+        {
+            if (Cancelled) throw new TsqlError(3617, "The operation was cancelled by the user.", 11);
+            return _current = new MySqlCommand(sql, Db) { CommandTimeout = 0 };
+        }
+
+        public void Cancel()
+        {
+            Cancelled = true;
+            try { _current?.Cancel(); } catch (Exception) { }
+        }
 
         private void Run(string sql) { using var c = Cmd(sql); c.ExecuteNonQuery(); }
 
         private object Scalar(string sql) { using var c = Cmd(sql); return c.ExecuteScalar(); }
 
-        private static readonly Regex Go = new Regex(@"^\s*GO\s*(\d+)?\s*;?\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase);
+        private static readonly Regex Go = new Regex(@"^\s*GO\s*(?:\d+)?\s*;?\s*$", RegexOptions.Multiline | RegexOptions.IgnoreCase);
 
         /// <summary>Runs a batch (its GO-separated parts one after the other); errors become ERROR tokens.</summary>
         public void Batch(string sql)
         {
-            foreach (var part in Go.Split(sql).Where((_, n) => n % 2 == 0))
+            foreach (var part in Go.Split(sql))
             {
                 if (string.IsNullOrWhiteSpace(part)) continue;
                 var toks = Lexer.Scan(part);
@@ -253,6 +267,7 @@ namespace SqlServerStandIn
                 var vals = data.Select(d => d[i]).Where(v => v != null && !(v is DBNull)).ToList();
                 if (t == typeof(long) && computed && vals.All(v => (long)v >= int.MinValue && (long)v <= int.MaxValue)) t = typeof(int);
                 if (t == typeof(ulong) && row != null && row["ProviderType"] is MySqlDbType pt && pt == MySqlDbType.Bit && size == 1) t = typeof(bool);
+                if (t == typeof(ulong) && vals.All(v => (ulong)v <= long.MaxValue)) t = vals.All(v => (ulong)v <= int.MaxValue) ? typeof(int) : typeof(long);
                 if (t == typeof(decimal)) scale = Math.Max(scale, vals.Select(v => (decimal.GetBits((decimal)v)[3] >> 16) & 0xFF).DefaultIfEmpty(0).Max());
                 if (t == typeof(string) && vals.Any(v => ((string)v).Length > size)) size = -1;
                 if (t == typeof(byte[]) && vals.Any(v => ((byte[])v).Length > size)) size = -1;

@@ -49,6 +49,9 @@ namespace SqlServerStandIn
         private MySqlConnection _db;
         private Engine _engine;
         private string _loginDb;
+        private bool _busy, _attention;
+
+        private static readonly bool Trace = Environment.GetEnvironmentVariable("SQLSTANDIN_TRACE") == "1";
 
         public Session(TcpClient client) { _client = client; client.NoDelay = true; _pipe = new TdsPipe(client.GetStream()); }
 
@@ -63,11 +66,25 @@ namespace SqlServerStandIn
         {
             try
             {
+                var queue = new System.Collections.Concurrent.BlockingCollection<(byte, byte, byte[])?>();
+                new Thread(() =>
+                {
+                    while (true)
+                    {
+                        (byte, byte, byte[])? m;
+                        try { m = _pipe.Read(); } catch (Exception) { m = null; }
+                        // An attention while a request runs cancels it; the reply waits for the request's end.
+                        lock (queue) if (m != null && m.Value.Item1 == 0x06 && _busy) { _attention = true; _engine?.Cancel(); continue; }
+                        queue.Add(m);
+                        if (m == null) return;
+                    }
+                }) { IsBackground = true }.Start();
                 while (true)
                 {
-                    var msg = _pipe.Read();
+                    var msg = queue.Take();
                     if (msg == null) break;
                     var (type, status, data) = msg.Value;
+                    if (Trace) Console.WriteLine($"[{GetHashCode()}] message {type:X2} status {status:X2} length {data.Length}");
                     var w = new TokenWriter();
                     if (_engine != null) { _engine.Out = w; if ((status & 0x08) != 0) Reset(); }
                     switch (type)
@@ -80,6 +97,8 @@ namespace SqlServerStandIn
                         case 0x06: w.Done(0xFD, 0x20, 0, 0); _pipe.Write(0x04, w.Finish(0xFD)); continue;
                     }
                     if (_engine == null) return;
+                    _engine.Cancelled = false;
+                    _busy = true;
                     var r = new BinaryReader(new MemoryStream(data), Encoding.Unicode);
                     r.BaseStream.Position = r.ReadInt32();
                     byte final = 0xFD;
@@ -89,6 +108,7 @@ namespace SqlServerStandIn
                         {
                             case 0x01:
                                 _engine.Rpc = false;
+                                if (Trace) Console.WriteLine(Encoding.Unicode.GetString(data, (int)r.BaseStream.Position, data.Length - (int)r.BaseStream.Position));
                                 _engine.Batch(Encoding.Unicode.GetString(data, (int)r.BaseStream.Position, data.Length - (int)r.BaseStream.Position));
                                 break;
                             case 0x03: final = 0xFE; Rpc(r, w); break;
@@ -102,6 +122,11 @@ namespace SqlServerStandIn
                         w.Error(number, cls, ex.Message);
                         w.Done(final, 0x02, 0, 0);
                         if (!(ex is TsqlError || ex is MySqlException)) Console.Error.WriteLine(ex);
+                    }
+                    lock (queue)
+                    {
+                        _busy = false;
+                        if (_attention) { _attention = false; w.Done(0xFD, 0x20, 0, 0); final = 0xFD; }
                     }
                     _pipe.Write(0x04, w.Finish(final));
                 }

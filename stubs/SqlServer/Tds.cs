@@ -378,7 +378,7 @@ namespace SqlServerStandIn
         /// <summary>The response, with "more" taken off its last DONE token.</summary>
         public byte[] Finish(byte doneToken)
         {
-            if (_lastDone < 0) Done(doneToken, 0, 0, 0);
+            if (_lastDone < 0 || Buf.Length > _lastDone + 13) Done(doneToken, 0, 0, 0);
             var b = Buf.ToArray();
             b[_lastDone + 1] &= 0xFE;
             return b;

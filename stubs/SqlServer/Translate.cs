@@ -125,7 +125,7 @@ namespace SqlServerStandIn
                     case K.Var:
                         switch (x.U)
                         {
-                            case "@@IDENTITY": o.Add("LAST_INSERT_ID()"); break;
+                            case "@@IDENTITY": o.Add("CAST(LAST_INSERT_ID() AS DECIMAL(38, 0))"); break;
                             case "@@ROWCOUNT": o.Add(RowCount.ToString()); break;
                             case "@@TRANCOUNT": o.Add(TranCount.ToString()); break;
                             case "@@ERROR": o.Add("0"); break;
@@ -276,7 +276,7 @@ namespace SqlServerStandIn
                 case "DATALENGTH": return "LENGTH(" + A(0) + ")";
                 case "CHARINDEX": return "LOCATE(" + All() + ")";
                 case "REPLICATE": return "REPEAT(" + All() + ")";
-                case "SCOPE_IDENTITY": case "IDENT_CURRENT": return "LAST_INSERT_ID()";
+                case "SCOPE_IDENTITY": case "IDENT_CURRENT": return "CAST(LAST_INSERT_ID() AS DECIMAL(38, 0))";
                 case "IIF": return "IF(" + All() + ")";
                 case "EOMONTH": return "LAST_DAY(" + A(0) + ")";
                 case "STR": return "CAST(" + A(0) + " AS CHAR)";
