@@ -86,7 +86,7 @@ namespace SqlServerStandIn
                     var (type, status, data) = msg.Value;
                     if (Trace) Console.WriteLine($"[{GetHashCode()}] message {type:X2} status {status:X2} length {data.Length}");
                     var w = new TokenWriter();
-                    if (_engine != null) { _engine.Out = w; if ((status & 0x08) != 0) Reset(); }
+                    if (_engine != null) { _engine.Out = w; if ((status & 0x18) != 0) Reset((status & 0x08) != 0); }
                     switch (type)
                     {
                         case 0x12: _pipe.Write(0x04, PreLogin()); continue;
@@ -221,11 +221,11 @@ namespace SqlServerStandIn
             return true;
         }
 
-        /// <summary>The reset-connection flag of a pooled connection: no transaction, the login's database, default options.</summary>
-        private void Reset()
+        /// <summary>The reset-connection flags of a pooled connection: the login's database, default options and (unless told to keep it) no transaction.</summary>
+        private void Reset(bool endTransaction)
         {
             var w = _engine.Out;
-            if (_engine.TranCount > 0) { _engine.Rollback(null); }
+            if (endTransaction && _engine.TranCount > 0) { _engine.Rollback(null); }
             _engine.Out = w;
             if (!string.Equals(_db.Database, _loginDb, StringComparison.OrdinalIgnoreCase)) _db.ChangeDatabase(_loginDb);
             _engine.NoCount = false;

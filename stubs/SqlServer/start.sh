@@ -8,7 +8,9 @@ root=$(cd "$(dirname "$0")/../.." && pwd)
 dir=/tmp/sqlstub
 mkdir -p "$dir"
 up() { (exec 3<>"/dev/tcp/127.0.0.1/$1") 2>/dev/null; }
-wait_for() { for _ in $(seq 1 150); do up "$1" && return 0; sleep 0.2; done; echo "port $1 does not answer" >&2; return 1; }
+wait_for() { # port, pid of the server that should answer there
+  for _ in $(seq 1 150); do up "$1" && return 0; kill -0 "$2" 2>/dev/null || break; sleep 0.2; done
+  echo "port $1 does not answer" >&2; return 1; }
 if ! up 13306; then
   opts=(--no-defaults --datadir="$dir/mariadb-data" --port=13306 --bind-address=127.0.0.1
     --socket="$dir/mariadb.sock" --pid-file="$dir/mariadb.pid" --log-error="$dir/mariadb.log"
@@ -23,7 +25,7 @@ if ! up 13306; then
   fi
   nohup /usr/sbin/mariadbd "${opts[@]}" >/dev/null 2>&1 &
   echo "$root" >"$dir/mariadb.owner"
-  wait_for 13306 || exit 1
+  wait_for 13306 $! || { tail -5 "$dir/mariadb.log" >&2; exit 1; }
   if [ "$fresh" = 1 ]; then
     mariadb --no-defaults --socket="$dir/mariadb.sock" -uroot -e "
       CREATE USER IF NOT EXISTS 'sa'@'%' IDENTIFIED BY 'Stand1n!';
@@ -34,6 +36,6 @@ if ! up 14330; then
   nohup mono "$root/bin/SqlServerStandIn.exe" 14330 127.0.0.1 13306 >"$dir/standin.log" 2>&1 &
   echo $! >"$dir/standin.pid"
   echo "$root" >"$dir/standin.owner"
-  wait_for 14330 || { cat "$dir/standin.log" >&2; exit 1; }
+  wait_for 14330 "$(cat "$dir/standin.pid")" || { cat "$dir/standin.log" >&2; exit 1; }
 fi
 exit 0
