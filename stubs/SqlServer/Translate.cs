@@ -166,7 +166,7 @@ namespace SqlServerStandIn
                             if (o.EndsWithDot) o.DropQualifier();
                             o.Add("(" + view + ")");
                             var after = end + 1 < b ? t[end + 1] : null;
-                            if (after == null || !(after.Is("AS") || after.K == K.Ident || (after.K == K.Word && !NotAlias.Contains(after.T)))) o.Add("AS " + t[end].T);
+                            if (after == null || !(after.Is("AS") || after.K == K.Ident || (after.K == K.Word && !NotAlias.Contains(after.T)))) o.Add("AS " + Q(t[end].T));
                             i = end;
                             break;
                         }
