@@ -33,7 +33,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch
 
                 // The licence is checked before any task file is read, so an unlicensed
                 // installation never downloads lists or runs targets.
-                LicenseProvider.Execute(enforceWindowsValidation: true);
+                LicenseProvider.Execute(noView: true);
                 if (License.Valid == false)
                 {
                     throw new Exception(StringResources.LicenseInvalid);
@@ -47,7 +47,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch
                 var task = manager.GetTask(taskName);
                 // The run data is created before the download so that the recorded run time
                 // includes the download.
-                var taskEvalRunData = new TaskEvaluationRunData(taskName);
+                var taskEvalRunData = new TaskLogInfo(taskName);
 
                 // The download must finish before the inquiry is created, so that the inquiry can
                 // see the fresh lists.
@@ -72,7 +72,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch
                 taskEvalRunData.End = DateTime.Now;
                 // The run is recorded only when the whole task got this far; an exception earlier
                 // in RunTask skips the insert.
-                DataBaseHelper.InsertTaskEvaluationRun(taskEvalRunData);
+                TaskLogFileStorage.ProcessFile(taskEvalRunData);
 
                 TraceLog.LogInfo(String.Format(StringResources.TaskFinished, taskName), "");
 

@@ -118,7 +118,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch
 
 
             ///Lösche auch die ggf. vorhandene Ergebnis-Datei.
-            var taskResultFilePath = DataBaseHelper.GetTaskResultFilePath(task.Name);
+            var taskResultFilePath = TaskLogFileStorage.GetLogFilePath(task.Name);
             if (File.Exists(taskResultFilePath))
             {
                 File.Delete(taskResultFilePath);

@@ -120,7 +120,7 @@ namespace BELREVEX.Sanktionslisten.Core.Diagnostics
 
 				TraceInfo(ResourceProvider.Prefix_StartDate + task.StartDate.ToString());
 
-				if (task.Recurrence.Type != Batch.TaskScheduleType.Onetime)
+				if (task.Recurrence.Type != Batch.Recurrence.RecurrenceType.Once)
 				{
 					if (task.EndDate.HasValue)
 					{

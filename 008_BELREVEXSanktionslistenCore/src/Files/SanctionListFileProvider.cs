@@ -110,6 +110,14 @@ namespace BELREVEX.Sanktionslisten.Core.Files
         }
 
         /// <summary>
+        /// Name of the staging folder of a downloaded list file: the file name without extension.
+        /// </summary>
+        internal static string GetDestinationFolder(string fileName)
+        {
+            return Path.GetFileNameWithoutExtension(fileName);
+        }
+
+        /// <summary>
         /// Extracts number from passed file name. Returns 0 otherwise.
         /// </summary>
         /// <param name="fileName">File name</param>

@@ -54,7 +54,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Recurrence
         {
             // Only the Type attribute is written; there is no other state, which is why ReadXml
             // has nothing to restore.
-            return new XElement(nameof(RecurrenceOnce), new XAttribute(nameof(Type), (int)Type));
+            return new XElement("Recurrence", new XAttribute(nameof(Type), (int)Type));
         }
     }
 }

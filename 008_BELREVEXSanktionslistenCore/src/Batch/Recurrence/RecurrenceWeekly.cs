@@ -83,7 +83,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Recurrence
         /// <returns></returns>
         public XElement ToXml()
         {
-            return new XElement(nameof(RecurrenceWeekly),
+            return new XElement("Recurrence",
                 new XAttribute(nameof(Type), (int)Type),
                 new XElement(nameof(WeekInterval), WeekInterval),
                 new XElement(nameof(Weekdays), (int)Weekdays));

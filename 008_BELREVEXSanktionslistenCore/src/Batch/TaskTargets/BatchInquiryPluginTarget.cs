@@ -220,10 +220,10 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.TaskTargets
         internal XElement ToXml()
         {
             // The element names "Scopes", "Enabled" and the scope names must stay as
-            // ReadXmlAndApply expects them. Plugin and TargetID are written here but are not read
-            // back by ReadXmlAndApply.
+            // ReadXmlAndApply expects them. PluginName and TargetID are written here but are not
+            // read back by ReadXmlAndApply.
             return new XElement(nameof(BatchInquiryPluginTarget),
-                new XElement("Plugin", this.PluginName),
+                new XElement(nameof(PluginName), this.PluginName),
                 new XElement("TargetID", this.TargetID),
                 new XElement("Scopes", this.Scopes?.Select(s => this.scopeToXml(s))));
         }

@@ -63,11 +63,11 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Tasks
         public void Save()
         {
             // An unsaved task, or one without a path, is stored under the tasks folder as Name
-            // plus ".xml".
+            // plus ".dtsk".
             if (!this.FileExists || string.IsNullOrWhiteSpace(this.FilePath))
             {
                 this.FilePath = Path.Combine(FolderProvider.GetTasksFolder(),
-                    this.Name + ".xml");
+                    this.Name + ".dtsk");
             }
 
             // Creates the folder on first save so that writing the file does not fail.
@@ -78,7 +78,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Tasks
             // Now we have to add the targets to the Task node
             task.Add(this.Targets
                 .Where(t => t.Enabled)
-                .Select(t => t.GetXmlTask()));
+                .Select(t => t.ToXml()));
 
             // save the XML config file
             XmlFileTools.SaveXml(task, this.FilePath);
@@ -91,7 +91,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Tasks
         {
             base._ReadXml(xml);
             //Get the targets
-            foreach (var target in xml.Elements("Targets"))
+            foreach (var target in xml.Elements(nameof(BatchInquiryPluginTarget)))
             {
                 // A target element missing PluginName or TargetID throws here, although the error
                 // message below tolerates missing elements.
@@ -100,7 +100,7 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Tasks
                 // Targets in the file that no longer exist are logged and skipped instead of
                 // failing the whole load.
                 if (matchedTarget != null)
-                    matchedTarget.EnableFromXml(target);
+                    matchedTarget.ReadXmlAndApply(target);
                 else
                 {
                     TraceLog.LogError(string.Format(StringResources.TaskErrorTargetUnknown, this.Name, target.Element("PluginName")?.Value, target.Element("TargetID")?.Value));

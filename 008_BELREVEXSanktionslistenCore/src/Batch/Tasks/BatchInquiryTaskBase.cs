@@ -171,9 +171,9 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Tasks
         private IRecurrence ReadRecurrence(XElement node)
         {
             IRecurrence result;
-            // A missing "type" attribute throws on the explicit cast; an unknown value returns
+            // A missing "Type" attribute throws on the explicit cast; an unknown value returns
             // null, and assigning null to Recurrence then throws.
-            switch ((RecurrenceType)(int)node.Attribute("type"))
+            switch ((RecurrenceType)(int)node.Attribute("Type"))
             {
                 case RecurrenceType.Once:
                     result = new RecurrenceOnce();
@@ -185,9 +185,9 @@ namespace BELREVEX.Sanktionslisten.Core.Batch.Tasks
                     result = new RecurrenceWeekly();
                     break;
                 case RecurrenceType.Monthly:
-                    // The monthly variant is chosen by SubType; any value other than
+                    // The monthly variant is chosen by RecurrenceMontlySubType; any value other than
                     // RecurrenceMontlySubType yields the weekday-based variant.
-                    if ((short)(int)node.Element("SubType") == RecurrenceMonthly.RecurrenceMontlySubType)
+                    if ((short)(int)node.Element("RecurrenceMontlySubType") == RecurrenceMonthly.RecurrenceMontlySubType)
                     {
                         result = new RecurrenceMonthly();
                     }

@@ -77,7 +77,7 @@ namespace BELREVEX.Sanktionslisten.Core.Main.Inquiry
             // constructor.
             foreach (var e in c.ListTypes.Where(l => l.Enabled))
             {
-                result.Add(SanctionListFileProvider.GetFromFile(c, e));
+                result.Add(SanctionListFileProvider.LoadFromFile(c, e));
             }
             
             // Entries with an empty or whitespace Source get no JournalUrl.
