@@ -219,7 +219,7 @@ namespace tests.cs
             Assert.Contains("Diagnose beendet", text);
         }
 
-        internal class TestPlugin : IPlugin, IBatchInquiryTarget
+        public class TestPlugin : IPlugin, IBatchInquiryTarget
         {
             public string Name => "CoreTestPlugin";
             public Guid PluginGUID { get; } = Guid.NewGuid();
@@ -232,7 +232,7 @@ namespace tests.cs
             public List<IBatchInquiryTargetScope> Scopes { get; } = new List<IBatchInquiryTargetScope> { new TestScope("APP"), new TestScope("EMP") };
         }
 
-        internal class TestScope : IBatchInquiryTargetScope
+        public class TestScope : IBatchInquiryTargetScope
         {
             public TestScope(string name) { Name = name; }
             public bool Enabled { get; set; }
