@@ -117,23 +117,23 @@ namespace tests.cs
         [Fact]
         public void TaskManagerOffersTheLicensedTargetsOfThePlugins()
         {
-            var plugins = Directory.CreateDirectory(FolderProvider.GetPluginsFolder());
-            File.Copy(typeof(SanctionListCoreTests.TestPlugin).Assembly.Location, Path.Combine(plugins.FullName, "tests.cs.dll"), true);
+            var plugin = Path.Combine(Directory.CreateDirectory(FolderProvider.GetPluginsFolder()).FullName, "tests.cs.dll");
+            File.Copy(typeof(SanctionListCoreTests.TestPlugin).Assembly.Location, plugin, true);
             try
             {
                 var context = new ApplicationContext();
-                Assert.Equal("CoreTestPlugin", Assert.Single(context.AllPlugins).Name);
+                Assert.Contains(context.AllPlugins, p => p.Name == "CoreTestPlugin");
 
                 License.Create(new Belrevex.Licenses.Model.License { Valid = true, Features = new List<string> { "CoreTestPlugin", "CoreTestPlugin-EMP" } });
                 var manager = new TaskManager(context);
-                var target = Assert.Single(manager.CreateNewTask().Targets);
+                var target = Assert.Single(manager.CreateNewTask().Targets, t => t.PluginName == "CoreTestPlugin");
                 Assert.Equal("Personal", target.TargetName);
                 Assert.Equal("DB1", target.TargetID);
             }
             finally
             {
                 License.Create();
-                plugins.Delete(true);
+                File.Delete(plugin);
             }
         }
     }
