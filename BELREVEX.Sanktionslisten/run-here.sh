@@ -3,9 +3,11 @@
 # this machine: list folders below bin/ (Data, Temp, Archive), the download stand-in
 # (stubs/Reguvis, localhost:47311, account demo/demo) with its sample list EU installed, and a task
 # "Taeglich" with the HR plugin's connection as its target. It runs the diagnostics, then the task
-# (which stops at its licence check: no licence is valid here). Needs a build first.
+# (which stops at its licence check: no licence is valid here), and removes the configuration
+# again, so that the tests in bin/ find none. Needs a build first.
 set -eu
 cd "$(dirname "$0")/.."
+trap 'rm -rf bin/BELREVEX.Sanktionslisten.Config.xml bin/Tasks/Taeglich.dtsk bin/Tasks/Taeglich.log bin/Data/EU' EXIT
 export LANG=de_DE.UTF-8 MONO_IOMAP=all
 bash stubs/Reguvis/start.sh
 password=$(csharp -r:bin/BELREVEX.Sanktionslisten.Core.dll \

@@ -50,7 +50,7 @@ namespace BELREVEX.Sanktionslisten.Core.Main.Inquiry
             var words = new List<ComparableWord>();
             foreach (var word in text.Split(_separators, StringSplitOptions.RemoveEmptyEntries))
             {
-                var compared = _synonyms.TryGetValue(word, out var replaceWord) ? replaceWord : word;
+                var compared = word;
                 var weight = LengthFactor(compared.Length);
                 if (_commonWords.Contains(word) || _commonWords.Contains(compared))
                     weight *= (double)_config.CommonWordValueFactor;
