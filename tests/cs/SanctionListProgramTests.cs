@@ -56,6 +56,7 @@ namespace tests.cs
             downloader.CheckForNewFiles();
             Assert.False(item.DownloadRequired);
             Assert.Equal("eu_0012.xml", item.NewFileName);
+            Directory.Delete(Path.GetDirectoryName(config.LocalDataBasePath), true);
         }
 
         [Fact]
@@ -72,6 +73,7 @@ namespace tests.cs
             config.PasswordEncrypted = Encryption.Encrypt("falsch");
             var error = Assert.Throws<Exception>(() => SanctionListDownloader.TestCredentials(config));
             Assert.Equal("Benutzername oder Kennwort ist falsch.", error.Message);
+            Directory.Delete(Path.GetDirectoryName(config.LocalDataBasePath), true);
         }
 
         [Fact]
