@@ -117,14 +117,14 @@ namespace Belrevex.HR.Core.Models
         /// in ConnectionsString umwandeln
         /// </summary>
         /// <returns></returns>
-        internal SqlConnectionStringBuilder ToConnection()
+        public static implicit operator SqlConnectionStringBuilder(DBFramework framework)
         {
             return new SqlConnectionStringBuilder()
             {
-                DataSource = this.Server,
-                InitialCatalog = this.Database,
-                UserID = this.User,
-                Password = this.PasswordResolved
+                DataSource = framework.Server,
+                InitialCatalog = framework.Database,
+                UserID = framework.User,
+                Password = framework.PasswordResolved
             };
         }
 
@@ -135,7 +135,7 @@ namespace Belrevex.HR.Core.Models
         public override string ToString()
         {
             // The resulting connection string contains the decrypted password in plain text.
-            return ToConnection().ConnectionString;
+            return ((SqlConnectionStringBuilder)this).ConnectionString;
         }
         #endregion
     }
