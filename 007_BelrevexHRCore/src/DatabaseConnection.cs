@@ -401,15 +401,15 @@ namespace Belrevex.HR.Core
         }
 
         /// <summary>
-        /// Returns the next running number for the key. The stored procedure path is used only when
-        /// the TANStore table exists.
+        /// Returns the next running number for the key. The stored procedure path is used when the
+        /// procedure exists; otherwise the TANStore table is read and written directly.
         /// </summary>
         public static int GetTan(this DBFramework framework, string key)
         {
             var retVal = 0;
             using (var connection = framework.ToConnection())
             {
-                if (connection.TableExists("TANStore"))
+                if (connection.ExcecuteScalar<int>("select 1 from sysobjects where name = @name and type = N'P'", new Dictionary<string, object> { { "@name", "stp_get_tan_value" } }) == 1)
                 {
                     using (var cmd = connection.CreateCommand())
                     {
@@ -463,7 +463,7 @@ namespace Belrevex.HR.Core
                     // Without the procedure, the row is read, inserted or incremented, and then
                     // read back. These are separate statements with no transaction around them.
                     var parameters = new Dictionary<string, object> { { "@key", key } };
-                    string query = @"SELECT FROM TANStore WHERE TanKey = @key";
+                    string query = @"SELECT TANValue FROM TANStore WHERE TanKey = @key";
 
                     using (var data = connection.GetQueryData(query, parameters))
                     {
