@@ -7,7 +7,8 @@ namespace Belrevex.Essentials.crypto
 {
     /// <summary>
     /// Encrypts stored secrets (passwords in settings) with AES-256-CBC and an HMAC-SHA256 over IV and
-    /// cipher text. The key is this installation's own: 64 random bytes in a key file, created on
+    /// cipher text. The IV is derived from the text (an HMAC of it), so one text always gives the same
+    /// encrypted form under one key and settings holding it compare equal. The key is this installation's own: 64 random bytes in a key file, created on
     /// first use (path from the environment variable BELREVEX_ESSENTIALS_KEYFILE, else
     /// the user's application data folder). Null and empty strings pass through unchanged.
     /// </summary>
@@ -21,8 +22,10 @@ namespace Belrevex.Essentials.crypto
             using (var aes = Aes.Create())
             {
                 aes.Key = EncKey();
-                aes.GenerateIV();
                 byte[] plain = Encoding.UTF8.GetBytes(text);
+                byte[] iv = new byte[16];
+                Buffer.BlockCopy(Mac(plain), 0, iv, 0, 16);
+                aes.IV = iv;
                 byte[] cipher;
                 using (var enc = aes.CreateEncryptor())
                     cipher = enc.TransformFinalBlock(plain, 0, plain.Length);

@@ -98,6 +98,7 @@ namespace tests.cs
             Assert.DoesNotContain("Geheim", settings.Password);
             Assert.Equal("Geheim!42", settings.PasswordResolved);
             Assert.Equal("*********", settings.PasswordChar);
+            Assert.Equal(settings, settings.Copy());
 
             var container = new HRApiConnectionContainer();
             container.Data.Add(settings);
