@@ -104,10 +104,10 @@ namespace PriteBexConnectionSetup
 
             // The connection alone is not enough: the table and all three fields must exist, and
             // the first missing one stops the check.
-            if (!DatabaseConnection.TableExists(db, "[pid.sanMethods]") ||
-                !DatabaseConnection.FieldExists(db, "[pid.sanMethods]", "BIRTHDATE") ||
-                !DatabaseConnection.FieldExists(db, "[pid.sanMethods]", "SANLISTSVISIT") ||
-                !DatabaseConnection.FieldExists(db, "[pid.sanMethods]", "SIDEDATA"))
+            if (!DatabaseConnection.TableExists(db, "pid.sanMethods") ||
+                !DatabaseConnection.FieldExists(db, "pid.sanMethods", "BIRTHDATE") ||
+                !DatabaseConnection.FieldExists(db, "pid.sanMethods", "SANLISTSVISIT") ||
+                !DatabaseConnection.FieldExists(db, "pid.sanMethods", "SIDEDATA"))
             {
                 ovHandle.Close();
 

@@ -84,6 +84,7 @@ namespace SanctionInquiry
         // The run row is created only after the HR data is loaded, so a failed connect or
         // authorize still reaches FinalizeSearchRun with runTan still 0.
         this.logger.Debug(Resources.A8Ctotjm5aKRFWgEnrx);
+        this.StartDate = DateTime.Now;
         this.InitializeSearchTables();
         this.InitializeSearchRun();
         base.Execute();
@@ -115,9 +116,9 @@ namespace SanctionInquiry
       // this cast holds for items added here.
       var handler = (SanctionMatchHandlerBase)item;
       var status = handler.Result.Status;
-      // A NoMatch result may still take its status from earlier runs stored in the database;
-      // matches are then processed under the current run number.
-      if (status == SanctionsListStatus.NoMatch)
+      // Matches take their status from the decisions of earlier runs stored in the database;
+      // they are then processed under the current run number.
+      if (status == SanctionsListStatus.PossibleMatches)
       {
         handler.UpdateMatchStatusFromHistory(this.dbFramework);
       } // if
@@ -372,7 +373,7 @@ namespace SanctionInquiry
         {
           builder.Append(item.Matchcode + Resources.AE4CM6GR8cLhAThmQ5P + item.Result.Elapsed.ToString());
           builder.AppendLine(Resources.APGEKILMaCgbs2Wwb6f + item.Result.Status.ToString());
-          foreach (var match in item.Result.Matches)
+          foreach (var match in item.Result.Matches ?? new List<SanctionListMatch>())
           {
             builder.AppendLine($"{match.SearchNameField} {match.SearchName} {match.MatchScore} {match.MatchName}");
           }

@@ -53,7 +53,7 @@ namespace SanctionCheck.Applicants
                 parameters.Add("SEARCHNAME", match.SearchName);
 
                 //Ausgabe: Status als Short
-                short? status = DatabaseConnection.ExcecuteScalar<short?>(database, sql, parameters);
+                short? status = DatabaseConnection.ExcecuteScalar<short?>(database, Exec(sql, parameters), parameters);
                 // A null result means history has no decision for this hit, so the status
                 // delivered with the result stays as it is.
                 if (status != null)
@@ -75,7 +75,7 @@ namespace SanctionCheck.Applicants
             parameters.Add("ANR", GetApplicant().ApplicantId);
             parameters.Add("MDDB_DBKEY", GetApplicant().DBNr);
 
-            return DatabaseConnection.ExcecuteScalar<int>(database, sql, parameters);
+            return DatabaseConnection.ExcecuteScalar<int>(database, Exec(sql, parameters), parameters);
         }
 
         //Schreibt die Treffer
@@ -99,7 +99,7 @@ namespace SanctionCheck.Applicants
             parameters.Add("MATCHCODE", Matchcode);
             parameters.Add("APPLCHECK_ASRN_STATUS", (int)Result.Status);
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
 
         //Schreibt die Markierung für den Treffer in die Treffer-Tabelle
@@ -112,7 +112,7 @@ namespace SanctionCheck.Applicants
             parameters.Add("APPLCHECK_MT_TAN", mtTAN);
             parameters.Add("TAN", jobnr);
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
 
         //Schreibt die Matchcode in die APPLCHECK_REFERENCE Table
@@ -127,7 +127,7 @@ namespace SanctionCheck.Applicants
             parameters.Add("MDDB_DBKEY", GetApplicant().DBNr);
             parameters.Add("MATCHCODE", Matchcode);
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
 
         //Optionale Speicherung des Status in AP_8004 Maske wo "üblicherweise" IST/KÖNNTE/Button/History ist
@@ -153,7 +153,7 @@ namespace SanctionCheck.Applicants
             parameters.Add("STATUSRESUBMIT", (short)2); //Resubmit
             parameters.Add("STATUSERROR", (short)-1); //Error
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
     }
 }

@@ -74,6 +74,15 @@ namespace SanctionCheck.Core
         }
 
         /// <summary>
+        /// The call of a procedure with every parameter passed by its name, such as
+        /// "EXEC SP_X @TAN = @TAN, @PANR = @PANR"; the procedure name alone would run it without them.
+        /// </summary>
+        protected static string Exec(string procedure, IDictionary<string, object> parameters)
+        {
+            return "EXEC " + procedure + " " + string.Join(", ", parameters.Keys.Select(k => "@" + k + " = @" + k));
+        }
+
+        /// <summary>
         /// Writes one hit row with its score, name and status; the user is always the fixed string
         /// SANCTIONCHECK and VERSION is always sent as database null.
         /// </summary>
@@ -95,7 +104,7 @@ namespace SanctionCheck.Core
             parameters.Add("USER", "SANCTIONCHECK");
             parameters.Add("VERSION", DBNull.Value);
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
     }
 }

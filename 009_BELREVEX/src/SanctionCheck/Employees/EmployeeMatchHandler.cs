@@ -50,7 +50,7 @@ namespace SanctionCheck.Employees
                 parameters.Add("SEARCHNAME", match.SearchName);
 
                 //Ausgabe: Status als Short
-                short? status = DatabaseConnection.ExcecuteScalar<short?>(database, sql, parameters);
+                short? status = DatabaseConnection.ExcecuteScalar<short?>(database, Exec(sql, parameters), parameters);
                 // A null result means history has no decision for this hit, so the status
                 // delivered with the result stays as it is.
                 if (status != null)
@@ -71,7 +71,7 @@ namespace SanctionCheck.Employees
             parameters.Add("PANR", GetEmployee().Key.AnNr);
             parameters.Add("MDDB_DBKEY", GetEmployee().Key.CombinedKey);
 
-            return DatabaseConnection.ExcecuteScalar<int>(database, sql, parameters);
+            return DatabaseConnection.ExcecuteScalar<int>(database, Exec(sql, parameters), parameters);
         }
 
         //Schreibt die Treffer
@@ -96,7 +96,7 @@ namespace SanctionCheck.Employees
             // The overall result status is stored as its integer enum value.
             parameters.Add("ACSW_INQ_STATUS", (int)Result.Status);
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
 
         //Schreibt die Markierung für den Treffer in die ACSW_LIST_MATCH Table
@@ -109,7 +109,7 @@ namespace SanctionCheck.Employees
             parameters.Add("ACSW_MT_TAN", mtTAN);
             parameters.Add("TAN", jobnr);
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
 
         //EDV-Prrüfung bewirkt Insert/Update in EKT0 LIst (für spätere Speicherung in  Inquiry_Match)
@@ -127,7 +127,7 @@ namespace SanctionCheck.Employees
             parameters.Add("PANR", GetEmployee().Key.AnNr);
             parameters.Add("MATCHCODE", Matchcode);
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
 
         //Speicherung des Status im Feld P_USER (UserManual & TNV)
@@ -154,7 +154,7 @@ namespace SanctionCheck.Employees
             parameters.Add("STATUSRESUBMIT", (short)2); //Resubmit
             parameters.Add("STATUSERROR", (short)-1); //Error
 
-            DatabaseConnection.ExecuteSQL(database, sql, parameters);
+            DatabaseConnection.ExecuteSQL(database, Exec(sql, parameters), parameters);
         }
     }
 }

@@ -19,23 +19,23 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Controls
         {
             InitializeComponent();
 
-            SetBoundFieldName(this.checkEdit1, "Enabled");
-            SetBoundFieldName(this.numberSpinEdit, "Priority");
+            SetBoundFieldName(this.checkEdit1, "Active");
+            SetBoundFieldName(this.numberSpinEdit, "Index");
             SetBoundFieldName(this.buttonEdit2, "URL");
             SetBoundFieldName(this.textEdit1, "User");
-            SetBoundFieldName(this.buttonEdit1, "Password");
-            SetBoundFieldName(this.databaseCombo, "Database");
-            SetBoundFieldName(this.imageComboBox2, "Mandant");
+            SetBoundFieldName(this.buttonEdit1, "PasswordResolved");
+            SetBoundFieldName(this.databaseCombo, "DatabaseKey");
+            SetBoundFieldName(this.imageComboBox2, "MandantId");
 
-            SetBoundFieldName(this.toggle1, "IsEntscheider");
-            SetBoundFieldName(this.toggle2, "ImportEmployees");
-            SetBoundFieldName(this.toggle3, "ExportAlarms");
-            SetBoundFieldName(this.toggle4, "CheckEmployees");
-            SetBoundFieldName(this.KDEVAHKvie, "CheckEmployees_OnAlarmListUpdate");
-            SetBoundFieldName(this.ypDEZnTIOR, "CheckEmployees_OnApplicationStart");
-            SetBoundFieldName(this.toggle35, "CheckEmployees_OnSchedule");
-            SetBoundFieldName(this.toggle36, "UnlockEmployees");
-            SetBoundFieldName(this.RUTI9qwnCe, "RedirectUrlAfterPasswortChanged");
+            SetBoundFieldName(this.toggle1, "AddVorsatzworte");
+            SetBoundFieldName(this.toggle2, "AddVorname");
+            SetBoundFieldName(this.toggle3, "AddNamenszusatz");
+            SetBoundFieldName(this.toggle4, "AddNachname");
+            SetBoundFieldName(this.KDEVAHKvie, "AddFullname");
+            SetBoundFieldName(this.ypDEZnTIOR, "AddAVorname");
+            SetBoundFieldName(this.toggle35, "AddANachname");
+            SetBoundFieldName(this.toggle36, "AddAFullname");
+            SetBoundFieldName(this.RUTI9qwnCe, "AFilter");
         }
 
         /// <summary>

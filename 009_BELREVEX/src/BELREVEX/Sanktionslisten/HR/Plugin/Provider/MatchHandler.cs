@@ -68,8 +68,8 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Provider
         }
 
         /// <summary>
-        /// Calls the stored procedure with the ids joined into the command text and status, user
-        /// and memo as named parameters.
+        /// Calls the stored procedure with the ids joined by commas, status, user and memo as named
+        /// parameters.
         /// </summary>
         private static void UpdateMatchStatus(DBFramework framework, string username, IEnumerable<int> matchIds, MatchStatus statusNew, string memo)
         {
@@ -79,13 +79,13 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Provider
             {
                 {"@Status", (short)statusNew},
                 {"@username", username},
-                {"@memo", memo}
+                {"@memo", memo},
+                {"@MatchIds", string.Join(",", matchIds)}
             };
 
-            // Ids are joined with commas, e.g. [12, 7] becomes
-            // "dbo.PS_Sanktionsliste_MatchStatus_aendern 12,7". An empty id list leaves only the
-            // procedure name.
-            DatabaseConnection.ExecuteSQL(framework, $"{sql} {string.Join(",", matchIds)}", arguments);
+            // Ids are joined with commas, e.g. [12, 7] becomes "12,7"; an empty id list changes
+            // nothing.
+            DatabaseConnection.ExecuteSQL(framework, $"EXEC {sql} @MatchIds = @MatchIds, @Status = @Status, @username = @username, @memo = @memo", arguments);
         }
 
         /// <summary>
@@ -100,7 +100,8 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Provider
 
             // The same comma-joined id list is passed to the details procedure; the table is
             // disposed after the handlers are built.
-            using (var matchTable = DatabaseConnection.GetQueryData(framework, $"{sql} {string.Join(",", matchIds)}"))
+            var arguments = new Dictionary<string, object> { { "@MatchIds", string.Join(",", matchIds) } };
+            using (var matchTable = DatabaseConnection.GetQueryData(framework, $"EXEC {sql} @MatchIds = @MatchIds", arguments))
             {
                 // A null result or empty table yields an empty list, so the caller refreshes
                 // nothing.
