@@ -82,6 +82,7 @@ namespace tests.cs
         public void BatchScreeningStoresRunsMatchesStatusesAndArchive()
         {
             var db = FreshDatabase();
+            db.ExecuteSQL("DROP TABLE [HR_SANCTION_ARCHIVE]"); // made again by the plugin from its script
             var settings = new HRPluginSettings { PriteBex = PriteBex() };
             settings.Connections.Data.Add(Connection());
             settings.Save();
