@@ -190,9 +190,9 @@ Public Class clsAvailablePlugin
 
         _license = New clsLicense(license, mdlPublicKey.sXmlPublicKey)
 
-        ' The licence is kept only when its module matches this plugin's Name; otherwise no
-        ' licence is attached.
-        If _license.sModule.ToLower <> Name Then _license = Nothing
+        ' The licence is kept only when its module matches this plugin's Name (ignoring case);
+        ' otherwise no licence is attached.
+        If _license.sModule.ToLower <> Name.ToLower Then _license = Nothing
     End Sub
 
     Public ReadOnly Property Version As String
@@ -210,7 +210,7 @@ Public Class clsAvailablePlugin
             ' Each read asks the plugin again and replaces the list. An unhandled or Nothing
             ' answer leaves an empty list.
             If _extensions IsNot Nothing Then
-                Dim oReturn As Object = Plugin.goMessage("renralin.console", "abx.GetExtensions", "", bHandled)
+                Dim oReturn As Object = If(Plugin Is Nothing, Nothing, Plugin.goMessage("renralin.console", "abx.GetExtensions", "", bHandled))
 
                 If oReturn IsNot Nothing AndAlso bHandled Then
                     _extensions = DirectCast(oReturn, IEnumerable(Of String)).ToList
@@ -368,9 +368,8 @@ Public Class clsAvailablePlugin
     ''' <returns>Jedes Pluginausgabe; Nothing, wenn das Plugin die Funktion oder eine angegebene Funktion nicht unterstützt. Unterstützt das Plugin die angegebene Funktion, lautet die Rückgabe True.</returns>
     Public Function Message(sender As String, recipient As String, messageStr As String, param As Object, ByRef handled As Boolean) As Object
         ' A recipient matches when the class name starts with it, either as given or after the
-        ' prefix "renralin.plugins.console" (joined without a dot). Otherwise handled is left as
-        ' passed in.
-        If _className.ToLower.StartsWith("renralin.plugins.console" + recipient.ToLower) OrElse
+        ' prefix "renralin.plugins.console.". Otherwise handled is left as passed in.
+        If _className.ToLower.StartsWith("renralin.plugins.console." + recipient.ToLower) OrElse
            _className.ToLower.StartsWith(recipient.ToLower) Then
             Return Plugin.goMessage(sender, messageStr, param, handled)
         End If

@@ -120,7 +120,7 @@ Public MustInherit Class clsPluginAdapter
 
             Case "abx.VersionText".ToLower
                 handled = True
-                goMessage = ""
+                goMessage = gsVersionText
 
             Case "abx.Initialize".ToLower
                 handled = True

@@ -19,11 +19,11 @@ Public Class clsPluginServices
     ''' <param name="license">String containing license data for this plugin.</param>
     ''' <param name="errorlog">Receives any exception raised while loading the plugin.</param>
     ''' <returns>The newly loaded <see cref="clsAvailablePlugin">plugin object</see>, or <c>Nothing</c> if the file is not a console plugin, is already loaded or could not be loaded.</returns>
-    ''' <remarks>Only files named <c>renralin.plugins.console.*.dll</c> are accepted.</remarks>
-    Public Function LoadPlugin(ByVal filename As String, ByVal license As String, ByVal errorlog As Action(Of Exception)) As clsAvailablePlugin
+    ''' <remarks>Only files named <c>renralin.plugins.console.*.dll</c> are accepted, unless <paramref name="special"/> is set.</remarks>
+    Public Function LoadPlugin(ByVal filename As String, ByVal license As String, ByVal errorlog As Action(Of Exception), Optional special As Boolean = False) As clsAvailablePlugin
         'Determine whether the file is a console plugin assembly that is not loaded yet.
 
-        If System.IO.File.Exists(filename) AndAlso System.IO.Path.GetFileName(filename) Like "renralin.plugins.console.*.dll" AndAlso Not (_pluginDictionary.ContainsKey(filename.ToLower())) Then
+        If System.IO.File.Exists(filename) AndAlso (special OrElse System.IO.Path.GetFileName(filename) Like "renralin.plugins.console.*.dll") AndAlso Not (_pluginDictionary.ContainsKey(filename.ToLower())) Then
             ' Load failures are written to the Windows Application log and passed to errorlog,
             ' then Nothing is returned. If the file check above fails, the function ends without a
             ' Return and yields Nothing.
@@ -45,17 +45,28 @@ Public Class clsPluginServices
                 Return oPlugin
             Catch ex As Exception
                 'Protect the console MDI container form from load errors - i.e. the plugin file might be corrupted or outdated.
-                With New System.Diagnostics.EventLog
-                    .Source = "Application"
-                    .WriteEntry(ex.Message, EventLogEntryType.Error)
-                    .Close()
-                End With
+                ' Where there is no Windows event log (Mono), the entry is skipped and the load goes on.
+                Try
+                    With New System.Diagnostics.EventLog
+                        .Source = "Application"
+                        .WriteEntry(ex.Message, EventLogEntryType.Error)
+                        .Close()
+                    End With
+                Catch logEx As Exception
+                End Try
                 ' errorlog is called without a null check, so callers must pass a delegate.
                 errorlog.Invoke(ex)
                 'Return nothing in case of error.
                 Return Nothing
             End Try
         End If
+    End Function
+
+    ''' <summary>
+    ''' Loads a plugin file whose name does not follow <c>renralin.plugins.console.*.dll</c>, such as <c>renralin.core.dll</c>.
+    ''' </summary>
+    Public Function LoadPluginSpecial(ByVal filename As String, ByVal license As String, ByVal errorlog As Action(Of Exception)) As clsAvailablePlugin
+        Return LoadPlugin(filename, license, errorlog, True)
     End Function
 
 #Region "Collection Access Members"
@@ -131,7 +142,7 @@ Public Class clsPluginServices
             If test IsNot Nothing Then Return test
 
             Return _pluginDictionary.Values.Where(Function(savedPlugin) _
-                                                      savedPlugin IsNot Nothing AndAlso savedPlugin.Plugin.ToString() Is plugin.ToString()).FirstOrDefault()
+                                                      savedPlugin IsNot Nothing AndAlso savedPlugin.Plugin.ToString() = plugin.ToString()).FirstOrDefault()
         End Get
     End Property
 
@@ -223,10 +234,21 @@ Public Class clsPluginServices
     End Function
 #End Region
 
+    ''' <summary>
+    ''' Initialises all plugins; each step is shown in the splash log and written to the log.
+    ''' </summary>
+    Public Sub Initialize(splashlog As Action(Of String), log As Action(Of String), errorlog As Action(Of Exception))
+        Initialize(Sub(text As String)
+                       splashlog.Invoke(text)
+                       log.Invoke(text)
+                   End Sub, errorlog)
+    End Sub
+
     Public Sub Initialize(log As Action(Of String), errorlog As Action(Of Exception))
         Dim plugin As clsAvailablePlugin
 
-        For Each targetPlugin In _pluginDictionary
+        ' A copy is walked, so a failed plugin can be removed from the collection inside the loop.
+        For Each targetPlugin In _pluginDictionary.ToList()
             plugin = targetPlugin.Value
 
             ' A registered key without a plugin object is reported, not initialised.
