@@ -6,7 +6,7 @@ set -u
 cd "$(dirname "$0")"
 root=$(pwd)
 need=""
-for p in mono-complete xvfb xauth mariadb-server; do
+for p in mono-complete xvfb xauth mariadb-server gcc; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
