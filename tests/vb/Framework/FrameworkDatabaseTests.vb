@@ -9,7 +9,8 @@ Imports Xunit
 
 ''' <summary>renralin.framework on the app.box database, through the SQL Server stand-in.</summary>
 Public Class FrameworkDatabaseTests
-    Private Const msServer As String = "127.0.0.1,14330"
+    ''' <summary>The SQL Server stand-in, or the server that MSSQL_STANDIN names (Server:=...;User:=...;Password:=...).</summary>
+    Private Shared ReadOnly msServer As String = If(Environment.GetEnvironmentVariable("MSSQL_STANDIN"), "Server:=127.0.0.1,14330;User:=sa;Password:=Stand1n!")
     Private Const msDatabase As String = "renralin_framework_tests"
 
     Public Sub New()
@@ -27,7 +28,7 @@ Public Class FrameworkDatabaseTests
     End Sub
 
     Private Shared Function mSettings(sDatabase As String) As clsDatabaseSettings
-        Return New clsDatabaseSettings("MSSQL", msServer, "sa", "Stand1n!", sDatabase)
+        Return New clsDatabaseSettings(msServer & ";ServerSystem:=MSSQL;Database:=" & sDatabase & ";")
     End Function
 
     <Fact>
@@ -71,15 +72,16 @@ Public Class FrameworkDatabaseTests
         Dim oCrypto As New clsTripleDES("ApplicationFramework#001", "$crypt#2")
         Assert.Null(goData.oOLData)
 
-        gbWriteRegistry("OLDB", "Server", msServer)
+        Dim oStandIn As clsDatabaseSettings = mSettings("master")
+        gbWriteRegistry("OLDB", "Server", oStandIn.sServer)
         gbWriteRegistry("OLDB", "Database", "master")
-        gbWriteRegistry("OLDB", "User", oCrypto.Encrypt("sa"))
-        gbWriteRegistry("OLDB", "Password", oCrypto.Encrypt("Stand1n!"))
+        gbWriteRegistry("OLDB", "User", oCrypto.Encrypt(oStandIn.sUser))
+        gbWriteRegistry("OLDB", "Password", oCrypto.Encrypt(oStandIn.sPassword))
         Assert.True(goData.gbConnect(mSettings(msDatabase)))
 
         Assert.True(goData.oOLData.bConnectionOpen)
         Assert.Equal({"AppData", "OLData"}, goData.oDatabases.Keys)
-        Assert.False(goData.gbConnect(New clsDatabaseSettings("Access", msServer, "sa", "", msDatabase)))
+        Assert.False(goData.gbConnect(New clsDatabaseSettings("Access", "", "", "", msDatabase)))
         Assert.Empty(goData.oDatabases)
     End Sub
 
