@@ -158,6 +158,15 @@ Public Class clsPluginServices
     End Property
 
     ''' <summary>
+    ''' The default property for a plugin instance, as C# plugins (002's PluginAdapter) index the collection with themselves.
+    ''' </summary>
+    Default Public ReadOnly Property ItemByClass(ByVal plugin As IPlugin) As clsAvailablePlugin
+        Get
+            Return Item(plugin)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Returns Nothing instead of throwing when the file is not registered.
     ''' </summary>
     Public Function GetPluginByFilename(ByVal pluginFile As String) As clsAvailablePlugin

@@ -33,7 +33,8 @@ Namespace Database
             oAppData = oApp
             oDatabases.Add("AppData", oApp)
 
-            Dim sServer As String = gsGetRegistry("OLDB", "Server", "")
+            ' A new database has no registry yet; gbCheckBasicDatabase creates it after connecting.
+            Dim sServer As String = If(oApp.bExistsTable("APP_Registry"), gsGetRegistry("OLDB", "Server", ""), "")
             If sServer <> "" Then
                 Dim oCrypto As New clsTripleDES("ApplicationFramework#001", "$crypt#2")
                 Dim oOL As New clsDatabaseConnection(oConnector, New clsDatabaseSettings(oSettings.sServerSystem, sServer, oCrypto.Decrypt(gsGetRegistry("OLDB", "User", "")),
