@@ -83,7 +83,7 @@ Public Class clsMSSQLConnector
     End Function
 
     Public Function sGetQueryExistsTable(ByVal sTableName As String) As String Implements IDatabaseConnector.sGetQueryExistsTable
-        Return "SELECT * FROM dbo.sysobjects WHERE Id = OBJECT_ID(N'[" & msName(sTableName) & "]') AND OBJECTPROPERTY(Id, N'IsUserTable') = 1"
+        Return "SELECT * FROM dbo.sysobjects WHERE Id = OBJECT_ID(N'[" & msName(sTableName) & "]') AND xtype = 'U'"
     End Function
 
     Public Function sGetQueryExistsField(ByVal sTableName As String, ByVal sFieldName As String) As String Implements IDatabaseConnector.sGetQueryExistsField
