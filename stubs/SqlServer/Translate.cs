@@ -14,7 +14,9 @@ namespace SqlServerStandIn
         private const string Objects = "SELECT TABLE_NAME AS name, CRC32(LOWER(TABLE_NAME)) AS id, IF(TABLE_TYPE = 'VIEW', 'V', 'U') AS xtype, IF(TABLE_TYPE = 'VIEW', 'V', 'U') AS type, 1 AS uid, 0 AS parent_obj, CREATE_TIME AS crdate FROM information_schema.TABLES WHERE TABLE_SCHEMA = DATABASE() UNION ALL SELECT name, CRC32(LOWER(name)), 'P', 'P', 1, 0, created FROM sqlstandin.procs WHERE db = DATABASE()";
         private const string SysObjects = "SELECT name, id AS object_id, type, CASE type WHEN 'U' THEN 'USER_TABLE' WHEN 'V' THEN 'VIEW' ELSE 'SQL_STORED_PROCEDURE' END AS type_desc, 1 AS schema_id, 0 AS parent_object_id, crdate AS create_date, crdate AS modify_date, 0 AS is_ms_shipped FROM (" + Objects + ") o";
         private const string Columns = "SELECT CRC32(LOWER(TABLE_NAME)) AS id, CRC32(LOWER(TABLE_NAME)) AS object_id, COLUMN_NAME AS name, ORDINAL_POSITION AS colid, ORDINAL_POSITION AS column_id, CHARACTER_OCTET_LENGTH AS length, CHARACTER_OCTET_LENGTH AS max_length, IF(IS_NULLABLE = 'YES', 1, 0) AS isnullable, IF(IS_NULLABLE = 'YES', 1, 0) AS is_nullable, IF(EXTRA LIKE '%auto_increment%', 1, 0) AS is_identity, NUMERIC_PRECISION AS `precision`, NUMERIC_SCALE AS scale FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = DATABASE()";
-        private const string Databases = "SELECT SCHEMA_NAME AS name, CRC32(SCHEMA_NAME) AS dbid, CRC32(SCHEMA_NAME) AS database_id FROM information_schema.SCHEMATA";
+        // The catalog with its columns renamed, so that an outer query's column in an argument (OBJECTPROPERTY(Id, ...)) is not taken for the catalog's own.
+        private const string ObjectsRenamed = "SELECT name AS obj_name, id AS obj_id, type AS obj_type FROM (" + Objects + ") x";
+        private const string Databases = "SELECT SCHEMA_NAME AS name, CRC32(SCHEMA_NAME) AS dbid, CRC32(SCHEMA_NAME) AS database_id FROM information_schema.SCHEMATA WHERE SCHEMA_NAME NOT IN ('mysql', 'sys', 'information_schema', 'performance_schema', 'sqlstandin')";
 
         private static readonly Dictionary<string, string> Catalog = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
         {
@@ -345,14 +347,14 @@ namespace SqlServerStandIn
                             nm = Lit(raw);
                         }
                         else nm = "SUBSTRING_INDEX(REPLACE(REPLACE(" + A(0) + ", '[', ''), ']', ''), '.', -1)";
-                        return "(SELECT o.id FROM (" + Objects + ") o WHERE o.name = " + nm + (args.Count > 1 ? " AND o.type = TRIM(" + A(1) + ")" : "") + " LIMIT 1)";
+                        return "(SELECT o.obj_id FROM (" + ObjectsRenamed + ") o WHERE o.obj_name = " + nm + (args.Count > 1 ? " AND o.obj_type = TRIM(" + A(1) + ")" : "") + " LIMIT 1)";
                     }
-                case "OBJECT_NAME": return "(SELECT o.name FROM (" + Objects + ") o WHERE o.id = (" + A(0) + ") LIMIT 1)";
+                case "OBJECT_NAME": return "(SELECT o.obj_name FROM (" + ObjectsRenamed + ") o WHERE o.obj_id = (" + A(0) + ") LIMIT 1)";
                 case "OBJECTPROPERTY":
                     {
                         var prop = t[args[1].A].T.ToUpperInvariant();
                         var type = prop == "ISUSERTABLE" || prop == "ISTABLE" ? "U" : prop == "ISPROCEDURE" ? "P" : prop == "ISVIEW" ? "V" : null;
-                        return type == null ? "0" : "(SELECT COUNT(*) FROM (" + Objects + ") o WHERE o.id = (" + A(0) + ") AND o.type = '" + type + "')";
+                        return type == null ? "0" : "(SELECT COUNT(*) FROM (" + ObjectsRenamed + ") o WHERE o.obj_id = (" + A(0) + ") AND o.obj_type = '" + type + "')";
                     }
             }
             return null;
