@@ -53,6 +53,7 @@ namespace Infragistics.Win.UltraWinEditors
 
         protected UltraEditorBase(Control inner)
         {
+            SetStyle(ControlStyles.SupportsTransparentBackColor, true);
             Inner = inner;
             inner.Dock = DockStyle.Fill;
             Controls.Add(inner);
@@ -86,9 +87,13 @@ namespace Infragistics.Win.UltraWinEditors
         public bool AutoSize { get; set; }
         public Color BackColorInternal { get { return BackColor; } set { BackColor = value; } }
 
-        public override string Text { get { return Inner.Text; } set { Inner.Text = value; } }
-        public override Color BackColor { get { return Inner.BackColor; } set { Inner.BackColor = value; } }
-        public override Color ForeColor { get { return Inner.ForeColor; } set { Inner.ForeColor = value; } }
+        public override string Text { get { return Inner == null ? base.Text : Inner.Text; } set { if (Inner == null) base.Text = value; else Inner.Text = value; } }
+
+        protected override void OnBackColorChanged(EventArgs e)
+        {
+            base.OnBackColorChanged(e);
+            if (Inner != null && (BackColor.A == 255 || Inner is CheckBox || Inner is Panel || Inner is PictureBox)) Inner.BackColor = BackColor;
+        }
 
         private void ApplyAppearance()
         {
@@ -356,6 +361,8 @@ namespace Infragistics.Win.UltraWinEditors
         private PictureBox Box { get { return (PictureBox)Inner; } }
 
         public object Image { get { return Box.Image; } set { Box.Image = value as Image; } }
+        /// <summary>The space around the image (a Size, as the suite has it).</summary>
+        public new Size Padding { get { return new Size(Inner.Padding.Left, Inner.Padding.Top); } set { Inner.Padding = new Padding(value.Width, value.Height, value.Width, value.Height); } }
         public Color BorderShadowColor { get; set; }
         public Color ImageTransparentColor { get; set; }
     }
