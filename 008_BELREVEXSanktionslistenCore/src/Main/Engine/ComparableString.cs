@@ -21,10 +21,5 @@ namespace BELREVEX.Sanktionslisten.Core.Main.Engine
             Words = words;
             TotalWeight = words.Sum(w => w.Weight);
         }
-
-        public override string ToString()
-        {
-            return string.Join(" ", Words.Select(w => w.Text));
-        }
     }
 }

@@ -45,7 +45,7 @@ namespace BELREVEX.Sanktionslisten.Core.Main.Inquiry
         {
             var text = (value ?? string.Empty).ToLower();
             foreach (var r in _config.SubStringReplacements.Replacements.Where(r => !string.IsNullOrEmpty(r.Find)))
-                {}
+                text = text.Replace(r.Find.ToLower(), (r.ReplaceWith ?? string.Empty).ToLower());
 
             var words = new List<ComparableWord>();
             foreach (var word in text.Split(_separators, StringSplitOptions.RemoveEmptyEntries))
