@@ -190,6 +190,18 @@ namespace tests.cs
                 url.EditValue = "kein Ort";
                 texts = ClosingMessageBoxes(() => click.Invoke(url, new object[] { url.Properties.Buttons[0] }));
                 Assert.Contains("keine gültige Firmen URL", Assert.Single(texts));
+
+                ((Button)form.AcceptButton).PerformClick();
+            }
+            try
+            {
+                var saved = HRPluginSettings.Load().Connections.Data.Single();
+                Assert.Equal("HR01", saved.DatabaseKey);
+                Assert.Equal("Geheim!42", saved.PasswordResolved);
+            }
+            finally
+            {
+                File.Delete(HRPluginSettings.FilePath);
             }
         }
 
