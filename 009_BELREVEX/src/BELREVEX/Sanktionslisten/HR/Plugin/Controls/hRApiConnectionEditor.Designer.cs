@@ -131,6 +131,7 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Controls
 
         private static DevExpress.XtraLayout.LayoutControlItem Item(System.Windows.Forms.Control control, string text)
         {
+            control.Size = new System.Drawing.Size(260, 20);
             return new DevExpress.XtraLayout.LayoutControlItem { Control = control, Text = text, TextVisible = text.Length > 0 };
         }
 

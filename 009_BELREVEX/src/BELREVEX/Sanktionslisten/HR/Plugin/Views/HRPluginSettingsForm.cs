@@ -42,7 +42,8 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Views
             var gridButtons = new Panel { Dock = DockStyle.Bottom, Height = 28 };
             gridButtons.Controls.AddRange(new Control[] { remove, add });
 
-            var split = new SplitContainer { Dock = DockStyle.Fill, SplitterDistance = 300 };
+            var split = new SplitContainer { Dock = DockStyle.Fill };
+            this.Load += (s, e) => split.SplitterDistance = 360;
             split.Panel1.Controls.AddRange(new Control[] { this.grid, gridButtons });
             split.Panel2.Controls.Add(this.editor);
             var tabs = new TabControl { Dock = DockStyle.Fill };
