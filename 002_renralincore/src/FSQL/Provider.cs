@@ -220,7 +220,7 @@ namespace renralin.core.FSQL
                 cmd.Append(string.Join(", ", SetInBracets(fields)) + ")");
                 // OUTPUT must sit between the column list and VALUES for SQL Server to accept it.
                 cmd.Append("OUTPUT inserted." + _idKeyField);
-                cmd.Append("VALUES (" + string.Join(",", GetProperties(_properties.Where(p => p.Name != _idKeyField).ToList())) + ")");
+                cmd.Append("VALUES (" + string.Join(",", fields.Select(f => "@" + f)) + ")");
             }
             else
             {
@@ -347,13 +347,11 @@ namespace renralin.core.FSQL
             => ReadSingle(clause, null);
 
         /// <summary>
-        /// TOP 1 is applied to every select built here, including the Read methods that return
-        /// lists, so those lists hold at most one row. Subclasses can override this method to
-        /// change that.
+        /// The select of every read; subclasses can override this method to change it.
         /// </summary>
         public virtual SQLCombiner CreateSelectClause()
         {
-            SQLCombiner sql = new SQLCombiner("SELECT TOP 1 ");
+            SQLCombiner sql = new SQLCombiner("SELECT ");
             sql.Append(string.Join(", ", GetAllFields()));
             sql.Append("FROM [" + _table + "]");
             return sql;

@@ -145,7 +145,7 @@ namespace renralin.core.Models {
 				name = "renralin.plugins.console." + name;
 
 			try {
-                console.plugins.@interface.clsAvailablePlugin p = console.plugins.@interface.clsPluginServices.GetInstance()[name];
+                console.plugins.@interface.clsAvailablePlugin p = console.plugins.@interface.clsPluginServices.GetInstance().get_Item(name);
 				return p;
 			}
 			catch (Exception) {

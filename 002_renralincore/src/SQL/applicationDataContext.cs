@@ -1,0 +1,45 @@
+using System;
+using System.Data;
+using System.Data.Linq;
+using System.Data.Linq.Mapping;
+
+namespace renralin.core.SQL
+{
+    /// <summary>
+    /// LINQ to SQL context of the app.box database (the tables this part reads).
+    /// </summary>
+    public class applicationDataContext : DataContext
+    {
+        public applicationDataContext(IDbConnection connection) : base(connection) { }
+
+        public Table<APP_Layouts> APP_Layouts => GetTable<APP_Layouts>();
+    }
+
+    /// <summary>
+    /// A saved layout: one row per user (empty for the shared default), namespace and element.
+    /// </summary>
+    [Table(Name = "APP_Layouts")]
+    public class APP_Layouts
+    {
+        [Column(IsPrimaryKey = true, IsDbGenerated = true, AutoSync = AutoSync.OnInsert, DbType = "Int NOT NULL IDENTITY")]
+        public int ID { get; set; }
+
+        [Column(DbType = "NVarChar(50) NOT NULL", CanBeNull = false)]
+        public string User { get; set; }
+
+        [Column(DbType = "NVarChar(200) NOT NULL", CanBeNull = false)]
+        public string Namespace { get; set; }
+
+        [Column(DbType = "NVarChar(100) NOT NULL", CanBeNull = false)]
+        public string Element { get; set; }
+
+        [Column(DbType = "NVarChar(100)")]
+        public string TypeName { get; set; }
+
+        [Column(DbType = "DateTime")]
+        public DateTime? Date { get; set; }
+
+        [Column(DbType = "NVarChar(MAX)")]
+        public string Layout { get; set; }
+    }
+}
