@@ -82,7 +82,7 @@ namespace renralin.core.FSQL
         {
             _tanKey = _keys.TanTableName;
             if (string.IsNullOrWhiteSpace(_tanKey))
-                _tanKey = _keys.TanTableName;
+                _tanKey = _keys.TableName;
 
             if (string.IsNullOrWhiteSpace(_tanKey))
                 _tanKey = typeof(T).Name;
