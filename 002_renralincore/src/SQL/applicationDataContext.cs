@@ -16,7 +16,8 @@ namespace renralin.core.SQL
     }
 
     /// <summary>
-    /// A saved layout: one row per user (empty for the shared default), namespace and element.
+    /// A saved layout: one row per user (empty for the shared default), namespace and element. An
+    /// update is found by its ID alone; the last save wins.
     /// </summary>
     [Table(Name = "APP_Layouts")]
     public class APP_Layouts
@@ -24,22 +25,22 @@ namespace renralin.core.SQL
         [Column(IsPrimaryKey = true, IsDbGenerated = true, AutoSync = AutoSync.OnInsert, DbType = "Int NOT NULL IDENTITY")]
         public int ID { get; set; }
 
-        [Column(DbType = "NVarChar(50) NOT NULL", CanBeNull = false)]
+        [Column(DbType = "NVarChar(50) NOT NULL", CanBeNull = false, UpdateCheck = UpdateCheck.Never)]
         public string User { get; set; }
 
-        [Column(DbType = "NVarChar(200) NOT NULL", CanBeNull = false)]
+        [Column(DbType = "NVarChar(200) NOT NULL", CanBeNull = false, UpdateCheck = UpdateCheck.Never)]
         public string Namespace { get; set; }
 
-        [Column(DbType = "NVarChar(100) NOT NULL", CanBeNull = false)]
+        [Column(DbType = "NVarChar(100) NOT NULL", CanBeNull = false, UpdateCheck = UpdateCheck.Never)]
         public string Element { get; set; }
 
-        [Column(DbType = "NVarChar(100)")]
+        [Column(DbType = "NVarChar(100)", UpdateCheck = UpdateCheck.Never)]
         public string TypeName { get; set; }
 
-        [Column(DbType = "DateTime")]
+        [Column(DbType = "DateTime", UpdateCheck = UpdateCheck.Never)]
         public DateTime? Date { get; set; }
 
-        [Column(DbType = "NVarChar(MAX)")]
+        [Column(DbType = "NVarChar(MAX)", UpdateCheck = UpdateCheck.Never)]
         public string Layout { get; set; }
     }
 }
