@@ -35,5 +35,16 @@ Friend Module AbkapselungExtensions
     Public Sub Translate(value As Form)
     End Sub
 
+    ' Inside a form, Translate(text) and Translate(form) bind to the form as the receiver.
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function Translate(oForm As Form, value As String) As String
+        Return Translate(value)
+    End Function
+
+    <System.Runtime.CompilerServices.Extension()>
+    Public Sub Translate(oForm As Form, value As Form)
+        Translate(value)
+    End Sub
+
     '************************************************************************************************************* 
 End Module

@@ -3,7 +3,7 @@ Imports renralin.framework
 ''' <summary>
 ''' Lines are held in memory until a viewer attaches, then passed straight to it.
 ''' </summary>
-Public Class Logsystem
+Public Class LogProvider
     Private Shared _logstack As List(Of String)
     Private Shared _logfunc As Action(Of String)
 
@@ -50,12 +50,12 @@ Public Class Logsystem
         Warn(ex.ToString())
     End Sub
 
-    Public Shared Sub Err(text As String)
+    Public Shared Sub [Error](text As String)
         If String.IsNullOrWhiteSpace(text) Then Exit Sub
         Log("[Error] " & text)
     End Sub
-    Public Shared Sub Err(ex As Exception)
-        Err(ex.ToString())
+    Public Shared Sub [Error](ex As Exception)
+        [Error](ex.ToString())
     End Sub
 
 

@@ -33,7 +33,7 @@ Public Class clsEditableGridFields
         If e.Row Is Nothing Then Return
 
         ' Rows without field data get a grey, read-only value cell.
-        If GlobalMisc.Nz(Of Object)(e.Row.Cells(sEntityFieldName).Value, Nothing) Is Nothing Then
+        If GlobalMisc.Nz(e.Row.Cells(sEntityFieldName).Value, Nothing) Is Nothing Then
             e.Row.Cells(sValueFieldName).Appearance.BackColor = System.Drawing.Color.FromKnownColor(System.Drawing.KnownColor.ControlLight)
             e.Row.Cells(sValueFieldName).Appearance.ForeColor = System.Drawing.Color.FromKnownColor(System.Drawing.KnownColor.ControlText)
             e.Row.Cells(sValueFieldName).Style = Infragistics.Win.UltraWinGrid.ColumnStyle.ReadOnly
@@ -89,7 +89,7 @@ Public Class clsEditableGridFields
         sMsg = ""
 
         If e.Cell Is Nothing Then Exit Sub
-        If GlobalMisc.Nz(Of Object)(e.NewValue, "").ToString = "" Then Exit Sub
+        If GlobalMisc.Nz(e.NewValue, "").ToString = "" Then Exit Sub
 
 
         Dim oRowData As clsEditableGridFieldData = e.Cell.Row.Cells("Entity").Value

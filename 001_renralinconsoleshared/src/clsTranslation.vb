@@ -111,7 +111,7 @@ Public Class clsConsolePickList
       'Neu: sender und Call Orginal
       Dim oCombo As UltraComboEditor = DirectCast(sender, Infragistics.Win.UltraWinEditors.UltraComboEditor)
 
-      Dim oPickList = New frmPickList
+      Dim oPickList = New frmPickList(False)
       oPickList.Group = msGroup
       oPickList.SortByValue = moParameters.bSortByValue
       oPickList.ItemEqualsValue = moParameters.bItemEqualsValue

@@ -101,7 +101,7 @@ Public Class frmDokumentNeu
 
     Private Sub mEinlesenDaten()
         Dim sSQL As String
-        Dim oDat As clsAppDataObject
+        Dim oDat As bravovel.globals.[shared].Database.clsDatabaseConnection
         Dim oResultDoc As DataTable
         Dim oResult As DataRow
         Dim oDoc As clsDocument

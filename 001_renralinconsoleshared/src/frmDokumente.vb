@@ -7,6 +7,7 @@ Imports System.Threading
 Imports renralin.framework
 Imports bravovel.globals.[shared].Misc
 Imports bravovel.globals.win.Misc
+Imports GlobalMisc = bravovel.globals.[shared].Misc.GlobalMisc
 
 Public Class frmDokumente
     Inherits System.Windows.Forms.Form
@@ -634,7 +635,7 @@ Public Class frmDokumente
         sFileName = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(sFileName), System.IO.Path.GetFileNameWithoutExtension(sFileName) + ".xls")
 
         xlsExporter.Export(ugDokumente, sFileName)
-        gFileOpen(sFileName, Nothing)
+        gFileOpen(sFileName)
 
     End Sub
 
@@ -656,7 +657,7 @@ Public Class frmDokumente
         sFileName = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(sFileName), System.IO.Path.GetFileNameWithoutExtension(sFileName) + ".xls")
 
         xlsExporter.Export(ugDokumente, sFileName)
-        gFileOpen(sFileName, Nothing)
+        gFileOpen(sFileName)
     End Sub
 
     ''' <summary>

@@ -16,13 +16,13 @@ Imports System.Transactions
 
 Public Class frmFreifelder
     Private moTableList As ArrayList
-    Private moData As Database.clsDatabaseConnection
+    Private moData As bravovel.globals.[shared].Database.clsDatabaseConnection
     Private msClassName As String
     Private msClause As String
     Private WithEvents moEditableGridFields As clsEditableGridFields
 
 
-    Public Sub New(oData As Database.clsDatabaseConnection, oTables As ArrayList, sClassName As String)
+    Public Sub New(oData As bravovel.globals.[shared].Database.clsDatabaseConnection, oTables As ArrayList, sClassName As String)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
@@ -374,7 +374,7 @@ Public Class frmFreifelder
             xlsExport.Export(ugFreifelder, sTempfile)
             ugFreifelder.Rows.Band.RowLayoutStyle = RowLayoutStyle.ColumnLayout
 
-            gFileOpen(sTempfile, Nothing)
+            gFileOpen(sTempfile)
         Finally
             Application.UseWaitCursor = False
         End Try
@@ -405,7 +405,7 @@ Public Class frmFreifelder
             xlsExport.Export(ugFreifelder, sTempfile)
             ugFreifelder.Rows.Band.RowLayoutStyle = RowLayoutStyle.ColumnLayout
 
-            gFileOpen(sTempfile, Nothing)
+            gFileOpen(sTempfile)
         Finally
             Application.UseWaitCursor = False
         End Try

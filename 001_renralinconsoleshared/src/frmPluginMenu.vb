@@ -102,14 +102,14 @@ Public Class frmPluginMenu
             ' At most one favourite is inserted per user, section and path; an existing one
             ' leaves the table unchanged.
             sSQL = "SELECT UserID FROM APP_Favorites where UserID = " & iUserId &
-                    " and SectionKey = " & Database.mdlGlobalDatabase.gsSQLString(sSectionKey) &
-                    " and Path = " & Database.mdlGlobalDatabase.gsSQLString(sPath)
+                    " and SectionKey = " & bravovel.globals.[shared].Database.mdlGlobalDatabase.gsSQLString(sSectionKey) &
+                    " and Path = " & bravovel.globals.[shared].Database.mdlGlobalDatabase.gsSQLString(sPath)
             dtFav = goData.oAppData.oGetQueryData(sSQL)
 
             If dtFav IsNot Nothing Then
                 If dtFav.Rows.Count = 0 Then
                     sSQL = "INSERT INTO APP_Favorites(SectionKey, Path, UserID, Rang) " &
-                      "VALUES(" & Database.mdlGlobalDatabase.gsSQLString(sSectionKey) & " , " & Database.mdlGlobalDatabase.gsSQLString(sPath) & " , " &
+                      "VALUES(" & bravovel.globals.[shared].Database.mdlGlobalDatabase.gsSQLString(sSectionKey) & " , " & bravovel.globals.[shared].Database.mdlGlobalDatabase.gsSQLString(sPath) & " , " &
                       iUserId & " , " & (iRang + 1) & " )"
 
                     goData.oAppData.bExecSQL(sSQL)
@@ -129,7 +129,7 @@ Public Class frmPluginMenu
             sFullPath = goUTNode.FullPath
 
             sSQL = "INSERT INTO APP_Favorites(SectionKey, Path, UserID, Rang) " &
-              "VALUES(" & Database.mdlGlobalDatabase.gsSQLString(sSectionKey) & " , " & Database.mdlGlobalDatabase.gsSQLString(sPath) & " , " &
+              "VALUES(" & bravovel.globals.[shared].Database.mdlGlobalDatabase.gsSQLString(sSectionKey) & " , " & bravovel.globals.[shared].Database.mdlGlobalDatabase.gsSQLString(sPath) & " , " &
               iUserId & " , " & iRang & " )"
 
             goData.oAppData.bExecSQL(sSQL)

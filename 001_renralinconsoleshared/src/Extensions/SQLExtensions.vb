@@ -69,6 +69,23 @@ Namespace Extensions
                         Return $"'{buffer.Replace("'", "''").ToString}'"
                 End Function
 
+                ' The gs... functions of bravovel.globals.shared.Database.mdlGlobalDatabase, called as
+                ' extension methods.
+                <System.Runtime.CompilerServices.Extension>
+                Public Function gsSQLString(ByVal value As String) As String
+                        Return bravovel.globals.[shared].Database.gsSQLString(value)
+                End Function
+
+                <System.Runtime.CompilerServices.Extension>
+                Public Function gsSQLDateTimeString(ByVal value As Date) As String
+                        Return bravovel.globals.[shared].Database.gsSQLDateTimeString(value)
+                End Function
+
+                <System.Runtime.CompilerServices.Extension>
+                Public Function gsFormatSQLNumString(ByVal value As String) As String
+                        Return bravovel.globals.[shared].Database.gsFormatSQLNumString(value)
+                End Function
+
         End Module
 
 
