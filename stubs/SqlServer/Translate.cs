@@ -472,8 +472,11 @@ namespace SqlServerStandIn
         {
             int i = t.FindIndex(x => x.Is("DEFAULT"));
             if (i < 0 || i + 1 >= t.Count || t[i + 1].IsOp("(")) return t;
-            var r = new List<Tok>(t.Take(i + 1)) { new Tok { K = K.Op, T = "(" }, t[i + 1], new Tok { K = K.Op, T = ")" } };
-            r.AddRange(t.Skip(i + 2));
+            int n = t[i + 1].IsOp("-") || t[i + 1].IsOp("+") ? 2 : 1; // a signed number is one value
+            var r = new List<Tok>(t.Take(i + 1)) { new Tok { K = K.Op, T = "(" } };
+            r.AddRange(t.Skip(i + 1).Take(n));
+            r.Add(new Tok { K = K.Op, T = ")" });
+            r.AddRange(t.Skip(i + 1 + n));
             return r;
         }
 
