@@ -6,10 +6,10 @@
 Public Class frmInputBox
     Inherits Form
 
-    Friend WithEvents lblCaption As New Label With {.Location = New Point(12, 12), .AutoSize = False, .Size = New Size(356, 40)}
-    Friend WithEvents txtInput As New TextBox With {.Location = New Point(12, 56), .Width = 356}
-    Private WithEvents cmdOK As New Button With {.Text = "OK", .DialogResult = DialogResult.OK}
-    Private WithEvents cmdCancel As New Button With {.Text = "Abbrechen", .DialogResult = DialogResult.Cancel}
+    Friend WithEvents lblCaption As New Label With {.Name = "lblCaption", .Location = New Point(12, 12), .AutoSize = False, .Size = New Size(356, 40)}
+    Friend WithEvents txtInput As New TextBox With {.Name = "txtInput", .Location = New Point(12, 56), .Width = 356}
+    Private WithEvents cmdOK As New Button With {.Name = "cmdOK", .Text = "OK", .DialogResult = DialogResult.OK}
+    Private WithEvents cmdCancel As New Button With {.Name = "cmdCancel", .Text = "Abbrechen", .DialogResult = DialogResult.Cancel}
     Private mbAllowNull As Boolean
 
     Public Sub New(ByVal nXPos As Integer, ByVal nYPos As Integer, ByVal bAllowNull As Boolean, ByVal nLines As Integer)

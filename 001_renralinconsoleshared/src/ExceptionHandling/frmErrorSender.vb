@@ -10,10 +10,10 @@ Namespace ExceptionHandling
         Inherits Form
 
         Private mScoutSettings As IBugScoutSettings
-        Friend WithEvents txtName As New TextBox With {.Location = New Point(12, 28), .Width = 400}
-        Friend WithEvents txtDescription As New TextBox With {.Location = New Point(12, 76), .Size = New Size(400, 120), .Multiline = True, .ScrollBars = ScrollBars.Vertical}
-        Friend WithEvents cmdSend As New Button With {.Text = "Senden", .Location = New Point(256, 208)}
-        Private WithEvents cmdCancel As New Button With {.Text = "Abbrechen", .Location = New Point(337, 208), .DialogResult = DialogResult.Cancel}
+        Friend WithEvents txtName As New TextBox With {.Name = "txtName", .Location = New Point(12, 28), .Width = 400}
+        Friend WithEvents txtDescription As New TextBox With {.Name = "txtDescription", .Location = New Point(12, 76), .Size = New Size(400, 120), .Multiline = True, .ScrollBars = ScrollBars.Vertical}
+        Friend WithEvents cmdSend As New Button With {.Name = "cmdSend", .Text = "Senden", .Location = New Point(256, 208)}
+        Private WithEvents cmdCancel As New Button With {.Name = "cmdCancel", .Text = "Abbrechen", .Location = New Point(337, 208), .DialogResult = DialogResult.Cancel}
 
         Public Sub New(ByVal scoutSettings As IBugScoutSettings)
             mScoutSettings = scoutSettings

@@ -1,0 +1,19 @@
+Imports System.Windows.Forms
+
+Namespace Forms
+
+    ''' <summary>Each form test ends with no window left open, also when it fails.</summary>
+    Public MustInherit Class FormsTest
+        Implements IDisposable
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            CloseAll()
+        End Sub
+
+        Protected Shared Function oFind(Of T As Control)(oForm As Form, sName As String) As T
+            Return CType(oForm.Controls.Find(sName, True).Single(), T)
+        End Function
+
+    End Class
+
+End Namespace
