@@ -30,6 +30,8 @@ Public Class frmPickListEditItem
     End Sub
 
     Private Sub txtValue_ValueChanged(sender As Object, e As EventArgs) Handles txtValue.ValueChanged
+        ' A read-only item (ItemEqualsValue) follows the value.
+        If Me.txtItem.ReadOnly Then Me.txtItem.Text = Me.txtValue.Text
         ' Same rule as for txtItem; keep both handlers identical.
         Me.cmdOK.Enabled = (Trim(Me.txtItem.Text) <> "" And Trim(Me.txtValue.Text) <> "")
     End Sub

@@ -185,6 +185,7 @@ CREATE TABLE [dbo].[APP_Gruppen] (
     [Value] nvarchar(255) NULL,
     [Tag] nvarchar(255) NULL,
     [IsSystem] smallint NOT NULL DEFAULT 0,
+    [Lock] int NULL,
     PRIMARY KEY ([GroupName], [Item])
 )
 GO

@@ -47,10 +47,9 @@ Namespace Forms
             gbWriteRegistry("OLDB", "Password", oCrypto.Encrypt(oStandIn.sPassword))
             Assert.True(goData.gbConnect(oSettings("forms001")))
             Assert.NotNull(goData.oOLData)
-            If goData.oAppData.oLookup("ID", "SYS_Users", "ID = 1") Is Nothing Then
-                Assert.True(goData.oAppData.bExecSQL("INSERT INTO SYS_Users (Login, Name, Kuerzel) VALUES ('tester', 'Test Nutzer', 'TN')"))
-            End If
-            goUserData = New clsUser(CInt(goData.oAppData.oLookup("MIN(ID)", "SYS_Users", "Login = 'tester'")))
+            Assert.True(goData.oAppData.bExecSQL("DELETE FROM SYS_Users WHERE UserID = 1"))
+            Assert.True(goData.oAppData.bExecSQL("INSERT INTO SYS_Users (UserID, LoginName, UserName, Kuerzel) VALUES (1, 'tester', 'Test Nutzer', 'TN')"))
+            goUserData = New clsUser(1)
             mbConnected = True
         End Sub
 
