@@ -349,10 +349,11 @@ Public Class frmZeitenEintragen
 
     ''' <summary>
     ''' Recomputes the duration from start and end, replacing what was typed whenever both are set.
-    ''' An incomplete period writes 0.
+    ''' An incomplete period keeps the typed duration.
     ''' </summary>
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SimpleButton1.Click
-        Call mbCalcZeitraum(txtDauer.Text)
+        Dim sDauer As String = ""
+        If mbCalcZeitraum(sDauer) Then txtDauer.Text = sDauer
 
         mAnzeigeZeitspanne()
 

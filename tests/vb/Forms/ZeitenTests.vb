@@ -1,0 +1,52 @@
+Imports System.Windows.Forms
+Imports DevExpress.XtraEditors
+Imports renralin.console.shared
+Imports renralin.framework
+Imports Xunit
+
+Namespace Forms
+
+    Public Class ZeitenTests
+        Inherits FormsTest
+
+        ''' <summary>
+        ''' The times of one record: an entry added with a typed duration and no end, then edited
+        ''' with an end that sets its duration; the list and the table follow.
+        ''' </summary>
+        <Fact>
+        Public Sub Zeiten_ListsAddsAndEditsTheEntriesOfARecord()
+            Connect()
+            Assert.True(goData.oAppData.bExecSQL("DELETE FROM DAT_Zeiterfassung WHERE ClassID = 'Kunde'"))
+            Dim oForm As New frmZeiten("Kunde", 7, 0)
+            Show(oForm)
+            Dim oGrid = oFind(Of DataGridView)(oForm, "ugZeiten")
+            Assert.Equal(0, oGrid.Rows.Count)
+
+            OnDialog("frmZeitenEintragen", Function(d)
+                                               oFind(Of DateEdit)(d, "uccDatum").EditValue = #2024-03-04#
+                                               oFind(Of TimeSpanEdit)(d, "dteBeginn").EditValue = New TimeSpan(9, 0, 0)
+                                               oFind(Of SpinEdit)(d, "txtDauer").EditValue = 45D
+                                               oFind(Of MemoEdit)(d, "txtMemo").Text = "Beratung"
+                                               oFind(Of Button)(d, "SimpleButton1").PerformClick()
+                                               Return True
+                                           End Function)
+            oFind(Of Button)(oForm, "cmdAddTime").PerformClick()
+            Assert.Equal(1, oGrid.Rows.Count)
+            Assert.Equal("04.03.2024 09:00|45|Beratung", String.Join("|", {"StartTime", "Duration", "Memo"}.Select(Function(c) oGrid.Rows(0).Cells(c).Value)))
+            Assert.Equal(45.0, CDbl(goData.oAppData.oLookup("Duration", "DAT_Zeiterfassung", "ClassID = 'Kunde' AND ObjectID = 7 AND UserID = " & goUserData.UserID)))
+
+            oGrid.Rows(0).Selected = True
+            OnDialog("frmZeitenEintragen", Function(d)
+                                               Assert.Equal(45.0, CDbl(oFind(Of SpinEdit)(d, "txtDauer").EditValue))
+                                               oFind(Of TimeSpanEdit)(d, "dteEnde").EditValue = New TimeSpan(10, 30, 0)
+                                               oFind(Of Button)(d, "SimpleButton1").PerformClick()
+                                               Return True
+                                           End Function)
+            oFind(Of Button)(oForm, "cmdEditTime").PerformClick()
+            Assert.Equal("04.03.2024 10:30|90", String.Join("|", {"StopTime", "Duration"}.Select(Function(c) oGrid.Rows(0).Cells(c).Value)))
+            Assert.Equal(90.0, CDbl(goData.oAppData.oLookup("Duration", "DAT_Zeiterfassung", "ClassID = 'Kunde' AND ObjectID = 7")))
+        End Sub
+
+    End Class
+
+End Namespace
