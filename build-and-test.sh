@@ -18,9 +18,9 @@ for s in stubs/*/start.sh; do [ -f "$s" ] && { bash "$s" || { echo "0 passed, 1 
 runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 mkdir -p tests/results
 rm -f tests/results/*.xml
-# One Mono process an assembly: the WinForms threads of one must not outlive into the next.
+# One Mono process an assembly: the threads that one leaves must not meet the next.
 for t in tests.vb tests.cs; do
-  xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -appdomains denied -xml tests/results/$t.xml
+  xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -xml tests/results/$t.xml
 done
 for s in stubs/*/stop.sh; do [ -f "$s" ] && bash "$s"; done
 read -r total failed skipped < <(cat tests/results/*.xml | grep -o '<assembly [^>]*' | awk '
