@@ -77,6 +77,7 @@ namespace DevExpress.XtraEditors
 
         private void SetEditValue(object value, bool showText)
         {
+            if (value is DBNull) value = null; // Mono's binding hands a null field in as DBNull
             var changed = !Equals(editValue, value);
             editValue = value;
             if (showText)
@@ -325,6 +326,7 @@ namespace DevExpress.XtraEditors
             get => editValue;
             set
             {
+                if (value is DBNull) value = null; // Mono's binding hands a null field in as DBNull
                 var changed = !Equals(editValue, value);
                 editValue = value;
                 SelectEditValue();
