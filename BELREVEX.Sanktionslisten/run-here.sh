@@ -34,7 +34,8 @@ cat > bin/Plugins/BELREVEX.Sanktionslisten.HR.Plugin.xml <<EOF
 <HRPluginSettings><Connections><Connection><ID>$hr</ID><Active>true</Active><Database>Personal Test</Database>
   <DatabaseKey>HR01</DatabaseKey><Designation>HR-Test</Designation><Index>0</Index><Mandant>Muster GmbH</Mandant>
   <MandantId>1</MandantId><Password>$hrpassword</Password><URL>http://127.0.0.1:18080/</URL><User>hrapi</User>
-  <AddNachname>true</AddNachname><AddVorname>true</AddVorname><AddFullname>true</AddFullname></Connection></Connections></HRPluginSettings>
+  <AddNachname>true</AddNachname><AddVorname>true</AddVorname><AddFullname>true</AddFullname>
+  <AddAVorname>true</AddAVorname><AddANachname>true</AddANachname><AddAFullname>true</AddAFullname></Connection></Connections></HRPluginSettings>
 EOF
 mkdir -p bin/Data/EU bin/Tasks
 cp stubs/Reguvis/files/EU/eu_0012.xml bin/Data/EU/

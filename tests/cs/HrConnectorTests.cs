@@ -94,7 +94,7 @@ namespace tests.cs
         [Fact]
         public void SettingsKeepThePasswordEncryptedAndRoundTripThroughXml()
         {
-            var settings = new HRApisettings(Url, "hrapi", "Geheim!42", "HR01", 1) { Database = "HRTEST", Mandant = "Muster GmbH", Designation = "Test", AFilter = "Absage" };
+            var settings = new HRApisettings(Url, "hrapi", "Geheim!42", "HR01", 1) { Database = "HRTEST", Mandant = "Muster GmbH", Designation = "Test", AFilter = "Absage", AddANachname = false };
             Assert.DoesNotContain("Geheim", settings.Password);
             Assert.Equal("Geheim!42", settings.PasswordResolved);
             Assert.Equal("*********", settings.PasswordChar);
@@ -106,6 +106,7 @@ namespace tests.cs
             Assert.Equal(settings, loaded);
             Assert.Equal(settings.Id, loaded.Id);
             Assert.Equal("Absage", loaded.AFilter);
+            Assert.Equal((true, false), (loaded.AddAVorname, loaded.AddANachname));
             Assert.Equal("Geheim!42", loaded.PasswordResolved);
         }
     }

@@ -14,9 +14,7 @@ namespace Belrevex.HR.Core.Models
         public List<HRApisettings> Data { get => data; set => data = value; }
 
         /// <summary>
-        /// Password is written in its stored, encrypted form. The applicant name flags AddAVorname,
-        /// AddANachname and AddAFullname are not written, so after a round trip they keep their
-        /// default of true.
+        /// Password is written in its stored, encrypted form.
         /// </summary>
         public XElement ToXml()
         {
@@ -37,6 +35,9 @@ namespace Belrevex.HR.Core.Models
                     , new XElement("AddNamenszusatz", c.AddNamenszusatz)
                     , new XElement("AddVorname", c.AddVorname)
                     , new XElement("AddVorsatzworte", c.AddVorsatzworte)
+                    , new XElement("AddAVorname", c.AddAVorname)
+                    , new XElement("AddANachname", c.AddANachname)
+                    , new XElement("AddAFullname", c.AddAFullname)
                     , new XElement("AFilter", c.AFilter)
                 )));
         }
@@ -76,6 +77,9 @@ namespace Belrevex.HR.Core.Models
                                     AddNamenszusatz = GetBooleanForConnections(e, "AddNamenszusatz"),
                                     AddVorname = GetBooleanForConnections(e, "AddVorname"),
                                     AddVorsatzworte = GetBooleanForConnections(e, "AddVorsatzworte"),
+                                    AddAVorname = GetBooleanForConnections(e, "AddAVorname"),
+                                    AddANachname = GetBooleanForConnections(e, "AddANachname"),
+                                    AddAFullname = GetBooleanForConnections(e, "AddAFullname"),
                                     Active = GetBooleanForConnections(e, "Active"),
                                     Database = e.Element("Database").Value,
                                     DatabaseKey = e.Element("DatabaseKey").Value,
