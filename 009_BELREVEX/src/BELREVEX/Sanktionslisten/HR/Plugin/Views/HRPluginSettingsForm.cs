@@ -53,7 +53,7 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Views
             tabs.TabPages[1].Controls.Add(new PriteBexConnectionControl(settings.PriteBex) { Dock = DockStyle.Fill });
 
             var save = new Button { Text = "Speichern", Dock = DockStyle.Right, DialogResult = DialogResult.OK };
-            save.Click += (s, e) => { this.Validate(); this.settings.Save(); };
+            save.Click += (s, e) => { this.ValidateChildren(); this.settings.Save(); };
             var cancel = new Button { Text = "Abbrechen", Dock = DockStyle.Right, DialogResult = DialogResult.Cancel };
             var buttons = new Panel { Dock = DockStyle.Bottom, Height = 30 };
             buttons.Controls.AddRange(new Control[] { save, cancel });
