@@ -349,6 +349,13 @@ namespace DevExpress.XtraEditors
             base.OnSelectedIndexChanged(e);
         }
 
+        protected override void OnSizeChanged(EventArgs e)
+        {
+            base.OnSizeChanged(e);
+            // Mono's combo keeps the text scrolled as it was at the old width: show it from its start.
+            if (DropDownStyle != ComboBoxStyle.DropDownList) Select(0, 0);
+        }
+
         private void SyncItems()
         {
             DropDownStyle = Properties.TextEditStyle == TextEditStyles.Standard ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList;
