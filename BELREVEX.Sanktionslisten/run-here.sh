@@ -3,9 +3,10 @@
 # this machine: list folders below bin/ (Data, Temp, Archive), the download stand-in
 # (stubs/Reguvis, localhost:47311, account demo/demo) with its sample list EU installed, an HR
 # plugin connection to the HR API stand-in (stubs/HrApi, 127.0.0.1:18080) and a task "Taeglich"
-# with that connection as its target. It runs the diagnostics, then the task
-# (which stops at its licence check: no licence is valid here), and removes the configuration
-# again, so that the tests in bin/ find none. Needs a build first.
+# with that connection as its target. It runs the diagnostics (which find the target unknown:
+# only licensed plugins offer targets), then the task (which stops at its licence check: no
+# licence is valid here), and removes the configuration again, so that the tests in bin/ find
+# none. Needs a build first.
 set -eu
 cd "$(dirname "$0")/.."
 trap 'rm -rf bin/Plugins/BELREVEX.Sanktionslisten.HR.Plugin.xml bin/BELREVEX.Sanktionslisten.Config.xml bin/Tasks/Taeglich.dtsk bin/Tasks/Taeglich.log bin/Data/EU' EXIT
