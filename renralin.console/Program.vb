@@ -18,6 +18,7 @@ Public Module Program
     <STAThread>
     Public Sub Main(args As String())
         Application.EnableVisualStyles()
+        AddHandler Application.ThreadException, Sub(sender, e) ExceptionHandling.ExceptionHandler.ShowExceptionForm("app.box", e.Exception.Message, e.Exception)
         Dim oMainView As MainView = Start(args)
         If oMainView IsNot Nothing Then Application.Run(oMainView)
         Environment.Exit(0)
@@ -29,6 +30,7 @@ Public Module Program
     Public Function Start(args As String()) As MainView
         Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         Thread.CurrentThread.CurrentUICulture = New CultureInfo("de-DE")
+        LogProvider.AddLogViewer(Sub(sLine) System.Console.Error.WriteLine(sLine))
 
         ' The connectors come first: the setup assistant edits its connection with their forms.
         clsDatabaseSystems.GetInstance().RegisterDatabaseConnectors(goData)

@@ -18,7 +18,7 @@ Namespace views
         Private ReadOnly moMainColor As Color = Color.FromArgb(255, 103, 62, 23)
         Private ReadOnly moAkzentColor As Color = Color.FromArgb(255, 34, 170, 225)
         Private ReadOnly tabSections As New TabControl With {.Dock = DockStyle.Fill}
-        Private ReadOnly lstFavoriten As New ListBox With {.Dock = DockStyle.Bottom, .Height = 140, .DisplayMember = "Value", .ValueMember = "Key"}
+        Private ReadOnly lstFavoriten As New ListBox With {.Dock = DockStyle.Bottom, .Height = 140, .BackColor = Color.White, .DisplayMember = "Value", .ValueMember = "Key"}
         Private ReadOnly tabForms As New TabControl With {.Dock = DockStyle.Fill}
 
         Public Sub New()
@@ -27,8 +27,8 @@ Namespace views
             Size = New Size(1200, 800)
             Dim pnlNavigation As New Panel With {.Dock = DockStyle.Left, .Width = 280, .BackColor = moMainColor}
             pnlNavigation.Controls.Add(tabSections)
-            pnlNavigation.Controls.Add(lstFavoriten)
             pnlNavigation.Controls.Add(New Label With {.Dock = DockStyle.Bottom, .Text = "Favoriten", .ForeColor = Color.White, .BackColor = moAkzentColor})
+            pnlNavigation.Controls.Add(lstFavoriten)
             Controls.Add(tabForms)
             Controls.Add(New Splitter With {.Dock = DockStyle.Left})
             Controls.Add(pnlNavigation)
