@@ -19,7 +19,7 @@ Namespace views
         Private ReadOnly moAkzentColor As Color = Color.FromArgb(255, 34, 170, 225)
         Private ReadOnly tabSections As New TabControl With {.Dock = DockStyle.Fill}
         Private ReadOnly lstFavoriten As New ListBox With {.Dock = DockStyle.Bottom, .Height = 140, .BackColor = Color.White, .DisplayMember = "Value", .ValueMember = "Key"}
-        Private ReadOnly tabForms As New TabControl With {.Dock = DockStyle.Fill}
+        Private ReadOnly tabForms As New TabControl With {.Dock = DockStyle.Fill, .TabStop = False}
 
         Public Sub New()
             Name = "MainView"

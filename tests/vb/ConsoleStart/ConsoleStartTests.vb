@@ -1,0 +1,86 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Runtime.InteropServices
+Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
+Imports bravovel.globals.shared.Database
+Imports bravovel.globals.shared.database.connectors.mssql
+Imports renralin.console.plugins.interface
+Imports renralin.console.shared
+Imports renralin.console.views
+Imports renralin.framework
+Imports Xunit
+
+Namespace ConsoleStart
+
+    ''' <summary>
+    ''' The console's start as its Sub Main runs it from its folder bin/, on a fresh database of the
+    ''' SQL Server stand-in (or the server that MSSQL_STANDIN names).
+    ''' </summary>
+    Public Class ConsoleStartTests
+
+        ''' <summary>Mono's Application.ExecutablePath is the process's first argument.</summary>
+        <DllImport("__Internal")>
+        Private Shared Function mono_runtime_set_main_args(argc As Integer, argv As String()) As Integer
+        End Function
+
+        <Fact>
+        Public Sub Start_OnFreshDatabase_ShowsMainWindowWithPluginMenu_AndOpensEntryInIt()
+            Dim sBin As String = Path.GetDirectoryName(GetType(MainView).Assembly.Location)
+            Dim sServer As String = If(Environment.GetEnvironmentVariable("MSSQL_STANDIN"), "Server:=127.0.0.1,14330;User:=sa;Password:=Stand1n!")
+            Dim oMaster As New clsDatabaseConnection(New clsMSSQLConnector, sServer & ";Database:=master", True)
+            oMaster.bExecSQL("IF DB_ID('renralin_console_start') IS NOT NULL DROP DATABASE renralin_console_start")
+            oMaster.bExecSQL("CREATE DATABASE renralin_console_start")
+            oMaster.Close()
+            ' Only the user table, with the operating-system login as user: the console makes the rest.
+            Dim oSettings As New clsDatabaseSettings(sServer & ";ServerSystem:=MSSQL;Database:=renralin_console_start;")
+            Dim oApp As New clsDatabaseConnection(New clsMSSQLConnector, oSettings.ToString(), True)
+            Assert.True(oApp.bExecSQL(Regex.Split(File.ReadAllText(Path.Combine(sBin, "db", "base.sql")), "^\s*GO\s*$", RegexOptions.Multiline).First(Function(b) b.Contains("[dbo].[SYS_Users]"))))
+            Assert.True(oApp.bExecSQL("INSERT INTO SYS_Users (UserID, LoginName, GlobalRights) VALUES (1, @Login, 2)", {New SqlParameter("@Login", Environment.UserName)}, Nothing))
+            oApp.Close()
+            Dim sConfig As String = Path.Combine(Path.GetTempPath(), "renralin_console_start.cfg")
+            Assert.True(New clsSettings With {.oDatabaseSettings = oSettings, .gsConfigName = "Start"}.SaveFile(sConfig))
+
+            ' The start's questions are answered as a user would: Yes to the schema update, then OK.
+            Dim oAnswer As New Timer With {.Interval = 300}
+            AddHandler oAnswer.Tick, Sub()
+                                         For Each oBox As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray()
+                                             oBox.DialogResult = DialogResult.Yes
+                                         Next
+                                     End Sub
+            Dim asArgs As String() = Environment.GetCommandLineArgs()
+            Dim oMain As MainView
+            mono_runtime_set_main_args(1, {Path.Combine(sBin, "renralin.console.exe")})
+            Try
+                oAnswer.Start()
+                oMain = renralin.console.Program.Start({sConfig})
+            Finally
+                oAnswer.Stop()
+                mono_runtime_set_main_args(asArgs.Length, asArgs)
+            End Try
+
+            Assert.NotNull(oMain)
+            Assert.Same(oMain, goApplicationMainForm)
+            Assert.True(goData.oAppData.bExistsTable("APP_Favorites"))
+            Assert.Equal(1, New LoginHandler().GetNumberOfLogins("renralin.console"))
+            Dim oBasics = goMenu.Sections.Single(Function(s) s.Key = "Basis")
+            Assert.Equal({"Auswahllisten", "Dokumente", "Zeiten", "Freifelder", "Benutzer auswählen", "Startseite"}, oBasics.MenuItems.Select(Function(i) i.Text))
+            Assert.Equal(4, goMenu.Sections.Single(Function(s) s.Key = "Administration").MenuItems.Count)
+
+            oMain.Show()
+            oMain.RunMenuItem(oBasics.MenuItems(0))
+            Dim oForm As Form = oMain.Forms.Single()
+            Assert.IsType(Of frmPickList)(oForm)
+            Assert.True(oMain.Contains(oForm) AndAlso oForm.Visible)
+            Assert.Equal(1, New LoginHandler().GetNumberOfLogins("renralin.plugins.console.basics"))
+
+            oMain.Close()
+            Assert.Empty(oMain.Forms)
+            Assert.Equal(0, New LoginHandler().GetNumberOfLogins("renralin.console") + New LoginHandler().GetNumberOfLogins("renralin.plugins.console.basics"))
+            goApplicationMainForm = Nothing
+            clsPluginServices.GetInstance().Clear()
+        End Sub
+
+    End Class
+
+End Namespace
