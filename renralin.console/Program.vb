@@ -21,7 +21,7 @@ Public Module Program
         AddHandler Application.ThreadException, Sub(sender, e) ExceptionHandling.ExceptionHandler.ShowExceptionForm("app.box", e.Exception.Message, e.Exception)
         Dim oMainView As MainView = Start(args)
         If oMainView IsNot Nothing Then Application.Run(oMainView)
-        Environment.Exit(0)
+        Environment.Exit(If(oMainView Is Nothing, 1, 0))
     End Sub
 
     ''' <summary>
