@@ -25,7 +25,7 @@ Public Class LoginHandler
         command = String.Format(
             "INSERT INTO {0} (Plugin, Station, UserName, LoginName) " &
             "VALUES (@Plugin, @Station, @UserName, @LoginName)", Tablename)
-        mdlGlobalFramework.goData.oAppData.ExecuteSQL(command, parameters)
+        Return mdlGlobalFramework.goData.oAppData.ExecuteSQL(command, parameters)
     End Function
 
     Public Function Login(plugin As String) As Boolean Implements ILoginHandler.Login
@@ -38,7 +38,7 @@ Public Class LoginHandler
         command = String.Format(
             "INSERT INTO {0} (Plugin, Station, UserName, LoginName) " &
             "VALUES (@Plugin, @Station, @UserName, @LoginName)", Tablename)
-        mdlGlobalFramework.goData.oAppData.ExecuteSQL(command, parameters)
+        Return mdlGlobalFramework.goData.oAppData.ExecuteSQL(command, parameters)
     End Function
 
     ''' <summary>

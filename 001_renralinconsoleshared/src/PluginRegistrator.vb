@@ -225,7 +225,7 @@ Public Class PluginRegistrator
 
         oSqlParams = New Dictionary(Of String, Object)
         oSqlParams.Add("@DependsOn", sDependsOn)
-        oSqlParams.Add("@Filename", sFilename)
+        oSqlParams.Add("@Filename", Path.GetFileName(sFilename))
         Using fs As New FileStream(sFilename, FileMode.Open, FileAccess.Read)
             ' A file over Int32.MaxValue bytes makes Convert.ToInt32 throw OverflowException. An
             ' empty file gives a zero-length array.

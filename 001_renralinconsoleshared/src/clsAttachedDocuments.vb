@@ -88,7 +88,6 @@ Public Class clsAttachedDocuments
                     asChoices(1) = AbkapselungExtensions.Translate("Alle Verweise und das das Dokument selbst aus der Datenbank löschen")
                     asChoices(2) = AbkapselungExtensions.Translate("Nicht löschen")
                     sCaption = AbkapselungExtensions.Translate("Auf das Dokument wird mehrfach verwiesen. Es wird empfohlen, nur den Verweis zu löschen. Wenn Sie das Dokument löschen, werden auch alle Verweise gelöscht. Wie möchten Sie vorgehen?")
-                    sCaption = ""
                 Else
                     asChoices(0) = AbkapselungExtensions.Translate("Nur den Verweis auf das Dokument löschen")
                     asChoices(1) = AbkapselungExtensions.Translate("Verweis und Dokument aus der Datenbank löschen")

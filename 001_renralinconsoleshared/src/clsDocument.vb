@@ -480,7 +480,7 @@ Public Class clsDocument
         sSQL &= "DateiName = " & gsSQLString(msDateiName) & ", "
         sSQL &= "DocumentTreePath = " & gsSQLString(msDocumentTreePath) & ", "
         sSQL &= "IstVorlage = " & CStr(gnBoolToInt(mbIstVorlage)) & ", "
-        sSQL &= "Autor = " & gsSQLString(sAutor)
+        sSQL &= "Autor = " & gsSQLString(sAutor) & " "
         sSQL &= "WHERE DokID = " & mlDokID
         Return goData.oAppData.bExecSQL(sSQL)
     End Function

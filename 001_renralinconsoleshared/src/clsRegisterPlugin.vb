@@ -53,7 +53,7 @@ Public Class clsRegisterPlugin
     Public Function RegisterPlugin(ByVal pluginFileName As String, ByVal dependingFiles As System.Collections.Generic.List(Of String)) As Boolean
 
         Dim status = Me.NonObsoleteRegistrator.RegisterPlugin(pluginFileName, dependingFiles)
-        moErrorMessages = CType(status.ErrorMessages, System.Collections.Generic.List(Of String))
+        moErrorMessages = status.ErrorMessages.ToList()
 
         Return status.Successful
     End Function
@@ -61,7 +61,7 @@ Public Class clsRegisterPlugin
     Public Function RegisterPlugin(ByVal Plugin As clsAvailablePlugin, ByVal DependingFiles As System.Collections.Generic.List(Of String)) As Boolean
 
         Dim status = Me.NonObsoleteRegistrator.RegisterPlugin(Plugin, DependingFiles)
-        moErrorMessages = CType(status.ErrorMessages, System.Collections.Generic.List(Of String))
+        moErrorMessages = status.ErrorMessages.ToList()
 
         Return status.Successful
     End Function

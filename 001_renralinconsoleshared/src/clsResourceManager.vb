@@ -169,7 +169,6 @@ Public Class clsResourceManager
 
                     End Try
                 Next objResourceItem
-                ReApplyItemResources(control, resources)
             Next
         End If
     End Sub
@@ -199,7 +198,7 @@ Public Class clsResourceManager
                 ' Keys must have the form control.Property, e.g. "btnSave.Text" gives "btnSave"; a
                 ' key without a dot makes Substring throw and ends the method.
                 sControl = em.Key.ToString.Substring(0, em.Key.ToString.IndexOf("."))
-                oCtrl = oForm.Controls.Find(sControl, True)
+                oCtrl = oForm.Controls.Find(sControl, True).FirstOrDefault()
                 sResourceText = clsResourceReader.GetInstance().gsGetResourceString(oForm.[GetType]().FullName, CStr(em.Key), clsResourceReader.GetInstance().sCultureKey, sPropertyName)
                 Try
                     oGetObj(oCtrl, em.Key.ToString()).SetValue(oCtrl, sResourceText, Nothing)

@@ -291,7 +291,7 @@ Public Class clsZeiteintrag
 	Public Function bExceuteDialog(ByVal caption As String, Optional ByVal start As Object = Nothing, Optional ByVal [stop] As Object = Nothing,
 			   Optional ByVal dauer As Double = -1, Optional ByVal memo As String = "") As Boolean
 
-		ExecuteDialog(caption, start, [stop], dauer, memo)
+		Return ExecuteDialog(caption, start, [stop], dauer, memo)
 
 	End Function
 
@@ -528,7 +528,7 @@ Public Class clsZeiteintrag
     Private Function LoadData(ByVal lID As Long) As Boolean
 
         Dim sqlStr As String
-        sqlStr = "SELECT TimeID, ClassID, ObjectID, StartTime, StopTime, Duration, Memo, Erstellt, LetzteAenderung, UserID"
+        sqlStr = "SELECT TimeID, ClassID, ObjectID, StartTime, StopTime, Duration, Memo, Erstellt, LetzteAenderung, UserID, OrderID"
         sqlStr = sqlStr & " FROM DAT_Zeiterfassung "
         sqlStr = sqlStr & "WHERE TimeID = " & lID
 
@@ -542,14 +542,16 @@ Public Class clsZeiteintrag
                 _timeID = row.Field(Of Integer)("TimeID")
                 _classID = row.Field(Of String)("ClassID")
                 _objectID = row.Field(Of Integer)("ObjectID")
-                ' NULL dates and durations become DateTime.MinValue and 0 rather than Nothing.
+                ' NULL start and duration become DateTime.MinValue and 0; a NULL stop time stays
+                ' Nothing, so the entry is still running.
                 _start = row.Field(Of DateTime?)("StartTime").GetValueOrDefault
-                _ende = row.Field(Of DateTime?)("StopTime").GetValueOrDefault
+                _ende = row.Field(Of DateTime?)("StopTime")
                 _dauer = row.Field(Of Double?)("Duration").GetValueOrDefault
                 _memo = row.Field(Of String)("Memo")
                 _erstellt = row.Field(Of DateTime?)("Erstellt").GetValueOrDefault
                 _letzte = row.Field(Of DateTime?)("LetzteAenderung").GetValueOrDefault
                 _userID = row.Field(Of Integer?)("UserID").GetValueOrDefault
+                OrderID = row.Field(Of Integer?)("OrderID").GetValueOrDefault
                 _changed = False
 
                 Return True

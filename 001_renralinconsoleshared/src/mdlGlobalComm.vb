@@ -230,7 +230,7 @@ Public Module mdlGlobalComm
     ''' <param name="ex">Exception Fehlerobjekt</param>
     ''' <returns>Boolean</returns>
     Public Function gbSendMailWithAttachment(ByVal sServer As String, ByVal sUser As String, ByVal sPassword As String, ByVal sFrom As String, ByVal sFromText As String, ByVal sReply As String, ByVal sRecipients As String, ByVal sCC As String, ByVal sBCC As String, ByVal sSubject As String, ByVal sMailBody As String, ByVal files() As String, ByRef ex As Exception, Optional ByVal smtpPort As Integer = 25) As Boolean
-        Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFrom, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, False)
+        Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFromText, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, False)
     End Function
 
     ''' <summary>
@@ -240,6 +240,7 @@ Public Module mdlGlobalComm
     Public Function gbSendMailWithAttachmentWaited(ByVal sServer As String, ByVal sUser As String, ByVal sPassword As String, ByVal sFrom As String, ByVal sFromText As String, ByVal sReply As String, ByVal sRecipients As String, ByVal sCC As String, ByVal sBCC As String, ByVal sSubject As String, ByVal sMailBody As String, ByVal files() As String, ByRef ex As Exception, second As Boolean) As Boolean
         Try
             SendAsyncMail(sFrom, sRecipients, sCC, sBCC, sSubject, sMailBody, files)
+            Return True
         Catch oEx As Exception
             If second Then
                 LogProvider.Error("Es ist ein weiterer Fehler im E-Mail Versand aufgetreten.")
@@ -256,7 +257,7 @@ Public Module mdlGlobalComm
                 LogProvider.Warn("Nach einem Wartezyklus ")
                 ' Blocks the calling thread for 5 seconds before retrying.
                 Threading.Thread.Sleep(5000)
-                Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFrom, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, True)
+                Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFromText, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, True)
             End If
         End Try
     End Function

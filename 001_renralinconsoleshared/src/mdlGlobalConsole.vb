@@ -265,7 +265,7 @@ Public Module mdlGlobalConsole
 
     <Obsolete("Wird nicht mehr verwendet. Benutzen sie RenraLinGlobals.GetConfigFiles oder wenn es unbedingt clsListItem sein muss RenralinGlobals.GetConfigFilesListItems.")>
     Public Function goGetConfigFiles() As ArrayList
-        Return RenraLinGlobals.GetConfigFilesListItems()
+        Return New ArrayList(RenraLinGlobals.GetConfigFilesListItems().ToArray())
     End Function
 
     Public Sub gDoCommand(Plugin As clsAvailablePlugin, CommandKey As String, FormKey As String)

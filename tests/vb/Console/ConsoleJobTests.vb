@@ -1,0 +1,126 @@
+Imports System.IO
+Imports bravovel.globals.shared.Database
+Imports renralin.console.shared
+Imports renralin.framework
+Imports Xunit
+
+Namespace ConsoleShared
+
+    ''' <summary>Jobs of part 001 on its database, through the SQL Server stand-in.</summary>
+    Public Class ConsoleJobTests
+
+        Public Sub New()
+            Prepare()
+        End Sub
+
+        <Fact>
+        Public Sub BasicSchema_CreatedOnceAndThenRecognised()
+            ConnectNew("renralin_console_schema")
+            Assert.False(goData.oAppData.bExistsTable("SYS_Logins"))
+
+            Assert.True(gbCheckBasicDatabase(True))
+
+            For Each sTable In {"APP_Plugins", "APP_Licenses", "SYS_Files", "SYS_Rights", "DAT_Dokumente", "DAT_Zeiterfassung", "DAT_Feiertage"}
+                Assert.True(goData.oAppData.bExistsTable(sTable), sTable)
+            Next
+            Assert.True(goData.oAppData.bExistsField("SYS_Users", "Kuerzel"))
+            Assert.True(gbCheckBasicDatabase(True))
+        End Sub
+
+        <Fact>
+        Public Sub ConfigFile_WrittenListedReadAndChecked()
+            Dim sFile As String = Path.Combine(sExeDir, "cfg", "test_" & Guid.NewGuid.ToString("N") & ".cfg")
+            Directory.CreateDirectory(Path.GetDirectoryName(sFile))
+            Try
+                Dim oWrite As New clsSettings With {.oDatabaseSettings = oSettings("renralin_console_tests"), .gsConfigName = "Testmandant"}
+                Assert.True(oWrite.SaveFile(sFile))
+                Assert.DoesNotContain(oSettings("x").sPassword, File.ReadAllText(sFile))
+
+                Assert.Equal(sFile.ToLower, RenraLinGlobals.GetConfigFiles()("Testmandant"))
+                Assert.Contains(goGetConfigFiles().Cast(Of bravovel.globals.shared.Misc.clsListItem), Function(i) i.ToString = "Testmandant")
+                Dim oRead As New clsSettings With {.gsConfigFile = sFile}
+                Assert.True(oRead.gbValid)
+                Assert.Equal({"renralin_console_tests", "MSSQL", oSettings("x").sUser}, {oRead.oDatabaseSettings.sDatabase, oRead.oDatabaseSettings.sServerSystem, oRead.oDatabaseSettings.sUser})
+                Assert.True(oRead.gbCheckDatabase())
+            Finally
+                File.Delete(sFile)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub Login_RecordsOneSessionAndCountsSeats()
+            Dim oLogin As New LoginHandler
+
+            Assert.True(oLogin.Login())
+            Assert.True(oLogin.Login())
+            Assert.True(oLogin.Login("renralin.plugins.console.demo"))
+
+            Assert.Equal(1, oLogin.GetNumberOfLogins("renralin.console"))
+            Assert.True(oLogin.Logout("renralin.plugins.console.demo"))
+            Assert.Equal(0, oLogin.GetNumberOfLogins("renralin.plugins.console.demo"))
+            Assert.True(oLogin.Logout())
+            Assert.Equal(0, oLogin.GetNumberOfLogins("renralin.console"))
+            Assert.NotNull(goData.oAppData.oLookup("LastLogin", "SYS_Users", "UserID = 1"))
+        End Sub
+
+        <Fact>
+        Public Sub Rights_OfUsersGroupsAndMenus()
+            Dim sInsert As String = "INSERT INTO SYS_Rights (Plugin, IndexID, ObjectID, ObjectType, AuthID, AuthType, Class, Object, ObjectTag, Flags) VALUES "
+            goData.oAppData.bExecSQL(sInsert & "('demo', 4, 1, 0, NULL, NULL, NULL, NULL, NULL, 2), ('demo', 4, 1, 1, NULL, NULL, NULL, NULL, NULL, 1)")
+            goData.oAppData.bExecSQL(sInsert & "(NULL, NULL, NULL, NULL, 1, 0, 'clsMenuItem', '7', 'demo', 0), (NULL, NULL, NULL, NULL, 10, 1, 'clsMenuItem', '7', 'demo', 1)")
+            goData.oAppData.bExecSQL(sInsert & "(NULL, NULL, NULL, NULL, 1, 0, 'clsMenuItem', '8', 'demo', 0)")
+            ' Without a detail row, the group's GlobalAccess 1 gives it no rights (0) rather than -1.
+            goData.oAppData.bExecSQL("UPDATE SYS_UserGroups SET GlobalAccess = 1")
+
+            Assert.Equal(3, gnGetRights("demo", 4, 1))
+            Assert.Equal(-1, gnGetRights("demo", 5, 1))
+            Assert.Equal(0L, glGetUserRights(1, "clsMenuItem", "7", "demo"))
+            Assert.Equal(1L, glGetGroupRights(10, "clsMenuItem", "7", "demo"))
+            Assert.Equal(1L, glGetUserRights(1, "clsMenuItem", "7", "demo", True))
+            Assert.True(gbCheckMenuRights(7, "demo"))
+            Assert.False(gbCheckMenuRights(8, "demo"))
+        End Sub
+
+        <Fact>
+        Public Sub Calendar_HolidaysWorkingDaysAndWeeks()
+            Assert.Equal(#3/31/2024#, gdtGetOstersonntag(2024))
+            Assert.Equal(#12/1/2024#, gdtGetAdvent(2024))
+            EnsureFeiertageCreated()
+            EnsureFeiertageCreated()
+            Assert.Equal(1, goData.oAppData.oExecScalar("SELECT COUNT(*) FROM DAT_Feiertage WHERE Bezeichnung = 'Neujahr'", 0))
+
+            Assert.Contains(goFeiertage(2024), Function(i) i.ToString = "Buß- und Bettag" AndAlso CDate(i.ItemData) = #11/20/2024#)
+            Assert.True(gbIstFeiertag(#5/9/2024#))
+            Assert.Equal("Tag der deutschen Einheit", gsGetFeiertag(#10/3/2024#))
+            Assert.False(gbIstFeiertag(#5/10/2024#))
+            ' Mo 30.9. to Su 6.10.2024: the 3rd of October and the weekend are no working days.
+            Assert.Equal(4, gnArbeitstage(#9/30/2024#, #10/6/2024#))
+            Assert.Equal(10, gnGetKW(#3/4/2024#))
+            Assert.Equal(#3/4/2024#, gdtGetFirstDateOfWeek(2024, 10))
+        End Sub
+
+        <Fact>
+        Public Sub TimeEntry_SavedOpenAndReloaded()
+            Dim oEntry As New clsZeiteintrag("clsKontakteintrag", 42, 1, #3/4/2024 9:00:00 AM#)
+            oEntry.sMemo = "Telefonat"
+            oEntry.OrderID = 7
+            Assert.True(oEntry.bSave())
+            Assert.True(oEntry.lTimeID > 0)
+
+            Dim oOpen As New clsZeiteintrag(oEntry.lTimeID)
+            Assert.True(oOpen.bValid)
+            Assert.True(oOpen.bIsOpen)
+            Assert.Null(oOpen.dtEnde)
+            Assert.Equal({"Telefonat", "7"}, {oOpen.sMemo, CStr(oOpen.OrderID)})
+
+            oOpen.gStop(#3/4/2024 10:30:00 AM#)
+            Assert.True(oOpen.bSave())
+            Dim oDone As New clsZeiteintrag(oEntry.lTimeID)
+            Assert.False(oDone.bIsOpen)
+            Assert.Equal(#3/4/2024 10:30:00 AM#, oDone.dtEnde)
+            Assert.Equal(7, oDone.OrderID)
+        End Sub
+
+    End Class
+
+End Namespace
