@@ -528,7 +528,7 @@ Public Class clsZeiteintrag
     Private Function LoadData(ByVal lID As Long) As Boolean
 
         Dim sqlStr As String
-        sqlStr = "SELECT TimeID, ClassID, ObjectID, StartTime, StopTime, Duration, Memo, Erstellt, LetzteAenderung, UserID"
+        sqlStr = "SELECT TimeID, ClassID, ObjectID, StartTime, StopTime, Duration, Memo, Erstellt, LetzteAenderung, UserID, OrderID"
         sqlStr = sqlStr & " FROM DAT_Zeiterfassung "
         sqlStr = sqlStr & "WHERE TimeID = " & lID
 
