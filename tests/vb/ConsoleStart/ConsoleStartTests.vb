@@ -48,8 +48,11 @@ Namespace ConsoleStart
                                              oBox.DialogResult = DialogResult.Yes
                                          Next
                                      End Sub
+            ' The console's globals are put back afterwards for the other tests.
             Dim asArgs As String() = Environment.GetCommandLineArgs()
+            Dim oGlobals As Object() = {goSettings, goData.oAppData, goData.oOLData, goData.oDatabases.ToArray(), goUserData}
             Dim oMain As MainView
+            goSettings = New clsSettings
             mono_runtime_set_main_args(1, {Path.Combine(sBin, "renralin.console.exe")})
             Try
                 oAnswer.Start()
@@ -58,7 +61,20 @@ Namespace ConsoleStart
                 oAnswer.Stop()
                 mono_runtime_set_main_args(asArgs.Length, asArgs)
             End Try
+            Try
+                StartedConsole_OpensEntryInWindow_AndCloses(oMain)
+            Finally
+                goApplicationMainForm = Nothing
+                clsPluginServices.GetInstance().Clear()
+                goSettings = oGlobals(0) : goData.oAppData = oGlobals(1) : goData.oOLData = oGlobals(2) : goUserData = oGlobals(4)
+                goData.oDatabases.Clear()
+                For Each oPair As KeyValuePair(Of String, clsDatabaseConnection) In oGlobals(3)
+                    goData.oDatabases.Add(oPair.Key, oPair.Value)
+                Next
+            End Try
+        End Sub
 
+        Private Sub StartedConsole_OpensEntryInWindow_AndCloses(oMain As MainView)
             Assert.NotNull(oMain)
             Assert.Same(oMain, goApplicationMainForm)
             Assert.True(goData.oAppData.bExistsTable("APP_Favorites"))
@@ -77,8 +93,6 @@ Namespace ConsoleStart
             oMain.Close()
             Assert.Empty(oMain.Forms)
             Assert.Equal(0, New LoginHandler().GetNumberOfLogins("renralin.console") + New LoginHandler().GetNumberOfLogins("renralin.plugins.console.basics"))
-            goApplicationMainForm = Nothing
-            clsPluginServices.GetInstance().Clear()
         End Sub
 
     End Class
