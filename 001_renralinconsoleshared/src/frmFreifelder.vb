@@ -532,6 +532,8 @@ Public Class frmFreifelder
                         sSQL = String.Format(sSQL, "KHKAnsprechpartner", sFilterSQL, gsParamStr("khkansprechpartner", msClause, ":=", ";", ""))
                     Case "kontokorrent"
                         sSQL = String.Format(sSQL, "KHKKontokorrent", sFilterSQL, gsParamStr("khkkontokorrent", msClause, ":=", ";", ""))
+                    Case "artikel"
+                        sSQL = String.Format(sSQL, "KHKArtikel", sFilterSQL, gsParamStr("khkartikel", msClause, ":=", ";", ""))
                 End Select
 
                 ' The first failing UPDATE stops the loop. The rollback then also undoes the

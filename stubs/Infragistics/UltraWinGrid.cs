@@ -724,7 +724,9 @@ namespace Infragistics.Win.UltraWinGrid
         {
             UltraGridOverride settings = DisplayLayout.Override;
             MultiSelect = settings.SelectTypeRow == SelectType.Extended || settings.SelectTypeRow == SelectType.ExtendedAutoDrag || settings.SelectTypeRow == SelectType.Default;
-            AllowUserToAddRows = settings.AllowAddNew != AllowAddNew.No && settings.AllowAddNew != AllowAddNew.Default && !(DataSource is UltraDataSource uds && uds.ReadOnly);
+            // Only a template or fixed add row is shown; Yes lets code add rows (an add row under Mono
+            // also loses rows that code adds to the bound list).
+            AllowUserToAddRows = settings.AllowAddNew > AllowAddNew.Yes && !(DataSource is UltraDataSource uds && uds.ReadOnly);
             AllowUserToDeleteRows = settings.AllowDelete != DefaultableBoolean.False && settings.AllowUpdate != DefaultableBoolean.False;
             AllowUserToResizeColumns = settings.AllowColSizing != AllowColSizing.None;
             AllowUserToOrderColumns = settings.AllowColMoving != AllowColMoving.NotAllowed && settings.AllowColMoving != AllowColMoving.Default;

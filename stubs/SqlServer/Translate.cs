@@ -121,7 +121,8 @@ namespace SqlServerStandIn
                 if ((x.K == K.Word || x.K == K.Ident) && x.T.Equals("dbo", StringComparison.OrdinalIgnoreCase) && next != null && next.IsOp(".")) { i++; continue; }
                 switch (x.K)
                 {
-                    case K.Str: o.Add(Lit(DateLit(x.T))); break;
+                    // A backslash is no escape in a T-SQL LIKE pattern; MariaDB's LIKE takes it as one.
+                    case K.Str: o.Add(Lit(i > a && t[i - 1].Is("LIKE") ? x.T.Replace("\\", "\\\\") : DateLit(x.T))); break;
                     case K.Num: o.Add(x.T); break;
                     case K.Ident: o.Add(Q(x.T)); break;
                     case K.Var:

@@ -14,6 +14,11 @@ Namespace Forms
             Return CType(oForm.Controls.Find(sName, True).Single(), T)
         End Function
 
+        ''' <summary>A component of the form that is no control, such as a menu item.</summary>
+        Protected Shared Function oMember(Of T)(oForm As Form, sName As String) As T
+            Return CType(oForm.GetType().GetProperty(sName, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(oForm), T)
+        End Function
+
     End Class
 
 End Namespace

@@ -1,0 +1,49 @@
+Imports System.Windows.Forms
+Imports Infragistics.Win.UltraWinGrid
+Imports renralin.console.shared
+Imports renralin.framework
+Imports Xunit
+
+Namespace Forms
+
+    Public Class FreifelderTests
+        Inherits FormsTest
+
+        ''' <summary>
+        ''' A free field of an article chosen in the manage dialog, shown with its value, changed
+        ''' and saved to the Office Line database.
+        ''' </summary>
+        <Fact>
+        Public Sub Freifelder_ChoosesShowsAndSavesTheFreeFieldsOfARecord()
+            Connect()
+            Assert.True(goData.oAppData.bExecSQL("DELETE FROM APP_Registry WHERE Section LIKE 'Freifeldanzeige\%'"))
+            Assert.True(goData.oOLData.bExecSQL("UPDATE KHKArtikel SET USER_Gewicht = 0.0125 WHERE Artikelnummer = 'A-100'"))
+            Dim oForm As New frmFreifelder(goData.oOLData, New ArrayList From {"KHKArtikel"}, "Artikel")
+            Show(oForm)
+            oForm.gUpdate("KHKArtikel:=Mandant = 1 AND Artikelnummer = 'A-100';Mandant:=1")
+            Dim oGrid = oFind(Of UltraGrid)(oForm, "ugFreifelder")
+            Assert.Equal(0, oGrid.Rows.Count)
+
+            OnDialog("frmFreifelderBearbeiten", Function(d)
+                                                    Dim oFields = oFind(Of DataGridView)(d, "ugFields")
+                                                    oFields.ClearSelection()
+                                                    oFields.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = "USER_Gewicht").Selected = True
+                                                    oFind(Of Button)(d, "cmdAdd").PerformClick()
+                                                    oFind(Of Button)(d, "cmdOK").PerformClick()
+                                                    Return True
+                                                End Function)
+            oMember(Of ToolStripMenuItem)(oForm, "tsmiVerwalten").PerformClick()
+            Assert.Equal(1, oGrid.Rows.Count)
+            Assert.Equal("USER_Gewicht", oGrid.Rows(0).Cells("Bezeichnung").Value)
+            Assert.Equal(0.0125D, CDec(oGrid.Rows(0).Cells("Wert").Value))
+
+            oGrid.Rows(0).Cells("Wert").Value = 0.5D
+            Assert.True(oFind(Of Button)(oForm, "cmdSave").Enabled)
+            oFind(Of Button)(oForm, "cmdSave").PerformClick()
+            Assert.Equal(0.5D, CDec(goData.oOLData.oLookup("USER_Gewicht", "KHKArtikel", "Artikelnummer = 'A-100'")))
+            Assert.False(oFind(Of Button)(oForm, "cmdSave").Enabled)
+        End Sub
+
+    End Class
+
+End Namespace
