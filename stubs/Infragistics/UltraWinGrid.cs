@@ -808,7 +808,10 @@ namespace Infragistics.Win.UltraWinGrid
         /// <summary>A combo cell shows the text of its value's item.</summary>
         private void OnCellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
         {
-            if (e.RowIndex < 0 || e.ColumnIndex < 0 || !(BaseRows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewComboBoxCell)) return;
+            if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
+            // An empty picture cell shows nothing (Mono's grid fails painting a DBNull image).
+            if (e.Value is DBNull && BaseRows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewImageCell) { e.Value = null; e.FormattingApplied = true; return; }
+            if (!(BaseRows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewComboBoxCell)) return;
             ValueListItem item = (Wrap(BaseRows[e.RowIndex]).Cells[e.ColumnIndex].Editor as EditorWithCombo)?.Owner.Settings.ValueList?.FindByDataValue(e.Value);
             if (item != null) { e.Value = item.DisplayText; e.FormattingApplied = true; }
         }

@@ -75,7 +75,8 @@ Namespace Forms
             OnDialog(Nothing,
                 Function(f)
                     If oTexts IsNot Nothing Then oTexts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
-                    AllControls(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = sButton).PerformClick()
+                    ' A message box of another thread is answered on its thread.
+                    f.Invoke(Sub() AllControls(f).OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = sButton).PerformClick())
                     Return True
                 End Function)
         End Sub
@@ -98,6 +99,16 @@ Namespace Forms
             Assert.True(oForm.Visible)
             Assert.True(AllControls(oForm).Any(Function(c) c.Visible AndAlso c.Width > 0 AndAlso c.Height > 0))
         End Sub
+
+        ''' <summary>Waits, pumping messages, until bDone holds (at most 15 seconds).</summary>
+        Friend Function bWaitFor(bDone As Func(Of Boolean)) As Boolean
+            Dim dEnd As Date = Now.AddSeconds(15)
+            Do Until bDone()
+                If Now > dEnd Then Return False
+                Pump(50)
+            Loop
+            Return True
+        End Function
 
         Friend Sub Pump(Optional nMilliseconds As Integer = 200)
             Dim dEnd As Date = Now.AddMilliseconds(nMilliseconds)
