@@ -116,11 +116,9 @@ Public Class frmAppKonfiguration
 				moFormServer.oDatabaseSettings.sServer = CType(newDatabaseForm, INewDatabaseForm).Server
 				moFormServer.oDatabaseSettings.sUser = CType(newDatabaseForm, INewDatabaseForm).User
 				moFormServer.oDatabaseSettings.sPassword = CType(newDatabaseForm, INewDatabaseForm).Password
-				' sDatabase is assigned only after this call, so this validation still uses
-				' the previously selected database.
-				moFormServer.ValidateDatabase()
-
 				moFormServer.oDatabaseSettings.sDatabase = CType(newDatabaseForm, INewDatabaseForm).Database
+				' Validates the database just created.
+				moFormServer.ValidateDatabase()
 			End If
 
 		End If
