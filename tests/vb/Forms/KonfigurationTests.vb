@@ -72,9 +72,6 @@ Namespace Forms
                         oFind(Of Button)(f, "cmdSave").PerformClick()
                         Return True
                     End Function)
-                Dim oWatch As New Timer With {.Interval = 2000}
-                AddHandler oWatch.Tick, Sub() Console.WriteLine("DBG " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(x) x.GetType().Name & ":" & x.Visible & ":" & x.Text)) & " msgs=" & String.Join("|", lsMessages))
-                oWatch.Start()
                 Using oForm As New frmAppKonfiguration(sCfg)
                     Assert.Equal(DialogResult.OK, oForm.ShowDialog())
                 End Using
