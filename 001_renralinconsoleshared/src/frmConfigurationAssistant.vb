@@ -145,10 +145,10 @@ Public Class frmConfigurationAssistant
                 moSettings.oDatabaseSettings = moFormServer.oDatabaseSettings
                 If Not moSettings.gbWriteSettings() Then
                     MessageBox.Show("Beim Speichern der Konfiguration ist ein Fehler aufgetreten!", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    msFileName = moSettings.gsConfigFile
 
                     Exit Sub
                 End If
+                msFileName = moSettings.gsConfigFile
                 goData.gbConnect(moSettings.oDatabaseSettings)
 
                 If gbCheckBasicDatabase(True) Then
@@ -432,7 +432,7 @@ Public Class frmConfigurationAssistant
         Call mTabChanged()
     End Sub
 
-    Private Sub txtBezeichnung_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBezeichnung.ValueChanged
+    Private Sub txtBezeichnung_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBezeichnung.ValueChanged, txtBezeichnungOL.ValueChanged
         Call mTabChanged()
     End Sub
 

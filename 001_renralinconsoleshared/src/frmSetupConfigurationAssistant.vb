@@ -205,10 +205,12 @@ Public Class frmSetupConfigurationAssistant
                     goData.gbConnect(moSettings.oDatabaseSettings)
 
                     If gbCheckBasicDatabase(True) Then
-                        ' Only the new-database path advances to dbconnectionol from here;
-                        ' otherwise the selection stays on this tab.
+                        ' The new-database path links the Office Line database next; an
+                        ' existing database is done.
                         If mbNewDatabase Then
                             utcWizard.SelectedTab = utcWizard.Tabs("dbconnectionol")
+                        Else
+                            utcWizard.SelectedTab = utcWizard.Tabs("finish")
                         End If
                     Else
                         MessageBox.Show("Die gewählte app.box Datenbank konnte nicht auf die aktuelle Version aktualisiert werden.", "Datenbank aktualisieren", MessageBoxButtons.OK, MessageBoxIcon.Error)

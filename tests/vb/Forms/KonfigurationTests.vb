@@ -4,6 +4,7 @@ Imports bravovel.globals.shared.Database
 Imports renralin.console.shared
 Imports renralin.console.shared.database
 Imports renralin.framework
+Imports Infragistics.Win.UltraWinTabControl
 Imports Xunit
 
 Namespace Forms
@@ -83,6 +84,124 @@ Namespace Forms
             Finally
                 If bDb Then Directory.Delete(Path.Combine(Application.StartupPath, "db"), True)
                 File.Delete(sCfg)
+            End Try
+        End Sub
+
+        Private Shared Sub Answer(sFile As String)
+            OnDialog("DialogForm", Function(d)
+                                       AllControls(d).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+                                       d.AcceptButton.PerformClick()
+                                       Return True
+                                   End Function)
+        End Sub
+
+        ''' <summary>
+        ''' The configuration assistant on a new database: created from db\base.sql, the .cfg
+        ''' written where the user saves it, the Office Line database linked in the registry of
+        ''' the new database, no package or licence; Filename names the written file.
+        ''' </summary>
+        <Fact>
+        Public Sub ConfigurationAssistant_NewDatabase_WritesTheCfgAndLinksOfficeLine()
+            Connect()
+            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
+            Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), moServer.ToString())
+            oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001_wiz")
+            oMaster.Close()
+            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim bDb As Boolean = bInstallBaseSql()
+            Dim lsMessages As New List(Of String)
+            Try
+                OnDialog("frmConfigurationAssistant",
+                    Function(f)
+                        Dim oNext = oFind(Of Button)(f, "cmdNext")
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbNeueDB").PerformClick()
+                        oNext.PerformClick()
+                        OnDialog("frmNewDatabase", Function(d)
+                                                       Dim aoTexts = AllControls(d).OfType(Of TextBox).ToArray()
+                                                       aoTexts(0).Text = moServer.sServer
+                                                       aoTexts(1).Text = moServer.sUser
+                                                       aoTexts(2).Text = moServer.sPassword
+                                                       aoTexts(3).Text = "forms001_wiz"
+                                                       d.AcceptButton.PerformClick()
+                                                       Return True
+                                                   End Function)
+                        oFind(Of Button)(f, "cmdNewDatabaseWizard").PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of Control)(f, "txtBezeichnung").Text = "Neue Konfiguration"
+                        Answer(sCfg)
+                        oNext.PerformClick()
+                        ' The Office Line type, as an installed package registers it
+                        gbWriteRegistry(0, "*", "System", "Fremddatenbanken\Type", "Administration", "OfficeLine 8.1", "Sage Office Line 8.1")
+                        Dim oOL = oFind(Of Panel)(f, "pnlOLServer")
+                        EnterDatabase(oOL, "forms001_ol")
+                        AnswerMessage("OK", lsMessages)
+                        AllControls(oOL).OfType(Of Button).Single().PerformClick()
+                        oFind(Of Control)(f, "txtBezeichnungOL").Text = "Office Line"
+                        oNext.PerformClick()
+                        oNext.PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of Button)(f, "cmdClose").PerformClick()
+                        Return True
+                    End Function)
+                Using oWizard As New frmConfigurationAssistant
+                    oWizard.ShowDialog()
+                    Assert.Equal(sCfg, oWizard.Filename)
+                End Using
+                Assert.Equal({"Die angegebene Datenbankverbindung wurde erfolgreich getestet!"}, lsMessages)
+                Assert.Equal("forms001_wiz", New clsSettings With {.gsConfigFile = sCfg}.oDatabaseSettings.sDatabase)
+                Assert.Equal("forms001_wiz", goData.oAppData.oExecScalar("SELECT DB_NAME()", "").ToString())
+                Assert.Equal("forms001_ol", gsGetRegistry("OLDB", "Database", ""))
+                Assert.Equal("OfficeLine 8.1", gsGetRegistry("System", "Fremddatenbanken\Connection", "Administration", "Office Line", ""))
+            Finally
+                If bDb Then Directory.Delete(Path.Combine(Application.StartupPath, "db"), True)
+                File.Delete(sCfg)
+                Assert.True(goData.gbConnect(oSettings("forms001")))
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The setup assistant on an existing database entered by hand: a database without
+        ''' SYS_Auth refused, the right one checked, the .cfg written, and on to the end.
+        ''' </summary>
+        <Fact>
+        Public Sub SetupAssistant_ExistingDatabase_WritesTheCfgAndFinishes()
+            Connect()
+            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
+            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim lsMessages As New List(Of String)
+            Try
+                OnDialog("frmSetupConfigurationAssistant",
+                    Function(f)
+                        Dim oNext = oFind(Of Button)(f, "cmdNext")
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbVerbindungsdaten").PerformClick()
+                        oNext.PerformClick()
+                        Dim oApp = oFind(Of Panel)(f, "pnlAppServer")
+                        EnterDatabase(oApp, "forms001_ol")
+                        AnswerMessage("OK", lsMessages)
+                        AllControls(oApp).OfType(Of Button).Single().PerformClick()
+                        EnterDatabase(oApp, "forms001")
+                        AnswerMessage("OK", lsMessages)
+                        AllControls(oApp).OfType(Of Button).Single().PerformClick()
+                        oFind(Of Control)(f, "txtBezeichnung").Text = "Bestand"
+                        Answer(sCfg)
+                        oNext.PerformClick()
+                        Assert.Equal("finish", oFind(Of UltraTabControl)(f, "utcWizard").SelectedTab.Key)
+                        oFind(Of Button)(f, "cmdClose").PerformClick()
+                        Return True
+                    End Function)
+                Using oWizard As New frmSetupConfigurationAssistant
+                    Assert.Equal(DialogResult.OK, oWizard.ShowDialog())
+                    Assert.Equal(sCfg, oWizard.Filename)
+                End Using
+                Assert.Equal({"Die angegebene Datenbank ist keine app.box 3.0 Datenbank!", "Die angegebene Datenbankverbindung wurde erfolgreich getestet!"}, lsMessages)
+                Assert.Equal("Bestand", New clsSettings With {.gsConfigFile = sCfg}.gsConfigName)
+            Finally
+                File.Delete(sCfg)
+                Assert.True(goData.gbConnect(oSettings("forms001")))
             End Try
         End Sub
 
