@@ -156,6 +156,38 @@ Namespace Forms
             End Try
         End Sub
 
+        ''' <summary>
+        ''' The other two modes: a document added in the mode of a parameter string (one record),
+        ''' then listed in the mode of a whole class with the record's text from its table.
+        ''' </summary>
+        <Fact>
+        Public Sub Dokumente_ByParameterStringAndForAWholeClass()
+            Connect()
+            Dim sFile As String = Path.Combine(Path.GetTempPath(), "vertrag-" & Guid.NewGuid.ToString("N") & ".txt")
+            File.WriteAllText(sFile, "Vertrag")
+            Try
+                Assert.True(goData.oAppData.bExecSQL("DELETE FROM DAT_DokumenteLinks WHERE ObjektKlasse = 'Benutzer'"))
+                Dim oOne As New frmDokumente("Benutzer", goData.oAppData, "Mode:=3;ObjectID:=1")
+                Show(oOne)
+                OnDialog("frmDokumentNeu", Function(d)
+                                               oFind(Of Control)(d, "txtTitel").Text = "Vertrag"
+                                               oFind(Of Control)(d, "txtDatei").Text = sFile
+                                               oFind(Of Button)(d, "cmdOK").PerformClick()
+                                               Return True
+                                           End Function)
+                oFind(Of Button)(oOne, "cmdAddDoc").PerformClick()
+                Assert.Equal({"Vertrag"}, asTitles(oOne))
+
+                Dim oAll As New frmDokumente("Benutzer", "SYS_Users", "UserID", "UserName")
+                Show(oAll)
+                Assert.False(oFind(Of Button)(oAll, "cmdAddDoc").Enabled)
+                Dim oRow = oFind(Of DataGridView)(oAll, "ugDokumente").Rows.Cast(Of DataGridViewRow).Single()
+                Assert.Equal("Vertrag|Test Nutzer", oRow.Cells("Titel").Value & "|" & oRow.Cells("Objekt").Value)
+            Finally
+                File.Delete(sFile)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
