@@ -24,33 +24,37 @@ Namespace Forms
             Return New clsDatabaseSettings(sServer & ";ServerSystem:=MSSQL;Database:=" & sDatabase & ";")
         End Function
 
-        ''' <summary>Creates (once) and connects both databases, with user 1 signed in.</summary>
+        ''' <summary>
+        ''' Creates both databases (once) and connects them, with user 1 signed in; again for each
+        ''' test, since other tests connect the console's globals elsewhere.
+        ''' </summary>
         Friend Sub Connect()
-            If mbConnected Then Return
             goData.RegisterDatabaseSystem("MSSQL", New clsMSSQLConnector())
-            Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), oSettings("master").ToString())
-            oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001_ol")
-            Assert.True(oMaster.bExecSQL("IF DB_ID('forms001') IS NULL CREATE DATABASE forms001"))
-            Assert.True(oMaster.bExecSQL("CREATE DATABASE forms001_ol"))
-            oMaster.Close()
-            Dim oOL As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), oSettings("forms001_ol").ToString())
-            Assert.True(oOL.bExecSQLScript("officeline.sql", Path.Combine(sRoot, "stubs", "OfficeLine")))
-            oOL.Close()
+            If Not mbConnected Then
+                Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), oSettings("master").ToString())
+                oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001_ol")
+                oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001")
+                Assert.True(oMaster.bExecSQL("CREATE DATABASE forms001"))
+                Assert.True(oMaster.bExecSQL("CREATE DATABASE forms001_ol"))
+                oMaster.Close()
+                Dim oOL As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), oSettings("forms001_ol").ToString())
+                Assert.True(oOL.bExecSQLScript("officeline.sql", Path.Combine(sRoot, "stubs", "OfficeLine")))
+                oOL.Close()
 
-            Assert.True(goData.gbConnect(oSettings("forms001")))
-            Assert.True(goData.oAppData.bExecSQLScript("base.sql", Path.Combine(sRoot, "001_renralinconsoleshared", "src", "db")))
-            Dim oCrypto As New clsTripleDES("ApplicationFramework#001", "$crypt#2")
-            Dim oStandIn As clsDatabaseSettings = oSettings("master")
-            gbWriteRegistry("OLDB", "Server", oStandIn.sServer)
-            gbWriteRegistry("OLDB", "Database", "forms001_ol")
-            gbWriteRegistry("OLDB", "User", oCrypto.Encrypt(oStandIn.sUser))
-            gbWriteRegistry("OLDB", "Password", oCrypto.Encrypt(oStandIn.sPassword))
+                Assert.True(goData.gbConnect(oSettings("forms001")))
+                Assert.True(goData.oAppData.bExecSQLScript("base.sql", Path.Combine(sRoot, "001_renralinconsoleshared", "src", "db")))
+                Dim oCrypto As New clsTripleDES("ApplicationFramework#001", "$crypt#2")
+                Dim oStandIn As clsDatabaseSettings = oSettings("master")
+                gbWriteRegistry("OLDB", "Server", oStandIn.sServer)
+                gbWriteRegistry("OLDB", "Database", "forms001_ol")
+                gbWriteRegistry("OLDB", "User", oCrypto.Encrypt(oStandIn.sUser))
+                gbWriteRegistry("OLDB", "Password", oCrypto.Encrypt(oStandIn.sPassword))
+                Assert.True(goData.oAppData.bExecSQL("INSERT INTO SYS_Users (UserID, LoginName, UserName, Kuerzel) VALUES (1, 'tester', 'Test Nutzer', 'TN')"))
+                mbConnected = True
+            End If
             Assert.True(goData.gbConnect(oSettings("forms001")))
             Assert.NotNull(goData.oOLData)
-            Assert.True(goData.oAppData.bExecSQL("DELETE FROM SYS_Users WHERE UserID = 1"))
-            Assert.True(goData.oAppData.bExecSQL("INSERT INTO SYS_Users (UserID, LoginName, UserName, Kuerzel) VALUES (1, 'tester', 'Test Nutzer', 'TN')"))
             goUserData = New clsUser(1)
-            mbConnected = True
         End Sub
 
         ''' <summary>
