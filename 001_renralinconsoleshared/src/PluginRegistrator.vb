@@ -107,11 +107,11 @@ Public Class PluginRegistrator
                 errorMessages.Add(errorMessage)
             End Try
             If bSuccess AndAlso errorMessages.Count = 0 Then
-                scope.Complete()
-                ' Stamped only after Complete, so other workstations are only prompted by a
+                ' Stamped inside the transaction, so other workstations are only prompted by a
                 ' registration that succeeded.
                 Dim updateTimeManager As New PluginUpdateTimeManager()
                 updateTimeManager.SetUpdateTime()
+                scope.Complete()
                 Return New PluginRegistrationStatus()
             Else
                 Return New PluginRegistrationStatus(errorMessages)

@@ -69,6 +69,9 @@ Namespace Extensions
       dbConnection.oConnection.Close()
       Dim re As TransactionScope = New TransactionScope()
       dbConnection.oConnection.Open()
+      ' Closed once the transaction ends, so the next call opens the connection again outside
+      ' it (Mono's SqlClient refuses a connection still bound to a finished transaction).
+      AddHandler Transaction.Current.TransactionCompleted, Sub(sender, e) dbConnection.oConnection.Close()
       Return re
     End Function
 
@@ -81,6 +84,9 @@ Namespace Extensions
       ' starts a new one.
       re = New TransactionScope(option1, New TimeSpan(0, 0, timeout))
       dbConnection.oConnection.Open()
+      ' Closed once the transaction ends, so the next call opens the connection again outside
+      ' it (Mono's SqlClient refuses a connection still bound to a finished transaction).
+      AddHandler Transaction.Current.TransactionCompleted, Sub(sender, e) dbConnection.oConnection.Close()
       Return re
     End Function
 

@@ -37,10 +37,20 @@ Namespace ConsoleShared
             goData.gbConnect(oSettings(sDatabase))
         End Sub
 
-        ''' <summary>A fresh console database with its schema and user 1 (mm, group 10) signed in.</summary>
+        Private mbCreated As Boolean
+
+        ''' <summary>The console database with its schema, emptied, and user 1 (mm, group 10) signed in.</summary>
         Friend Sub Prepare()
-            ConnectNew("renralin_console_tests")
-            mdlGlobalConsole.gbCheckBasicDatabase(True)
+            If Not mbCreated Then
+                ConnectNew("renralin_console_tests")
+                mdlGlobalConsole.gbCheckBasicDatabase(True)
+                mbCreated = True
+            Else
+                goData.gbConnect(oSettings("renralin_console_tests"))
+            End If
+            For Each sTable As String In goData.oAppData.oGetQueryData("SELECT name FROM sys.tables").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
+                goData.oAppData.bExecSQL("DELETE FROM " & sTable)
+            Next
             goData.oAppData.bExecSQL("INSERT INTO SYS_Users (UserID, LoginName, UserName, GlobalRights) VALUES (1, 'mm', 'Max Muster', 3)")
             goData.oAppData.bExecSQL("INSERT INTO SYS_UserGroups (UserGroupID, Name, GlobalRights) VALUES (10, 'Vertrieb', 3)")
             goData.oAppData.bExecSQL("INSERT INTO SYS_UserGroupsUsers (UserGroupID, UserID) VALUES (10, 1)")
