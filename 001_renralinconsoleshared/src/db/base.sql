@@ -122,7 +122,7 @@ CREATE TABLE [dbo].[APP_Plugins] (
     [HasSettingsDialog] smallint NULL,
     [HasUserSettingsDialog] smallint NULL,
     [MustInitialize] smallint NULL,
-    [Aktiv] smallint NULL,
+    [Aktiv] smallint NOT NULL DEFAULT 0,
     [FileVersion] nvarchar(64) NULL,
     [PluginFile] nvarchar(255) NULL,
     [Extensions] nvarchar(max) NULL,
@@ -205,6 +205,7 @@ CREATE TABLE [dbo].[SYS_SprachenControls] (
     [Property] nvarchar(255) NOT NULL,
     [CultureKey] nvarchar(32) NOT NULL,
     [Value] nvarchar(max) NULL,
+    [Aktiv] smallint NOT NULL DEFAULT 0,
     PRIMARY KEY ([Form], [Property], [CultureKey])
 )
 GO

@@ -29,7 +29,7 @@ Namespace ConsoleShared
 
         <Fact>
         Public Sub ConfigFile_WrittenListedReadAndChecked()
-            Dim sFile As String = Path.Combine(sExeDir, "cfg", "test_" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim sFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cfg", "test_" & Guid.NewGuid.ToString("N") & ".cfg")
             Directory.CreateDirectory(Path.GetDirectoryName(sFile))
             Try
                 Dim oWrite As New clsSettings With {.oDatabaseSettings = oSettings("renralin_console_tests"), .gsConfigName = "Testmandant"}
