@@ -31,7 +31,8 @@ Namespace ConsoleShared
             Assert.Equal({"bravovel.globals.shared.dll|renralin.plugins.console.TestPlugin.dll", "renralin.plugins.console.TestPlugin.dll|"}, oFiles)
             Assert.Equal("Test\Open", goData.oAppData.oLookup("Path", "APP_Menu", "PluginClass = 'renralin.plugins.console.TestPlugin.Plugin'"))
             Assert.NotEqual("", gsGetRegistry("System", "Update", "System", "LatestModuleInstalled", ""))
-            Assert.False(oRegistrator.RegisterPlugin(Path.Combine(msBin, "fehlt.dll"), Nothing).Successful)
+            Assert.False(clsRegisterPlugin.GetInstance().RegisterPlugin(Path.Combine(msBin, "fehlt.dll"), New List(Of String)))
+            Assert.Contains("fehlt.dll", clsRegisterPlugin.GetInstance().ErrorMessages.Single())
         End Sub
 
         <Fact>
