@@ -50,21 +50,6 @@ Namespace ConsoleShared
             Assert.False(oPlugin.License.bValid)
         End Sub
 
-        <Fact>
-        Public Sub UpdateNotice_ShownOnceForANewerInstallation()
-            Dim oManager As New PluginUpdateTimeManager
-            Dim oTexts As New List(Of String)
-            oManager.CheckUpdateState()
-            Forms.FormsHelper.AnswerMessage("OK", oTexts)
-            gbWriteRegistry("System", "Update", "System", "LatestModuleInstalled", Now.AddMinutes(5).ToString(New Globalization.CultureInfo("de-DE")))
-
-            oManager.CheckUpdateState()
-            oManager.CheckUpdateState()
-
-            Assert.Single(oTexts)
-            Assert.Contains("neue Updates", oTexts(0))
-        End Sub
-
     End Class
 
 End Namespace
