@@ -43,6 +43,8 @@ Namespace ConsoleShared
                 Next
             End Using
             goData.oAppData.bExecSQL("DROP TABLE IF EXISTS TST_Paket")
+            ' Loaded from bin first, so the plugin stays loadable once the installation folder is gone.
+            Reflection.Assembly.Load(Reflection.AssemblyName.GetAssemblyName(Path.Combine(msBin, "renralin.plugins.console.TestPlugin.dll")))
             Try
                 Assert.True(clsInstallPackage.GetInstance().InstallPackage(sPackage))
 
