@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# Stand-in for Microsoft SQL Server: starts a MariaDB server (127.0.0.1:13306, own data directory,
+# Stand-in for Microsoft SQL Server: starts a MariaDB server (127.0.0.1:13306, a fresh data directory,
 # MSSQL sql_mode, case-insensitive names and collation, login sa / Stand1n!) and the TDS stand-in
 # (127.0.0.1:14330, bin/SqlServerStandIn.exe) in the background. Does nothing for a port that
 # already answers.
@@ -18,6 +18,7 @@ if ! up 13306; then
     --character-set-server=utf8mb4 --collation-server=utf8mb4_general_ci --max-allowed-packet=256M
     --skip-name-resolve --skip-log-bin --innodb-buffer-pool-size=64M --user=root)
   fresh=0
+  rm -rf "$dir/mariadb-data"  # each start begins with empty databases
   if [ ! -d "$dir/mariadb-data/mysql" ]; then
     mariadb-install-db --no-defaults --datadir="$dir/mariadb-data" --user=root --lower-case-table-names=1 \
       --auth-root-authentication-method=normal >"$dir/install.log" 2>&1 || { cat "$dir/install.log" >&2; exit 1; }
