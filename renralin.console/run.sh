@@ -28,6 +28,6 @@ Environment.Exit(config.SaveFile("cfg/console.cfg") ? 0 : 1);
 '
 [ -f cfg/console.cfg ] || exit 1
 if [ -n "${CONSOLE_DISPLAY:-}" ]; then
-  exec env DISPLAY="$CONSOLE_DISPLAY" LANG=de_DE.UTF-8 MONO_IOMAP=all mono renralin.console.exe cfg/console.cfg
+  exec env DISPLAY="$CONSOLE_DISPLAY" LANG=de_DE.UTF-8 MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit mono renralin.console.exe cfg/console.cfg
 fi
-exec env LANG=de_DE.UTF-8 MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" mono renralin.console.exe cfg/console.cfg
+exec env LANG=de_DE.UTF-8 MONO_IOMAP=all MONO_BROWSER_ENGINE=webkit xvfb-run -a -s "-screen 0 1280x1024x24" mono renralin.console.exe cfg/console.cfg
