@@ -16,6 +16,9 @@ Namespace ConsoleShared
 
         Friend ReadOnly msServer As String = If(Environment.GetEnvironmentVariable("MSSQL_STANDIN"), "Server:=127.0.0.1,14330;User:=sa;Password:=Stand1n!")
 
+        ''' <summary>The test database, one for each checkout, so that checkouts sharing the server don't meet.</summary>
+        Friend ReadOnly msDatabase As String = "renralin_console_" & AppDomain.CurrentDomain.BaseDirectory.Aggregate(0, Function(n, c) (n * 31 + AscW(c)) And &HFFFFF)
+
         Friend Function oSettings(sDatabase As String) As clsDatabaseSettings
             Return New clsDatabaseSettings(msServer & ";ServerSystem:=MSSQL;Database:=" & sDatabase & ";")
         End Function
@@ -42,11 +45,11 @@ Namespace ConsoleShared
         ''' <summary>The console database with its schema, emptied, and user 1 (mm, group 10) signed in.</summary>
         Friend Sub Prepare()
             If Not mbCreated Then
-                ConnectNew("renralin_console_tests")
+                ConnectNew(msDatabase)
                 mdlGlobalConsole.gbCheckBasicDatabase(True)
                 mbCreated = True
             Else
-                goData.gbConnect(oSettings("renralin_console_tests"))
+                goData.gbConnect(oSettings(msDatabase))
             End If
             For Each sTable As String In goData.oAppData.oGetQueryData("SELECT name FROM sys.tables").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
                 goData.oAppData.bExecSQL("DELETE FROM " & sTable)

@@ -15,7 +15,7 @@ Namespace ConsoleShared
 
         <Fact>
         Public Sub BasicSchema_CreatedOnceAndThenRecognised()
-            ConnectNew("renralin_console_schema")
+            ConnectNew(msDatabase & "_s")
             Assert.False(goData.oAppData.bExistsTable("SYS_Logins"))
 
             Assert.True(gbCheckBasicDatabase(True))
@@ -32,7 +32,7 @@ Namespace ConsoleShared
             Dim sFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cfg", "test_" & Guid.NewGuid.ToString("N") & ".cfg")
             Directory.CreateDirectory(Path.GetDirectoryName(sFile))
             Try
-                Dim oWrite As New clsSettings With {.oDatabaseSettings = oSettings("renralin_console_tests"), .gsConfigName = "Testmandant"}
+                Dim oWrite As New clsSettings With {.oDatabaseSettings = oSettings(msDatabase), .gsConfigName = "Testmandant"}
                 Assert.True(oWrite.SaveFile(sFile))
                 Assert.DoesNotContain(oSettings("x").sPassword, File.ReadAllText(sFile))
 
@@ -40,7 +40,7 @@ Namespace ConsoleShared
                 Assert.Contains(goGetConfigFiles().Cast(Of bravovel.globals.shared.Misc.clsListItem), Function(i) i.ToString = "Testmandant")
                 Dim oRead As New clsSettings With {.gsConfigFile = sFile}
                 Assert.True(oRead.gbValid)
-                Assert.Equal({"renralin_console_tests", "MSSQL", oSettings("x").sUser}, {oRead.oDatabaseSettings.sDatabase, oRead.oDatabaseSettings.sServerSystem, oRead.oDatabaseSettings.sUser})
+                Assert.Equal({msDatabase, "MSSQL", oSettings("x").sUser}, {oRead.oDatabaseSettings.sDatabase, oRead.oDatabaseSettings.sServerSystem, oRead.oDatabaseSettings.sUser})
                 Assert.True(oRead.gbCheckDatabase())
             Finally
                 File.Delete(sFile)
