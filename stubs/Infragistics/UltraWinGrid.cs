@@ -724,7 +724,9 @@ namespace Infragistics.Win.UltraWinGrid
         {
             UltraGridOverride settings = DisplayLayout.Override;
             MultiSelect = settings.SelectTypeRow == SelectType.Extended || settings.SelectTypeRow == SelectType.ExtendedAutoDrag || settings.SelectTypeRow == SelectType.Default;
-            AllowUserToAddRows = settings.AllowAddNew != AllowAddNew.No && settings.AllowAddNew != AllowAddNew.Default && !(DataSource is UltraDataSource uds && uds.ReadOnly);
+            // Only a template or fixed add row is shown; Yes lets code add rows (an add row under Mono
+            // also loses rows that code adds to the bound list).
+            AllowUserToAddRows = settings.AllowAddNew > AllowAddNew.Yes && !(DataSource is UltraDataSource uds && uds.ReadOnly);
             AllowUserToDeleteRows = settings.AllowDelete != DefaultableBoolean.False && settings.AllowUpdate != DefaultableBoolean.False;
             AllowUserToResizeColumns = settings.AllowColSizing != AllowColSizing.None;
             AllowUserToOrderColumns = settings.AllowColMoving != AllowColMoving.NotAllowed && settings.AllowColMoving != AllowColMoving.Default;
@@ -806,7 +808,10 @@ namespace Infragistics.Win.UltraWinGrid
         /// <summary>A combo cell shows the text of its value's item.</summary>
         private void OnCellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
         {
-            if (e.RowIndex < 0 || e.ColumnIndex < 0 || !(BaseRows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewComboBoxCell)) return;
+            if (e.RowIndex < 0 || e.ColumnIndex < 0) return;
+            // An empty picture cell shows nothing (Mono's grid fails painting a DBNull image).
+            if (e.Value is DBNull && BaseRows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewImageCell) { e.Value = null; e.FormattingApplied = true; return; }
+            if (!(BaseRows[e.RowIndex].Cells[e.ColumnIndex] is DataGridViewComboBoxCell)) return;
             ValueListItem item = (Wrap(BaseRows[e.RowIndex]).Cells[e.ColumnIndex].Editor as EditorWithCombo)?.Owner.Settings.ValueList?.FindByDataValue(e.Value);
             if (item != null) { e.Value = item.DisplayText; e.FormattingApplied = true; }
         }

@@ -16,6 +16,9 @@ Namespace ConsoleShared
 
         Friend ReadOnly msServer As String = If(Environment.GetEnvironmentVariable("MSSQL_STANDIN"), "Server:=127.0.0.1,14330;User:=sa;Password:=Stand1n!")
 
+        ''' <summary>The test database, one for each checkout, so that checkouts sharing the server don't meet.</summary>
+        Friend ReadOnly msDatabase As String = "renralin_console_" & AppDomain.CurrentDomain.BaseDirectory.Aggregate(0, Function(n, c) (n * 31 + AscW(c)) And &HFFFFF)
+
         Friend Function oSettings(sDatabase As String) As clsDatabaseSettings
             Return New clsDatabaseSettings(msServer & ";ServerSystem:=MSSQL;Database:=" & sDatabase & ";")
         End Function
@@ -37,10 +40,20 @@ Namespace ConsoleShared
             goData.gbConnect(oSettings(sDatabase))
         End Sub
 
-        ''' <summary>A fresh console database with its schema and user 1 (mm, group 10) signed in.</summary>
+        Private mbCreated As Boolean
+
+        ''' <summary>The console database with its schema, emptied, and user 1 (mm, group 10) signed in.</summary>
         Friend Sub Prepare()
-            ConnectNew("renralin_console_tests")
-            mdlGlobalConsole.gbCheckBasicDatabase(True)
+            If Not mbCreated Then
+                ConnectNew(msDatabase)
+                mdlGlobalConsole.gbCheckBasicDatabase(True)
+                mbCreated = True
+            Else
+                goData.gbConnect(oSettings(msDatabase))
+            End If
+            For Each sTable As String In goData.oAppData.oGetQueryData("SELECT name FROM sys.tables").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
+                goData.oAppData.bExecSQL("DELETE FROM " & sTable)
+            Next
             goData.oAppData.bExecSQL("INSERT INTO SYS_Users (UserID, LoginName, UserName, GlobalRights) VALUES (1, 'mm', 'Max Muster', 3)")
             goData.oAppData.bExecSQL("INSERT INTO SYS_UserGroups (UserGroupID, Name, GlobalRights) VALUES (10, 'Vertrieb', 3)")
             goData.oAppData.bExecSQL("INSERT INTO SYS_UserGroupsUsers (UserGroupID, UserID) VALUES (10, 1)")

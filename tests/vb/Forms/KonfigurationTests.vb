@@ -1,0 +1,210 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports bravovel.globals.shared.Database
+Imports renralin.console.shared
+Imports renralin.console.shared.database
+Imports renralin.framework
+Imports Infragistics.Win.UltraWinTabControl
+Imports Xunit
+
+Namespace Forms
+
+    ''' <summary>The console's configuration dialogs, on the SQL Server stand-in.</summary>
+    Public Class KonfigurationTests
+        Inherits FormsTest
+
+        Private Shared ReadOnly moServer As clsDatabaseSettings = oSettings("master")
+
+        ''' <summary>Types server, login and database into the connector's embedded form.</summary>
+        Private Shared Sub EnterDatabase(oPanel As Control, sDatabase As String)
+            Dim aoCombos = AllControls(oPanel).OfType(Of ComboBox).ToArray()
+            Dim aoTexts = AllControls(oPanel).OfType(Of TextBox).ToArray()
+            aoCombos(0).Text = moServer.sServer
+            aoTexts(0).Text = moServer.sUser
+            aoTexts(1).Text = moServer.sPassword
+            aoCombos(1).Text = sDatabase
+        End Sub
+
+        ''' <summary>
+        ''' The copy of db\base.sql beside the running program (here the test runner), as the
+        ''' console installs it.
+        ''' </summary>
+        Friend Shared Function bInstallBaseSql() As Boolean
+            Dim sDb As String = Path.Combine(Application.StartupPath, "db")
+            Dim bNew As Boolean = Not Directory.Exists(sDb)
+            Directory.CreateDirectory(sDb)
+            File.Copy(Path.Combine(sRoot, "bin", "db", "base.sql"), Path.Combine(sDb, "base.sql"), True)
+            Return bNew
+        End Function
+
+        ''' <summary>
+        ''' A configuration edited: a database without SYS_Users is refused, a new one is created
+        ''' from db\base.sql and validated, and the .cfg is written with it.
+        ''' </summary>
+        <Fact>
+        Public Sub AppKonfiguration_CreatesAndChecksTheDatabase_AndWritesTheCfg()
+            Connect()
+            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
+            Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), moServer.ToString())
+            oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001_neu")
+            oMaster.Close()
+            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim bDb As Boolean = bInstallBaseSql()
+            Try
+                Dim lsMessages As New List(Of String)
+                OnDialog("frmAppKonfiguration",
+                    Function(f)
+                        Dim oPanel = oFind(Of Panel)(f, "pnlAppServer")
+                        EnterDatabase(oPanel, "forms001_ol")
+                        AnswerMessage("OK", lsMessages)
+                        AllControls(oPanel).OfType(Of Button).Single().PerformClick()
+                        OnDialog("frmNewDatabase", Function(d)
+                                                       Dim aoTexts = AllControls(d).OfType(Of TextBox).ToArray()
+                                                       aoTexts(0).Text = moServer.sServer
+                                                       aoTexts(1).Text = moServer.sUser
+                                                       aoTexts(2).Text = moServer.sPassword
+                                                       aoTexts(3).Text = "forms001_neu"
+                                                       AnswerMessage("OK", lsMessages)
+                                                       d.AcceptButton.PerformClick()
+                                                       Return True
+                                                   End Function)
+                        oFind(Of Button)(f, "cmdNewDatabase").PerformClick()
+                        oFind(Of Control)(f, "txtKonfiguration").Text = "Testkonfiguration"
+                        oFind(Of Button)(f, "cmdSave").PerformClick()
+                        Return True
+                    End Function)
+                Using oForm As New frmAppKonfiguration(sCfg)
+                    Assert.Equal(DialogResult.OK, oForm.ShowDialog())
+                End Using
+                Assert.Equal({"Die angegebene Datenbank ist keine app.box 3.0 Datenbank!", "Die angegebene Datenbankverbindung wurde erfolgreich getestet!"}, lsMessages)
+                Dim oSaved As New clsSettings With {.gsConfigFile = sCfg}
+                Assert.True(oSaved.gbValid)
+                Assert.Equal("Testkonfiguration", oSaved.gsConfigName)
+                Assert.Equal("forms001_neu", oSaved.oDatabaseSettings.sDatabase)
+            Finally
+                If bDb Then Directory.Delete(Path.Combine(Application.StartupPath, "db"), True)
+                File.Delete(sCfg)
+            End Try
+        End Sub
+
+        Private Shared Sub Answer(sFile As String)
+            OnDialog("DialogForm", Function(d)
+                                       AllControls(d).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+                                       d.AcceptButton.PerformClick()
+                                       Return True
+                                   End Function)
+        End Sub
+
+        ''' <summary>
+        ''' The configuration assistant on a new database: created from db\base.sql, the .cfg
+        ''' written where the user saves it, the Office Line database linked in the registry of
+        ''' the new database, no package or licence; Filename names the written file.
+        ''' </summary>
+        <Fact>
+        Public Sub ConfigurationAssistant_NewDatabase_WritesTheCfgAndLinksOfficeLine()
+            Connect()
+            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
+            Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), moServer.ToString())
+            oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001_wiz")
+            oMaster.Close()
+            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim bDb As Boolean = bInstallBaseSql()
+            Dim lsMessages As New List(Of String)
+            Try
+                OnDialog("frmConfigurationAssistant",
+                    Function(f)
+                        Dim oNext = oFind(Of Button)(f, "cmdNext")
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbNeueDB").PerformClick()
+                        oNext.PerformClick()
+                        OnDialog("frmNewDatabase", Function(d)
+                                                       Dim aoTexts = AllControls(d).OfType(Of TextBox).ToArray()
+                                                       aoTexts(0).Text = moServer.sServer
+                                                       aoTexts(1).Text = moServer.sUser
+                                                       aoTexts(2).Text = moServer.sPassword
+                                                       aoTexts(3).Text = "forms001_wiz"
+                                                       d.AcceptButton.PerformClick()
+                                                       Return True
+                                                   End Function)
+                        oFind(Of Button)(f, "cmdNewDatabaseWizard").PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of Control)(f, "txtBezeichnung").Text = "Neue Konfiguration"
+                        Answer(sCfg)
+                        oNext.PerformClick()
+                        ' The Office Line type, as an installed package registers it
+                        gbWriteRegistry(0, "*", "System", "Fremddatenbanken\Type", "Administration", "OfficeLine 8.1", "Sage Office Line 8.1")
+                        Dim oOL = oFind(Of Panel)(f, "pnlOLServer")
+                        EnterDatabase(oOL, "forms001_ol")
+                        AnswerMessage("OK", lsMessages)
+                        AllControls(oOL).OfType(Of Button).Single().PerformClick()
+                        oFind(Of Control)(f, "txtBezeichnungOL").Text = "Office Line"
+                        oNext.PerformClick()
+                        oNext.PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of Button)(f, "cmdClose").PerformClick()
+                        Return True
+                    End Function)
+                Using oWizard As New frmConfigurationAssistant
+                    oWizard.ShowDialog()
+                    Assert.Equal(sCfg, oWizard.Filename)
+                End Using
+                Assert.Equal({"Die angegebene Datenbankverbindung wurde erfolgreich getestet!"}, lsMessages)
+                Assert.Equal("forms001_wiz", New clsSettings With {.gsConfigFile = sCfg}.oDatabaseSettings.sDatabase)
+                Assert.Equal("forms001_wiz", goData.oAppData.oExecScalar("SELECT DB_NAME()", "").ToString())
+                Assert.Equal("forms001_ol", gsGetRegistry("OLDB", "Database", ""))
+                Assert.Equal("OfficeLine 8.1", gsGetRegistry("System", "Fremddatenbanken\Connection", "Administration", "Office Line", ""))
+            Finally
+                If bDb Then Directory.Delete(Path.Combine(Application.StartupPath, "db"), True)
+                File.Delete(sCfg)
+                Assert.True(goData.gbConnect(oSettings("forms001")))
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The setup assistant on an existing database entered by hand: a database without
+        ''' SYS_Auth refused, the right one checked, the .cfg written, and on to the end.
+        ''' </summary>
+        <Fact>
+        Public Sub SetupAssistant_ExistingDatabase_WritesTheCfgAndFinishes()
+            Connect()
+            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
+            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim lsMessages As New List(Of String)
+            Try
+                OnDialog("frmSetupConfigurationAssistant",
+                    Function(f)
+                        Dim oNext = oFind(Of Button)(f, "cmdNext")
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbVerbindungsdaten").PerformClick()
+                        oNext.PerformClick()
+                        Dim oApp = oFind(Of Panel)(f, "pnlAppServer")
+                        EnterDatabase(oApp, "forms001_ol")
+                        AnswerMessage("OK", lsMessages)
+                        AllControls(oApp).OfType(Of Button).Single().PerformClick()
+                        EnterDatabase(oApp, "forms001")
+                        AnswerMessage("OK", lsMessages)
+                        AllControls(oApp).OfType(Of Button).Single().PerformClick()
+                        oFind(Of Control)(f, "txtBezeichnung").Text = "Bestand"
+                        Answer(sCfg)
+                        oNext.PerformClick()
+                        Assert.Equal("finish", oFind(Of UltraTabControl)(f, "utcWizard").SelectedTab.Key)
+                        oFind(Of Button)(f, "cmdClose").PerformClick()
+                        Return True
+                    End Function)
+                Using oWizard As New frmSetupConfigurationAssistant
+                    Assert.Equal(DialogResult.OK, oWizard.ShowDialog())
+                    Assert.Equal(sCfg, oWizard.Filename)
+                End Using
+                Assert.Equal({"Die angegebene Datenbank ist keine app.box 3.0 Datenbank!", "Die angegebene Datenbankverbindung wurde erfolgreich getestet!"}, lsMessages)
+                Assert.Equal("Bestand", New clsSettings With {.gsConfigFile = sCfg}.gsConfigName)
+            Finally
+                File.Delete(sCfg)
+                Assert.True(goData.gbConnect(oSettings("forms001")))
+            End Try
+        End Sub
+
+    End Class
+
+End Namespace
