@@ -503,7 +503,7 @@ Public Module mdlGlobalConsole
 
         If Not dicPromotionCodes Is Nothing Then
             For Each plugin_key As String In dicPromotionCodes.Keys
-                Dim plugin As clsAvailablePlugin = clsPluginServices.GetInstance()(plugin_key)
+                Dim plugin As clsAvailablePlugin = clsPluginServices.GetInstance().Item(plugin_key)
                 If plugin Is Nothing Then Continue For
                 If (plugin.License Is Nothing) OrElse (plugin.License Is Nothing) Then Continue For
                 If plugin.License.sLizenztyp = "2" Then

@@ -50,6 +50,18 @@ Namespace ConsoleShared
             Assert.False(oPlugin.License.bValid)
         End Sub
 
+        <Fact>
+        Public Sub PromotionCode_OfALoadedPlugin_StartsItsInstallationCount()
+            goData.oAppData.bExecSQL("INSERT INTO APP_Licenses (Plugin, License) VALUES ('renralin.plugins.console.TestPlugin', '<license><module>renralin.plugins.console.TestPlugin</module><type>2</type><items><item key=""PromotionCode"">abc1</item></items></license>')")
+            Dim oLoader As New PluginLoader
+            Assert.True(oLoader.LoadPlugin({}, clsPluginServices.GetInstance(), oLoader.GetLicenses(), msPlugin))
+
+            ' The reminder goes by the licence type alone; the licence itself stays invalid.
+            Assert.True(CheckPromotionCodes())
+            Assert.NotEqual("", gsGetRegistry("System", "Installation", "renralin.plugins.console.TestPlugin", "Installation", ""))
+            Assert.False(clsPluginServices.GetInstance().Item("TestPlugin").License.bValid)
+        End Sub
+
     End Class
 
 End Namespace
