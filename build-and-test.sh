@@ -21,6 +21,12 @@ rm -f tests/results/*.xml
 # One Mono process an assembly: the threads that one leaves must not meet the next.
 for t in tests.vb tests.cs; do
   xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -xml tests/results/$t.xml
+  # Mono 6.8 can abort (a runtime assertion) when the run ends threads; such a run has no results.
+  if [ ! -s tests/results/$t.xml ]; then
+    echo "$t: the Mono process ended without results; running it once more"
+    xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -xml tests/results/$t.xml
+  fi
+  [ -s tests/results/$t.xml ] || echo "<assembly name=\"$t\" total=\"1\" failed=\"1\" />" > tests/results/$t.xml
 done
 for s in stubs/*/stop.sh; do [ -f "$s" ] && bash "$s"; done
 read -r total failed skipped < <(cat tests/results/*.xml | grep -o '<assembly [^>]*' | awk '

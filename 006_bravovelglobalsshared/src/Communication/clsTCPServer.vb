@@ -116,6 +116,9 @@ Public Class clsTCPServer
         Try
             If Me.moListenerThread IsNot Nothing Then
                 Me.DisconnectAllConnections()
+                ' Cleared before the listener stops, so the accept loop ends by itself even where
+                ' the abort below does not reach the thread.
+                Me.mbIsRunning = False
                 Try
                     Me.moTCPListener.Stop()
                     ' Errors from stopping the listener or aborting the thread are ignored. Stop
@@ -124,7 +127,6 @@ Public Class clsTCPServer
                 Catch ex As Exception
                 End Try
                 Me.moListenerThread = Nothing
-                Me.mbIsRunning = False
             End If
         Catch ex As Exception
             bReturn = False
