@@ -1,16 +1,20 @@
 #!/usr/bin/env bash
-# The one test command: installs what the build and the tests need (Debian packages), builds the
-# solution into bin/, starts the stand-ins (every stubs/*/start.sh), runs all tests under Mono and
-# Xvfb, stops the stand-ins again and ends with the line "N passed, N failed".
+# The one test command: installs what the build and the tests need (Debian packages, the locale
+# de_DE.UTF-8), builds the solution into bin/, starts the stand-ins (every stubs/*/start.sh), runs
+# all tests under Mono and Xvfb, stops the stand-ins again and ends with the line "N passed, N failed".
 set -u
 cd "$(dirname "$0")"
 root=$(pwd)
 need=""
-for p in mono-complete xvfb xauth mariadb-server gcc; do
+for p in mono-complete xvfb xauth mariadb-server gcc locales; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null || exit 1
+fi
+# The code parses German dates and numbers, and Mono writes text in the locale's encoding.
+if ! locale -a 2>/dev/null | grep -qi '^de_DE\.utf-\?8$'; then
+  sed -i 's/^# *\(de_DE.UTF-8 UTF-8\)/\1/' /etc/locale.gen && locale-gen >/dev/null || exit 1
 fi
 export LANG=de_DE.UTF-8 MONO_IOMAP=all
 dotnet build Solution.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
