@@ -14,7 +14,7 @@ Namespace Misc
         '''---------------------------------------------------------------------------------------
         Public Function gFileOpen(ByVal sFileName As String, Optional ByVal oForm As Form = Nothing) As Integer
             ' Delegates to the overload with an empty parameter string.
-            gFileOpen(sFileName, "", oForm)
+            Return gFileOpen(sFileName, "", oForm)
         End Function
 
         '''---------------------------------------------------------------------------------------

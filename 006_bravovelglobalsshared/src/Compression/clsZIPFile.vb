@@ -99,6 +99,7 @@ Public Class clsZIPFile
             gsZipStatusMessage = String.Empty
         Else
             oEntry = New clsZIPFileEntry(sFileName)
+            gsZipStatusMessage = String.Empty
             moWriter.Add(oEntry)
             'Write this entry to listing
             If Not (gsZipStatusMessage.Length = 0) Then

@@ -131,9 +131,11 @@ Friend Class clsZIPFileReader
         Try
             nBuf = New Byte(oEntry.nCompressedSize - 1) {}
             moBaseStream.Read(nBuf, 0, oEntry.nCompressedSize)
-            If mbCheckCRC(oEntry.nCrc, nBuf) Then
-                oInput.Write(nBuf, 0, nBuf.Length)
+            If Not mbCheckCRC(oEntry.nCrc, nBuf) Then
+                RaiseEvent ZipReaderError(Me, "Checksum error")
+                Return
             End If
+            oInput.Write(nBuf, 0, nBuf.Length)
             oInput.Seek(0, SeekOrigin.Begin)
 
             If mnMethod = 4 Then
@@ -158,7 +160,7 @@ Friend Class clsZIPFileReader
         Catch x As ArgumentException
             RaiseEvent ZipReaderError(Me, "Argument invalid")
         Finally
-            moZipStream.Close()
+            moZipStream?.Close()
             oInput.Close()
         End Try
     End Sub

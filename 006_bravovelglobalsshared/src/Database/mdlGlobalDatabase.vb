@@ -107,8 +107,9 @@ Namespace Database
         ''' <param name="sDatabase">the default Database</param>
         ''' <returns>the created standardized parameter string</returns>
         Public Function gsGetServerParameterString(ByVal sServerSystem As String, ByVal sServer As String, ByVal sUser As String, ByVal sPassword As String, ByVal sDatabase As String) As String
-            ' Builds key:=value pairs separated by ';', with the values inserted as given.
-            Return String.Format("ServerSystem:={0};Server:={1};User:={2};Password:={3};Database:={4}", sServerSystem, sServer, sUser, sPassword, sDatabase)
+            ' Builds key:=value pairs separated by ';'; a value containing ';' is written in quotes.
+            Dim q = Function(s As String) If(InStr(s, ";") > 0, """" & s & """", s)
+            Return String.Format("ServerSystem:={0};Server:={1};User:={2};Password:={3};Database:={4}", q(sServerSystem), q(sServer), q(sUser), q(sPassword), q(sDatabase))
         End Function
 
     End Module

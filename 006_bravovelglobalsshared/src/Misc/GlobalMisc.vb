@@ -342,9 +342,8 @@ Namespace Misc
 
             For Each sItem As String In oList.Keys
 
-                ' Values are written as given, without added quotes. A value containing the
-                ' delimiter or operator will not parse back into the same pairs.
-                sAusgabeParamstring = sAusgabeParamstring & sItem & sOpStr & oList(sItem) & sDelimChar
+                ' A value containing the delimiter is written in quotes, as goSplitParamStr reads it.
+                sAusgabeParamstring = sAusgabeParamstring & sItem & sOpStr & If(InStr(oList(sItem), sDelimChar) > 0, """" & oList(sItem) & """", oList(sItem)) & sDelimChar
 
             Next
 

@@ -528,7 +528,7 @@ Namespace Misc
 
 			Dim fn As String
 			If Not givenName.Equals("") Then
-				fn = givenName & familyName
+				fn = givenName & " " & familyName
 			Else
 				fn = familyName
 			End If
@@ -582,8 +582,9 @@ Namespace Misc
 					Dim prop As String = line
 					line = reader.ReadLine()
 					' Lines starting with a space or tab continue the previous property and are
-					' appended together with their leading whitespace.
-					While line IsNot Nothing AndAlso (line.StartsWith(" ") Or line.StartsWith(vbTab))
+					' appended together with their leading whitespace, as does the line after the
+					' quoted-printable soft line break that save writes.
+					While line IsNot Nothing AndAlso (line.StartsWith(" ") Or line.StartsWith(vbTab) Or prop.EndsWith("=0D=0A="))
 						prop &= line
 						line = reader.ReadLine()
 					End While

@@ -2,6 +2,7 @@ Imports System.Drawing
 Imports System.IO
 Imports System.Windows.Forms
 Imports bravovel.globals.shared.Misc
+Imports bravovel.globals.win.Misc
 Imports Xunit
 
 Public Class MiscHelperTests
@@ -9,7 +10,7 @@ Public Class MiscHelperTests
     <Fact>
     Public Sub VCardWrittenAndReadBack()
         Dim card As New clsVCard("Anna", "Muster", "c/o Firma", "Hauptstr. 1", "Berlin", "10115", "Deutschland",
-                                 "030 1234", "030 5678", "anna@example.org", "0171 999", "http://example.org", "Notiz")
+                                 "030 1234", "030 5678", "anna@example.org", "0171 999", "http://example.org", "Zeile 1" & vbCrLf & "Zeile 2")
         Dim ms As New MemoryStream()
         card.save(ms)
         Dim text As String = System.Text.Encoding.UTF8.GetString(ms.ToArray())
@@ -30,6 +31,8 @@ Public Class MiscHelperTests
         Finally
             answer.Stop()
         End Try
+        Assert.Equal("Anna Muster", back.FormattedName)
+        Assert.Equal("Zeile 1" & vbCrLf & "Zeile 2", back.Note)
         Assert.Equal("Muster", back.FamilyName)
         Assert.Equal("Anna", back.GivenName)
         Assert.Equal("Hauptstr. 1", back.AddressStreet)
@@ -75,6 +78,11 @@ Public Class MiscHelperTests
         Dim sTemp As String = gsGetTempFileByExtension(".pdf")
         Assert.EndsWith("tmp.pdf", sTemp)
         Assert.True(File.Exists(sTemp))
+    End Sub
+
+    <Fact>
+    Public Sub FileOpenReportsTheShellsError()
+        Assert.Equal(2, gFileOpen(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")))
     End Sub
 
     <Fact>

@@ -31,6 +31,14 @@ Public Class ParamStringTests
     End Sub
 
     <Fact>
+    Public Sub AValueWithTheDelimiterIsWrittenBackInQuotes()
+        Dim s As String = gsReplaceParamStrElement("Ort", "ID:=4;ZIP:=""31 234"";Name:=""Meier; Max"";Ort:=Bonn", "Kiel")
+        Assert.Equal("Meier; Max", gsParamStr("name", s))
+        Assert.Equal("Kiel", gsParamStr("ort", s))
+        Assert.Equal("pw;1", New clsDatabaseSettings(New clsDatabaseSettings("MSSQL", "srv", "sa", "pw;1", "appbox").ToString()).sPassword)
+    End Sub
+
+    <Fact>
     Public Sub CreateAndSplitAreInverse()
         Dim d As New Dictionary(Of String, String) From {{"server", "db1"}, {"user", "sa"}}
         Dim s As String = gsCreateParamStr(d)

@@ -76,10 +76,12 @@ Public Class ZipFileTests
         File.WriteAllBytes(sZip, bytes)
 
         oZip = New clsZIPFile(sZip)
+        AddHandler oZip.ZipError, Sub(sender, msg) errors.Add(msg)
         Dim sOut As String = NewFolder()
         oZip.Extract(0, sOut)
         oZip.Close()
-        Assert.NotEqual("Inhalt A", If(File.Exists(sOut & "pack\a.txt"), File.ReadAllText(sOut & "pack\a.txt"), ""))
+        Assert.Equal("ZipReader: Checksum error", errors.Last())
+        Assert.False(File.Exists(sOut & "pack\a.txt"))
 
         ' A file that is no archive of this format is reported, not read.
         Dim sBad As String = WriteFile(sDir, "bad.upk", "kein Archiv")
@@ -87,6 +89,22 @@ Public Class ZipFileTests
         Dim oBad As New clsZIPFile(sBad)
         oBad.Close()
         Assert.Null(oBad.oEntries)
+    End Sub
+
+    <Fact>
+    Public Sub AFailedAddAddsNothing()
+        Dim sDir As String = NewFolder()
+        Dim oZip As New clsZIPFile(sDir & "pack.upk", 4, FileMode.Create)
+        oZip.oAdd(WriteFile(sDir, "a.txt", "Inhalt A"))
+        oZip.oAdd(sDir & "fehlt.txt")
+        oZip.Close()
+
+        oZip = New clsZIPFile(sDir & "pack.upk")
+        Assert.Single(oZip.oEntries)
+        Dim sOut As String = NewFolder()
+        oZip.ExtractAll(sOut)
+        oZip.Close()
+        Assert.Equal("Inhalt A", File.ReadAllText(sOut & "pack\a.txt"))
     End Sub
 
 End Class
