@@ -48,7 +48,7 @@ cat > bin/Tasks/Taeglich.dtsk <<EOF
   <EndDate></EndDate>
   <DownloadNewFilesFirst>True</DownloadNewFilesFirst>
   <Recurrence Type="1"><DayInterval>1</DayInterval></Recurrence>
-  <BatchInquiryPluginTarget><PluginName>BELREVEX.Sanktionslisten.HR.Plugin</PluginName><TargetID>$hr</TargetID><Scopes /></BatchInquiryPluginTarget>
+  <BatchInquiryPluginTarget><PluginName>BELREVEX.Sanktionslisten.HR.Plugin</PluginName><TargetID>$hr</TargetID><Scopes><Employees Enabled="True" /><Applicants Enabled="True" /></Scopes></BatchInquiryPluginTarget>
 </Task>
 EOF
 mono bin/BELREVEX.Sanktionslisten.exe --diagnose
