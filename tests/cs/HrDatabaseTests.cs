@@ -92,22 +92,22 @@ namespace tests.cs
         {
             var db = Schema.Value;
             string key = "HR007_" + Guid.NewGuid().ToString("N").Substring(0, 8);
-            Assert.Equal(0, db.GetTan(key));
             Assert.Equal(1, db.GetTan(key));
-            Assert.Equal(0, db.GetTan(key + "b"));
+            Assert.Equal(2, db.GetTan(key));
+            Assert.Equal(1, db.GetTan(key + "b"));
 
             // Without the procedure the table is read and written directly.
             db.ExecuteSQL("DROP PROCEDURE stp_get_tan_value");
             try
             {
-                Assert.Equal(2, db.GetTan(key));
+                Assert.Equal(3, db.GetTan(key));
                 Assert.Equal(0, db.GetTan(key + "c"));
             }
             finally
             {
                 db.ExecuteSQL(SchemaBatches()[2]);
             }
-            Assert.Equal(3, db.GetTan(key));
+            Assert.Equal(4, db.GetTan(key));
         }
     }
 }

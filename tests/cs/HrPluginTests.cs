@@ -101,7 +101,7 @@ namespace tests.cs
 
                 plugin.ExecuteBatchInquiry(target, inquiry, "Test");
 
-                Assert.Single(Rows(db, "SELECT [TAN] FROM [HR_SANCTION_RUN] WHERE [STARTDATE] IS NOT NULL AND [ENDDATE] IS NOT NULL AND [DBKEY] = 'HR01'"));
+                Assert.Equal(1, Assert.Single(Rows(db, "SELECT [TAN] FROM [HR_SANCTION_RUN] WHERE [STARTDATE] IS NOT NULL AND [ENDDATE] IS NOT NULL AND [DBKEY] = 'HR01'"))[0]);
                 // Karl von Berg has left; employee 1 matches, employee 2 does not.
                 Assert.Equal(new[] { "1:1", "2:0" }, Rows(db, "SELECT [PANR], [INQ_STATUS] FROM [HR_SANCTION_EMP_SESSION] ORDER BY [PANR]").Select(r => $"{r[0]}:{r[1]}"));
                 // Bernd Brandt (state "Absage") is dropped by the filter before the check.
@@ -114,7 +114,7 @@ namespace tests.cs
                 Assert.Single(Rows(db, "SELECT [MAINID] FROM [HR_SANCTION_ARCHIVE] WHERE [LISTID] = 'EU' AND [MAINID] = '7'"));
 
                 // A decision of an earlier run is taken over; an archived entry newer in the list is updated.
-                db.ExecuteSQL("UPDATE [HR_SANCTION_MATCH] SET [MATCHSTATUS] = 1");
+                MatchHandler.ChangeMatchStatus(db, "tester", "1,2,3", MatchStatus.Confirmed, "");
                 db.ExecuteSQL("UPDATE [HR_SANCTION_ARCHIVE] SET [EDITDATE] = '2001-01-01', [SOURCE] = NULL");
                 plugin.ExecuteBatchInquiry(target, inquiry, "Test");
 

@@ -82,7 +82,7 @@ namespace SanctionInquiry
           this.AddApplicants();
         } // if
         // The run row is created only after the HR data is loaded, so a failed connect or
-        // authorize still reaches FinalizeSearchRun with runTan still 0.
+        // authorize still reaches FinalizeSearchRun with runTan still 0, which no run carries.
         this.logger.Debug(Resources.A8Ctotjm5aKRFWgEnrx);
         this.StartDate = DateTime.Now;
         this.InitializeSearchTables();

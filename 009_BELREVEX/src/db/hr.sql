@@ -10,7 +10,7 @@ CREATE TABLE [dbo].[TANStore](
 GO
 IF OBJECT_ID(N'[dbo].[stp_get_tan_value]') IS NOT NULL DROP PROCEDURE [dbo].[stp_get_tan_value]
 GO
--- A new key starts at 0, a known key is advanced by @increase; @retValue returns the value now stored.
+-- A new key starts at 1, a known key is advanced by @increase; @retValue returns the value now stored.
 CREATE PROCEDURE [dbo].[stp_get_tan_value]
 	@key nvarchar(100),
 	@type bigint = NULL,
@@ -22,7 +22,7 @@ BEGIN
 	IF EXISTS (SELECT 1 FROM [dbo].[TANStore] WHERE [TanKey] = @key)
 		UPDATE [dbo].[TANStore] SET [TANValue] = [TANValue] + @increase WHERE [TanKey] = @key;
 	ELSE
-		INSERT INTO [dbo].[TANStore] ([Id], [TanKey], [TANValue]) SELECT ISNULL(MAX([Id]), 0) + 1, @key, 0 FROM [dbo].[TANStore];
+		INSERT INTO [dbo].[TANStore] ([Id], [TanKey], [TANValue]) SELECT ISNULL(MAX([Id]), 0) + 1, @key, 1 FROM [dbo].[TANStore];
 	SELECT @retValue = [TANValue] FROM [dbo].[TANStore] WHERE [TanKey] = @key;
 END
 GO
