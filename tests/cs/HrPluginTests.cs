@@ -206,6 +206,21 @@ namespace tests.cs
         }
 
         [Fact]
+        public void SettingsWindowEditsTheRowSelectedByItsHeader()
+        {
+            var settings = new HRPluginSettings();
+            settings.Connections.Data.Add(Connection());
+            settings.Connections.Data.Add(new HRApisettings(HrUrl, "zweiter", "Geheim!42", "HR01", 1));
+            using (var form = new HRPluginSettingsForm(settings))
+            {
+                form.Show();
+                Application.DoEvents();
+                Field<DataGridView>(form, "grid").Rows[1].Selected = true;
+                Assert.Equal("zweiter", Field<TextEdit>(Field<hRApiConnectionEditor>(form, "editor"), "textEdit1").Text);
+            }
+        }
+
+        [Fact]
         public void PriteBexCheckTellsACompatibleFromAnIncompatibleDatabase()
         {
             var db = FreshDatabase();

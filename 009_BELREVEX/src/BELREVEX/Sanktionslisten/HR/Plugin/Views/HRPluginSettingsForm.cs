@@ -1,5 +1,4 @@
 using Belrevex.HR.Core.Models;
-using BELREVEX.Sanktionslisten.HR.Plugin.Controls;
 using BELREVEX.Sanktionslisten.HR.Plugin.Models;
 using PriteBexConnectionSetup;
 using System;
@@ -13,53 +12,40 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Views
     /// the hRApiConnectionEditor, and its PriteBex database in the PriteBexConnectionControl.
     /// "Speichern" writes the settings file.
     /// </summary>
-    public class HRPluginSettingsForm : DevExpress.XtraEditors.XtraForm
+    public partial class HRPluginSettingsForm : DevExpress.XtraEditors.XtraForm
     {
         private readonly HRPluginSettings settings;
         private readonly BindingList<HRApisettings> connections;
-        private readonly DataGridView grid = new DataGridView { Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false, SelectionMode = DataGridViewSelectionMode.FullRowSelect, MultiSelect = false };
-        private readonly hRApiConnectionEditor editor = new hRApiConnectionEditor { Dock = DockStyle.Fill };
 
         public HRPluginSettingsForm(HRPluginSettings settings)
         {
+            InitializeComponent();
             this.settings = settings;
             this.connections = new BindingList<HRApisettings>(settings.Connections.Data);
-            this.Text = "Einstellungen HR";
-            this.ClientSize = new System.Drawing.Size(820, 460);
-
-            this.grid.Columns.Add(new DataGridViewCheckBoxColumn { DataPropertyName = nameof(HRApisettings.Active), HeaderText = "Aktiv", ReadOnly = true, Width = 45 });
-            this.grid.Columns.Add(new DataGridViewTextBoxColumn { DataPropertyName = nameof(HRApisettings.Designation), HeaderText = "Bezeichnung" });
-            this.grid.Columns.Add(new DataGridViewTextBoxColumn { DataPropertyName = nameof(HRApisettings.URL), HeaderText = "URL", ReadOnly = true });
-            this.grid.Columns.Add(new DataGridViewTextBoxColumn { DataPropertyName = nameof(HRApisettings.Database), HeaderText = "Datenbank", ReadOnly = true });
-            this.grid.Columns.Add(new DataGridViewTextBoxColumn { DataPropertyName = nameof(HRApisettings.Mandant), HeaderText = "Mandant", ReadOnly = true });
             this.grid.DataSource = this.connections;
-            this.grid.SelectionChanged += (s, e) => this.ShowConnection(this.grid.CurrentRow?.DataBoundItem as HRApisettings);
+            this.tabPriteBex.Controls.Add(new PriteBexConnectionControl(settings.PriteBex) { Dock = DockStyle.Fill });
+        }
 
-            var add = new Button { Text = "Neu", Dock = DockStyle.Left };
-            add.Click += (s, e) => this.connections.Add(new HRApisettings { Active = true, Index = this.connections.Count });
-            var remove = new Button { Text = "Löschen", Dock = DockStyle.Left };
-            remove.Click += (s, e) => { if (this.grid.CurrentRow?.DataBoundItem is HRApisettings c) this.connections.Remove(c); };
-            var gridButtons = new Panel { Dock = DockStyle.Bottom, Height = 28 };
-            gridButtons.Controls.AddRange(new Control[] { remove, add });
+        /// <summary>
+        /// The connection of the selected row, however it was selected (a cell or the row header).
+        /// </summary>
+        private HRApisettings SelectedConnection => this.grid.SelectedRows.Count > 0 ? this.grid.SelectedRows[0].DataBoundItem as HRApisettings : null;
 
-            var split = new SplitContainer { Dock = DockStyle.Fill };
-            this.Load += (s, e) => split.SplitterDistance = 360;
-            split.Panel1.Controls.AddRange(new Control[] { this.grid, gridButtons });
-            split.Panel2.Controls.Add(this.editor);
-            var tabs = new TabControl { Dock = DockStyle.Fill };
-            tabs.TabPages.Add(new TabPage("HR-Verbindungen"));
-            tabs.TabPages[0].Controls.Add(split);
-            tabs.TabPages.Add(new TabPage("PriteBex-Datenbank"));
-            tabs.TabPages[1].Controls.Add(new PriteBexConnectionControl(settings.PriteBex) { Dock = DockStyle.Fill });
+        private void HRPluginSettingsForm_Load(object sender, EventArgs e) => this.split.SplitterDistance = 360;
 
-            var save = new Button { Text = "Speichern", Dock = DockStyle.Right, DialogResult = DialogResult.OK };
-            save.Click += (s, e) => { this.ValidateChildren(); this.settings.Save(); };
-            var cancel = new Button { Text = "Abbrechen", Dock = DockStyle.Right, DialogResult = DialogResult.Cancel };
-            var buttons = new Panel { Dock = DockStyle.Bottom, Height = 30 };
-            buttons.Controls.AddRange(new Control[] { save, cancel });
-            this.Controls.AddRange(new Control[] { tabs, buttons });
-            this.AcceptButton = save;
-            this.CancelButton = cancel;
+        private void grid_SelectionChanged(object sender, EventArgs e) => this.ShowConnection(this.SelectedConnection);
+
+        private void addButton_Click(object sender, EventArgs e) => this.connections.Add(new HRApisettings { Active = true, Index = this.connections.Count });
+
+        private void removeButton_Click(object sender, EventArgs e)
+        {
+            if (this.SelectedConnection is HRApisettings c) this.connections.Remove(c);
+        }
+
+        private void saveButton_Click(object sender, EventArgs e)
+        {
+            this.ValidateChildren();
+            this.settings.Save();
         }
 
         /// <summary>
