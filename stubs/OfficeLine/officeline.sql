@@ -59,6 +59,25 @@ CREATE TABLE [dbo].[KHKTan] (
 	CONSTRAINT [PK_KHKTan] PRIMARY KEY CLUSTERED ([Tabelle], [Mandant])
 ) ON [PRIMARY]
 GO
+-- The next running number of a table per company in KHKTan (renralin.core DatabaseConnection.GetTan);
+-- a new key starts at @Increment.
+IF OBJECT_ID(N'[dbo].[spSysTan]') IS NOT NULL DROP PROCEDURE [dbo].[spSysTan]
+GO
+CREATE PROCEDURE [dbo].[spSysTan]
+    @Table varchar(50),
+    @Mandant smallint,
+    @Increment int = 1,
+    @Tan int OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON;
+    IF EXISTS (SELECT 1 FROM [dbo].[KHKTan] WHERE [Tabelle] = @Table AND [Mandant] = @Mandant)
+        UPDATE [dbo].[KHKTan] SET [Tan] = [Tan] + @Increment WHERE [Tabelle] = @Table AND [Mandant] = @Mandant;
+    ELSE
+        INSERT INTO [dbo].[KHKTan] ([Tabelle], [Mandant], [Tan]) VALUES (@Table, @Mandant, @Increment);
+    SELECT @Tan = [Tan] FROM [dbo].[KHKTan] WHERE [Tabelle] = @Table AND [Mandant] = @Mandant;
+END
+GO
 CREATE TABLE [dbo].[USysSetup] (
 	[Tree] [varchar](50) NOT NULL,
 	[Token] [varchar](50) NOT NULL,

@@ -318,23 +318,3 @@ CREATE TABLE [dbo].[APP_Layouts] (
     [Layout] nvarchar(max) NULL
 )
 GO
-
--- renralin.core (part 002): the next running number of a table per company, kept in the Office Line's
--- KHKTan (DatabaseConnection.GetTan); a new key starts at 0 and is raised by @Increment.
-IF OBJECT_ID(N'[dbo].[spSysTan]') IS NOT NULL DROP PROCEDURE [dbo].[spSysTan]
-GO
-CREATE PROCEDURE [dbo].[spSysTan]
-    @Table varchar(50),
-    @Mandant smallint,
-    @Increment int = 1,
-    @Tan int OUTPUT
-AS
-BEGIN
-    SET NOCOUNT ON;
-    IF EXISTS (SELECT 1 FROM [dbo].[KHKTan] WHERE [Tabelle] = @Table AND [Mandant] = @Mandant)
-        UPDATE [dbo].[KHKTan] SET [Tan] = [Tan] + @Increment WHERE [Tabelle] = @Table AND [Mandant] = @Mandant;
-    ELSE
-        INSERT INTO [dbo].[KHKTan] ([Tabelle], [Mandant], [Tan]) VALUES (@Table, @Mandant, @Increment);
-    SELECT @Tan = [Tan] FROM [dbo].[KHKTan] WHERE [Tabelle] = @Table AND [Mandant] = @Mandant;
-END
-GO

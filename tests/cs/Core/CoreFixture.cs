@@ -14,7 +14,7 @@ namespace tests.cs.Core
     /// <summary>
     /// The console's state that part 002 starts from, on the SQL Server stand-in (or the server that
     /// MSSQL_STANDIN names): the app.box database (console schema), the Office Line database (its
-    /// stand-in schema with the console schema) and an Office Line template database, connected through
+    /// stand-in schema) and an Office Line template database, connected through
     /// renralin.framework with user 7 signed in; and the framework that part 002 builds from them.
     /// </summary>
     internal static class CoreFixture
@@ -31,7 +31,7 @@ namespace tests.cs.Core
         private static Framework Create()
         {
             var app = CreateDatabase("core002_app", "001_renralinconsoleshared/src/db/base.sql");
-            CreateDatabase("core002_ol", "stubs/OfficeLine/officeline.sql", "001_renralinconsoleshared/src/db/base.sql");
+            CreateDatabase("core002_ol", "stubs/OfficeLine/officeline.sql");
             CreateDatabase("core002_global", "stubs/OfficeLine/officeline.sql")
                 .ExecuteSQL("INSERT INTO USysSetup (Tree, Token, Property, Value) VALUES ('Admin', 'Init', 'Vorlage', 'OLGlobal')");
             app.ExecuteSQL("INSERT INTO SYS_Users (UserID, LoginName, UserName, SuperUser) VALUES (7, 'tester', 'Test User', 1)");

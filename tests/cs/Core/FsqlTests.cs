@@ -102,7 +102,7 @@ namespace tests.cs.Core
             Assert.Equal(1, CoreFixture.OfficeLine.GetTan("Belege", 1));
             Assert.Equal(2, CoreFixture.OfficeLine.GetTan("Belege", 1));
             Assert.Equal(1, CoreFixture.OfficeLine.GetTan("Belege", 2));
-            Assert.Equal(0, CoreFixture.OfficeLine.ExcecuteScalar<int>("SELECT COUNT(*) FROM SYS_Tan"));
+            Assert.Equal(0, CoreFixture.OfficeLine.ExcecuteScalar<int>("SELECT COUNT(*) FROM sysobjects WHERE name = 'SYS_Tan'"));
         }
     }
 }
