@@ -62,6 +62,13 @@ namespace tests.cs
         }
 
         [Fact]
+        public void JournalLinkOnlyWithABaseUrl()
+        {
+            Assert.Equal("https://journal.example/search?reguvis_nr=R-1", Inquiry(null, "Hans Müller").SanctionLists[0].Entities[0].Header.JournalUrl);
+            Assert.Null(Inquiry(c => c.Reguvis.JournalBaseURL = "", "Hans Müller").SanctionLists[0].Entities[0].Header.JournalUrl);
+        }
+
+        [Fact]
         public void UnrelatedNameHasNoMatches()
         {
             var result = Check(Inquiry(null, "Hans Müller", "Carl Schmidt"), "Ivan Petrov");

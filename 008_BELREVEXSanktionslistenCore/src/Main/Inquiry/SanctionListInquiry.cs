@@ -80,8 +80,8 @@ namespace BELREVEX.Sanktionslisten.Core.Main.Inquiry
                 result.Add(SanctionListFileProvider.LoadFromFile(c, e));
             }
             
-            // Entries with an empty or whitespace Source get no JournalUrl.
-            var slEntries = result.SelectMany(sl => sl.Entities).Where(e => !string.IsNullOrWhiteSpace(e.Header.Source));
+            // Entries with an empty or whitespace Source, and all entries without a JournalBaseURL, get no JournalUrl.
+            var slEntries = result.SelectMany(sl => sl.Entities).Where(e => !string.IsNullOrWhiteSpace(c.JournalBaseURL) && !string.IsNullOrWhiteSpace(e.Header.Source));
             foreach (var slEntry in slEntries)
             {
                 slEntry.Header.JournalUrl = CreateJournalLink(c.JournalBaseURL, slEntry.Header.Source);
