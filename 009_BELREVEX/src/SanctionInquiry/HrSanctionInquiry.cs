@@ -373,7 +373,7 @@ namespace SanctionInquiry
         {
           builder.Append(item.Matchcode + Resources.AE4CM6GR8cLhAThmQ5P + item.Result.Elapsed.ToString());
           builder.AppendLine(Resources.APGEKILMaCgbs2Wwb6f + item.Result.Status.ToString());
-          foreach (var match in item.Result.Matches ?? new List<SanctionListMatch>())
+          foreach (var match in item.Result.Matches)
           {
             builder.AppendLine($"{match.SearchNameField} {match.SearchName} {match.MatchScore} {match.MatchName}");
           }
