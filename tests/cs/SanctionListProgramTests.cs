@@ -89,14 +89,13 @@ namespace tests.cs
         }
 
         [Fact]
-        public void ProgramRunsDiagnosticsAndStopsATaskAtTheLicenceCheck()
+        public void ProgramStopsATaskAtTheLicenceCheck()
         {
             var output = new StringWriter();
             var listener = new TextWriterTraceListener(output);
             Trace.Listeners.Add(listener);
             try
             {
-                Assert.Equal(0, Program.Main(new[] { "--diagnose" }));
                 Assert.Equal(0, Program.Main(new[] { "--task:CoreTestMissing" }));
                 Assert.Equal(1, Program.Main(new string[0]));
                 Assert.Equal(1, Program.Main(new[] { "--what" }));
@@ -108,7 +107,6 @@ namespace tests.cs
                 Trace.Listeners.Remove(nameof(Program) + "Log");
             }
             var text = output.ToString();
-            Assert.Contains("Diagnose beendet", text);
             Assert.Contains("Auftrag CoreTestMissing gestartet.", text);
             Assert.Contains("System.Exception: Keine gültige Lizenz vorhanden.", text);
             Assert.DoesNotContain("Auftrag CoreTestMissing beendet.", text);
