@@ -82,7 +82,7 @@ namespace SanctionInquiry
           this.AddApplicants();
         } // if
         // The run row is created only after the HR data is loaded, so a failed connect or
-        // authorize still reaches FinalizeSearchRun with runTan still 0.
+        // authorize still reaches FinalizeSearchRun with runTan still 0, which no run carries.
         this.logger.Debug(Resources.A8Ctotjm5aKRFWgEnrx);
         this.StartDate = DateTime.Now;
         this.InitializeSearchTables();
@@ -373,7 +373,7 @@ namespace SanctionInquiry
         {
           builder.Append(item.Matchcode + Resources.AE4CM6GR8cLhAThmQ5P + item.Result.Elapsed.ToString());
           builder.AppendLine(Resources.APGEKILMaCgbs2Wwb6f + item.Result.Status.ToString());
-          foreach (var match in item.Result.Matches ?? new List<SanctionListMatch>())
+          foreach (var match in item.Result.Matches)
           {
             builder.AppendLine($"{match.SearchNameField} {match.SearchName} {match.MatchScore} {match.MatchName}");
           }
