@@ -9,37 +9,15 @@ Imports bravovel.globals.win.database
 ''' und prüft sie mit der Prüfabfrage.
 ''' </summary>
 Public Class frmNewDatabase
-    Inherits Form
     Implements INewDatabaseForm
 
     Private ReadOnly msProofQuery As String
     Private ReadOnly msInitSQLScript As String
 
-    Private ReadOnly txtServer As New TextBox With {.Dock = DockStyle.Fill}
-    Private ReadOnly txtUser As New TextBox With {.Dock = DockStyle.Fill}
-    Private ReadOnly txtPassword As New TextBox With {.Dock = DockStyle.Fill, .UseSystemPasswordChar = True}
-    Private ReadOnly txtDatabase As New TextBox With {.Dock = DockStyle.Fill}
-    Private WithEvents cmdOK As New Button With {.Text = "Anlegen", .AutoSize = True}
-    Private ReadOnly cmdCancel As New Button With {.Text = "Abbrechen", .AutoSize = True, .DialogResult = DialogResult.Cancel}
-
     Public Sub New(ByVal sProofQuery As String, ByVal sInitSQLScript As String)
+        InitializeComponent()
         msProofQuery = sProofQuery
         msInitSQLScript = sInitSQLScript
-        Dim oLayout As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2}
-        oLayout.ColumnStyles.Add(New ColumnStyle(SizeType.AutoSize))
-        oLayout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100))
-        For Each oPair In {({"Server", txtServer}), ({"Benutzer", txtUser}), ({"Kennwort", txtPassword}), ({"Neue Datenbank", txtDatabase})}
-            oLayout.Controls.Add(New Label With {.Text = CStr(oPair(0)), .AutoSize = True, .Anchor = AnchorStyles.Left})
-            oLayout.Controls.Add(CType(oPair(1), Control))
-        Next
-        Dim oButtons As New FlowLayoutPanel With {.AutoSize = True}
-        oButtons.Controls.AddRange({cmdOK, cmdCancel})
-        oLayout.Controls.Add(oButtons, 1, 4)
-        Controls.Add(oLayout)
-        Text = "Neue Datenbank"
-        ClientSize = New Size(400, 170)
-        AcceptButton = cmdOK
-        CancelButton = cmdCancel
     End Sub
 
     Public ReadOnly Property Server As String Implements INewDatabaseForm.Server

@@ -6,10 +6,10 @@ Imports bravovel.globals.win.database.dialogs
 ''' Serverdaten-Dialog für SQL Server: liest die Datenbanken des Servers aus sys.databases.
 ''' </summary>
 Public Class frmSQLServerdaten
-    Inherits frmSQLServerdatenBase
 
     Public Sub New(ByVal oDatabaseEngine As clsDatabaseEngine, ByVal oDatabaseConnector As IDatabaseConnector)
         MyBase.New(oDatabaseEngine, oDatabaseConnector)
+        InitializeComponent()
     End Sub
 
     Protected Overrides Function oReadDatabases() As List(Of String)

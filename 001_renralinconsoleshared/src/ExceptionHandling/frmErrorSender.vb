@@ -7,27 +7,13 @@ Namespace ExceptionHandling
     ''' Bugtracker. Schlägt das fehl, wird der Bericht in eine Datei im Temp-Ordner geschrieben.
     ''' </summary>
     Friend Class frmErrorSender
-        Inherits Form
 
         Private mScoutSettings As IBugScoutSettings
-        Friend WithEvents txtName As New TextBox With {.Name = "txtName", .Location = New Point(12, 28), .Width = 400}
-        Friend WithEvents txtDescription As New TextBox With {.Name = "txtDescription", .Location = New Point(12, 76), .Size = New Size(400, 120), .Multiline = True, .ScrollBars = ScrollBars.Vertical}
-        Friend WithEvents cmdSend As New Button With {.Name = "cmdSend", .Text = "Senden", .Location = New Point(256, 208)}
-        Private WithEvents cmdCancel As New Button With {.Name = "cmdCancel", .Text = "Abbrechen", .Location = New Point(337, 208), .DialogResult = DialogResult.Cancel}
 
         Public Sub New(ByVal scoutSettings As IBugScoutSettings)
+            InitializeComponent()
             mScoutSettings = scoutSettings
             Text = My.Resources.strings.renralinFehlerbericht
-            FormBorderStyle = FormBorderStyle.FixedDialog
-            StartPosition = FormStartPosition.CenterParent
-            MinimizeBox = False
-            MaximizeBox = False
-            ClientSize = New Size(424, 243)
-            Controls.AddRange(New Control() {
-                New Label With {.Text = "Ihr Name:", .Location = New Point(12, 10), .AutoSize = True}, txtName,
-                New Label With {.Text = "Was haben Sie zuletzt getan?", .Location = New Point(12, 58), .AutoSize = True}, txtDescription,
-                cmdSend, cmdCancel})
-            CancelButton = cmdCancel
         End Sub
 
         ''' <summary>

@@ -8,7 +8,6 @@ Namespace database.dialogs
     ''' oReadDatabases die Datenbanken des Servers.
     ''' </summary>
     Public Class frmSQLServerdatenBase
-        Inherits Form
 
         Public Event BeforeReadDatabases(ByVal Sender As Object, ByVal Settings As clsDatabaseSettings, ByVal Databases As List(Of String))
         Public Event ValidateDatabaseConnection(ByVal Sender As Object, ByVal Settings As clsDatabaseSettings, ByRef ValidationResult As Boolean)
@@ -18,26 +17,10 @@ Namespace database.dialogs
         Private moDatabaseSettings As clsDatabaseSettings
         Private mbShowing As Boolean
 
-        Protected WithEvents cboServer As New ComboBox With {.Dock = DockStyle.Fill}
-        Protected WithEvents txtUser As New TextBox With {.Dock = DockStyle.Fill}
-        Protected WithEvents txtPassword As New TextBox With {.Dock = DockStyle.Fill, .UseSystemPasswordChar = True}
-        Protected WithEvents cboDatabase As New ComboBox With {.Dock = DockStyle.Fill}
-        Protected WithEvents cmdTest As New Button With {.Text = "Verbindung testen", .AutoSize = True}
-
         Public Sub New(ByVal oDatabaseEngine As clsDatabaseEngine, ByVal oDatabaseConnector As IDatabaseConnector)
+            InitializeComponent()
             moDatabaseEngine = oDatabaseEngine
             moDatabaseConnector = oDatabaseConnector
-            Dim oLayout As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2}
-            oLayout.ColumnStyles.Add(New ColumnStyle(SizeType.AutoSize))
-            oLayout.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100))
-            For Each oPair In {({"Server", cboServer}), ({"Benutzer", txtUser}), ({"Kennwort", txtPassword}), ({"Datenbank", cboDatabase})}
-                oLayout.Controls.Add(New Label With {.Text = CStr(oPair(0)), .AutoSize = True, .Anchor = AnchorStyles.Left})
-                oLayout.Controls.Add(CType(oPair(1), Control))
-            Next
-            oLayout.Controls.Add(cmdTest, 1, 4)
-            Controls.Add(oLayout)
-            Text = "SQL-Server"
-            ClientSize = New Size(400, 160)
             oDatabaseSettings = New clsDatabaseSettings(oDatabaseConnector.sDatabaseSystem, "", "", "", "")
         End Sub
 
