@@ -55,6 +55,9 @@ Public Module Program
             Return Nothing
         End If
         Call New LoginHandler().Login()
+        ' Forms are translated from SYS_SprachenControls into the language set for the user.
+        clsResourceManagerProvider.ResourceManagerType = GetType(clsResourceManager)
+        clsResourceReader.GetInstance().gSetCultureByKey(gsGetRegistry(goUserData.UserID, , "System", "UserGrundlagen", "Sprache", "CultureKey", "(none)"))
         CheckPromotionCodes()
         Call New PluginUpdateTimeManager().CheckUpdateState()
 
