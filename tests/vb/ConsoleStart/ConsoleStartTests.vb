@@ -32,11 +32,17 @@ Namespace ConsoleStart
             oMaster.bExecSQL("IF DB_ID('renralin_console_start') IS NOT NULL DROP DATABASE renralin_console_start")
             oMaster.bExecSQL("CREATE DATABASE renralin_console_start")
             oMaster.Close()
-            ' Only the user table, with the operating-system login as user: the console makes the rest.
+            ' Only the user, registry and language tables, with the operating-system login as user
+            ' and English as its language: the console makes the rest.
             Dim oSettings As New clsDatabaseSettings(sServer & ";ServerSystem:=MSSQL;Database:=renralin_console_start;")
             Dim oApp As New clsDatabaseConnection(New clsMSSQLConnector, oSettings.ToString(), True)
-            Assert.True(oApp.bExecSQL(Regex.Split(File.ReadAllText(Path.Combine(sBin, "db", "base.sql")), "^\s*GO\s*$", RegexOptions.Multiline).First(Function(b) b.Contains("[dbo].[SYS_Users]"))))
+            For Each sTable In {"SYS_Users", "APP_Registry", "SYS_Sprachen", "SYS_SprachenControls"}
+                Assert.True(oApp.bExecSQL(Regex.Split(File.ReadAllText(Path.Combine(sBin, "db", "base.sql")), "^\s*GO\s*$", RegexOptions.Multiline).First(Function(b) b.Contains("[dbo].[" & sTable & "]"))))
+            Next
             Assert.True(oApp.bExecSQL("INSERT INTO SYS_Users (UserID, LoginName, GlobalRights) VALUES (1, @Login, 2)", {New SqlParameter("@Login", Environment.UserName)}, Nothing))
+            Assert.True(oApp.bExecSQL("INSERT INTO SYS_Sprachen (CultureKey, Culture) VALUES ('EN', 'en-US')"))
+            Assert.True(oApp.bExecSQL("INSERT INTO SYS_SprachenControls (Form, Property, CultureKey, Value, Aktiv) VALUES ('renralin.console.shared.frmDokumentNeu', '$this.Text', 'EN', 'Add document', -1)"))
+            Assert.True(oApp.bExecSQL("INSERT INTO APP_Registry (Token, Property, UserID, Station, RootKey, Section, Class, [Key], Value) VALUES ('1\*\System\UserGrundlagen', 'Sprache\CultureKey', 1, '*', 'System', 'UserGrundlagen', 'Sprache', 'CultureKey', 'EN')"))
             oApp.Close()
             Dim sConfig As String = Path.Combine(Path.GetTempPath(), "renralin_console_start.cfg")
             Assert.True(New clsSettings With {.oDatabaseSettings = oSettings, .gsConfigName = "Start"}.SaveFile(sConfig))
@@ -64,6 +70,8 @@ Namespace ConsoleStart
             Try
                 StartedConsole_OpensEntryInWindow_AndCloses(oMain)
             Finally
+                clsResourceManagerProvider.ResourceManagerType = GetType(System.ComponentModel.ComponentResourceManager)
+                clsResourceReader.GetInstance().gSetCulture("de-DE")
                 goApplicationMainForm = Nothing
                 clsPluginServices.GetInstance().Clear()
                 goSettings = oGlobals(0) : goData.oAppData = oGlobals(1) : goData.oOLData = oGlobals(2) : goUserData = oGlobals(4)
@@ -79,20 +87,25 @@ Namespace ConsoleStart
             Assert.Same(oMain, goApplicationMainForm)
             Assert.True(goData.oAppData.bExistsTable("APP_Favorites"))
             Assert.Equal(1, New LoginHandler().GetNumberOfLogins("renralin.console"))
-            Dim oBasics = goMenu.Sections.Single(Function(s) s.Key = "Basis")
-            Assert.Equal({"Auswahllisten", "Dokumente", "Zeiten", "Freifelder", "Benutzer auswählen", "Startseite"}, oBasics.MenuItems.Select(Function(i) i.Text))
-            Assert.Equal(4, goMenu.Sections.Single(Function(s) s.Key = "Administration").MenuItems.Count)
+            ' Forms are translated into the signed-in user's language.
+            Assert.Same(GetType(clsResourceManager), clsResourceManagerProvider.ResourceManagerType)
+            Assert.Equal({"EN", "en-US"}, {clsResourceReader.GetInstance().sCultureKey, Threading.Thread.CurrentThread.CurrentUICulture.Name})
+            Assert.Equal("Add document", New clsResourceManager(GetType(frmDokumentNeu)).GetString("$this.Text"))
+            Assert.Equal({"Auswahllisten", "Dokumente", "Zeiten", "Freifelder Adressen", "Freifelder Artikel", "Startseite", "Browser"},
+                         goMenu.Sections.Single(Function(s) s.Key = "Basis").MenuItems.Select(Function(i) i.Text))
+            Dim oAdministration = goMenu.Sections.Single(Function(s) s.Key = "Administration")
+            Assert.Equal(4, oAdministration.MenuItems.Count)
 
             oMain.Show()
-            oMain.RunMenuItem(oBasics.MenuItems(0))
+            oMain.RunMenuItem(oAdministration.MenuItems(0))
             Dim oForm As Form = oMain.Forms.Single()
-            Assert.IsType(Of frmPickList)(oForm)
+            Assert.Equal("AdminMenuView", oForm.Name)
             Assert.True(oMain.Contains(oForm) AndAlso oForm.Visible)
-            Assert.Equal(1, New LoginHandler().GetNumberOfLogins("renralin.plugins.console.basics"))
+            Assert.Equal(1, New LoginHandler().GetNumberOfLogins("renralin.plugins.console.administration"))
 
             oMain.Close()
             Assert.Empty(oMain.Forms)
-            Assert.Equal(0, New LoginHandler().GetNumberOfLogins("renralin.console") + New LoginHandler().GetNumberOfLogins("renralin.plugins.console.basics"))
+            Assert.Equal(0, New LoginHandler().GetNumberOfLogins("renralin.console") + New LoginHandler().GetNumberOfLogins("renralin.plugins.console.administration"))
         End Sub
 
     End Class
