@@ -6,8 +6,9 @@
 # console creates the rest of its schema. Its registry names the Office Line database
 # ${CONSOLE_DATABASE}_ol (made afresh from stubs/OfficeLine/officeline.sql), the start page
 # $CONSOLE_START_PAGE (default: a page of the HR API stand-in, which it starts), the text editor for
-# .txt documents, the address free fields shown, and the user's language $CONSOLE_LANGUAGE (a
-# CultureKey of SYS_Sprachen; it holds EN with English captions of the new-document dialog).
+# .txt documents, the address free fields shown, a pick list group "Anrede", and the user's language
+# $CONSOLE_LANGUAGE (a CultureKey of SYS_Sprachen; it holds EN with English captions of the
+# new-document dialog).
 # With CONSOLE_DISPLAY set, the console opens on that display instead of Xvfb.
 set -eu
 root=$(cd "$(dirname "$0")/.." && pwd)
@@ -27,7 +28,7 @@ master.bExecSQL("IF DB_ID('"'$db'"') IS NOT NULL DROP DATABASE '"$db"'", ref err
 master.bExecSQL("CREATE DATABASE '"$db"'", ref err);
 var settings = new bravovel.globals.shared.Database.clsDatabaseSettings(server + ";ServerSystem:=MSSQL;Database:='"$db"';");
 var app = new bravovel.globals.shared.Database.clsDatabaseConnection(new bravovel.globals.shared.database.connectors.mssql.clsMSSQLConnector(), settings.ToString());
-var tables = new[] { "SYS_Users", "APP_Registry", "SYS_Sprachen", "SYS_SprachenControls" };
+var tables = new[] { "SYS_Users", "APP_Registry", "APP_Gruppen", "SYS_Sprachen", "SYS_SprachenControls" };
 foreach (var block in System.Text.RegularExpressions.Regex.Split(System.IO.File.ReadAllText("db/base.sql"), @"^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline).Where(b => tables.Any(t => b.Contains("CREATE TABLE [dbo].[" + t + "]"))))
     if (!app.bExecSQL(block, ref err)) { Console.Error.WriteLine(err); Environment.Exit(1); }
 var login = new System.Data.SqlClient.SqlParameter("@Login", Environment.UserName);
@@ -58,6 +59,10 @@ foreach (var caption in new[] { "$this.Text=Add document", "UltraTab1.Text=New d
     app.bExecSQL("INSERT INTO SYS_SprachenControls (Form, Property, CultureKey, Value, Aktiv) VALUES (@Form, @Property, @Key, @Value, -1)",
         new System.Data.Common.DbParameter[] { new System.Data.SqlClient.SqlParameter("@Form", "renralin.console.shared.frmDokumentNeu"), new System.Data.SqlClient.SqlParameter("@Property", caption.Split(new[] { (char)61 }, 2)[0]),
                                                new System.Data.SqlClient.SqlParameter("@Key", "EN"), new System.Data.SqlClient.SqlParameter("@Value", caption.Split(new[] { (char)61 }, 2)[1]) }, ref err);
+// A pick list group, as the setup assistants make them.
+foreach (var item in new[] { "Herr", "Frau" })
+    app.bExecSQL("INSERT INTO APP_Gruppen (GroupName, Item, Value) VALUES (@Group, @Item, @Item)",
+        new System.Data.Common.DbParameter[] { new System.Data.SqlClient.SqlParameter("@Group", "Anrede"), new System.Data.SqlClient.SqlParameter("@Item", item) }, ref err);
 if (registry.Contains(false)) { Console.Error.WriteLine(err); Environment.Exit(1); }
 var config = new renralin.console.shared.clsSettings { oDatabaseSettings = settings, gsConfigName = "app.box Konsole" };
 Environment.Exit(config.SaveFile("cfg/console.cfg") ? 0 : 1);
