@@ -1,19 +1,21 @@
 #!/usr/bin/env bash
 # Starts the app.box console (bin/renralin.console.exe, built by `dotnet build Solution.slnx`) under
 # Xvfb against the SQL Server stand-in. It makes a fresh database $CONSOLE_DATABASE (default
-# renralin_console) holding only the console's user, registry and language tables (from
+# renralin_console) holding only the console's user, registry, pick list and language tables (from
 # db/base.sql) with the operating-system login as user 1, and bin/cfg/console.cfg for it; the
 # console creates the rest of its schema. Its registry names the Office Line database
 # ${CONSOLE_DATABASE}_ol (made afresh from stubs/OfficeLine/officeline.sql), the start page
-# $CONSOLE_START_PAGE (default: a page of the HR API stand-in, which it starts), the text editor for
-# .txt documents, the address free fields shown, a pick list group "Anrede", and the user's language
-# $CONSOLE_LANGUAGE (a CultureKey of SYS_Sprachen; it holds EN with English captions of the
-# new-document dialog).
+# $CONSOLE_START_PAGE (default: a page of the HR API stand-in, which it starts), the document
+# library folder $CONSOLE_LIBRARY (default bin/Bibliothek), the text editor for .txt documents, the
+# address free fields shown, a pick list group "Anrede", and the user's language $CONSOLE_LANGUAGE
+# (a CultureKey of SYS_Sprachen; it holds EN with English captions of the new-document dialog).
 # With CONSOLE_DISPLAY set, the console opens on that display instead of Xvfb.
 set -eu
 root=$(cd "$(dirname "$0")/.." && pwd)
 db=${CONSOLE_DATABASE:-renralin_console}
 page=${CONSOLE_START_PAGE:-}
+library=${CONSOLE_LIBRARY:-$root/bin/Bibliothek}
+mkdir -p "$library"
 "$root/stubs/SqlServer/start.sh"
 [ -n "$page" ] || { page=http://127.0.0.1:${HRAPI_PORT:-18080}/base/getversion; "$root/stubs/HrApi/start.sh"; }
 cd "$root/bin"
@@ -50,6 +52,7 @@ var registry = new[] {
     renralin.framework.mdlGlobalRegistry.gbWriteRegistry("OLDB", "Password", crypto.Encrypt(settings.sPassword)),
     renralin.framework.mdlGlobalRegistry.gbWriteRegistry("System", "Konsole", "Startseite", "URL", "'"$page"'"),
     renralin.framework.mdlGlobalRegistry.gbWriteRegistry("System", @"Dokumente\Editoren", "clsDocument", ".txt", "Texteditor"),
+    renralin.framework.mdlGlobalRegistry.gbWriteRegistry("System", "DocumentPath", "LibraryDocument", "Path", "'"$library"'"),
     renralin.framework.mdlGlobalRegistry.gbWriteRegistry("System", @"OLViewer\BDF\USER_Branche", "Freifeld", "Anzeigen", "-1"),
     renralin.framework.mdlGlobalRegistry.gbWriteRegistry("System", @"OLViewer\BDF\USER_Stammkunde", "Freifeld", "Anzeigen", "-1"),
     renralin.framework.mdlGlobalRegistry.gbWriteRegistry(1, "*", "System", "UserGrundlagen", "Sprache", "CultureKey", "'"${CONSOLE_LANGUAGE:-(none)}"'"),
