@@ -66,7 +66,18 @@ namespace Mono.WebKit
         public bool Back() { return false; }
         public bool Forward() { return false; }
         public void Home() { }
-        public void Reload() { if (current != null) Go(current); }
+        /// <summary>
+        /// Fetches the current page again. As with a real engine a reload is no new navigation: it
+        /// reports only the finished load, nothing the control could cancel or take as navigated.
+        /// Mono's WinForms reloads whenever the control's Enabled state changes (Control.OnEnabledChanged
+        /// calls Refresh), as when a modal dialog disables the windows below it.
+        /// </summary>
+        public void Reload()
+        {
+            if (current == null) return;
+            page = Fetch(current);
+            LoadFinished?.Invoke(this, new LoadFinishedEventArgs(current));
+        }
         public void Reload(ReloadOption option) { Reload(); }
         public void Stop() { }
         public void Go(int index) { }
@@ -79,18 +90,23 @@ namespace Mono.WebKit
             var started = new LoadStartedEventArgs(url, "");
             LoadStarted?.Invoke(this, started);
             if (started.Cancel) return;
-            try
-            {
-                using (var client = new WebClient { Encoding = System.Text.Encoding.UTF8 })
-                    page = url.StartsWith("about:", StringComparison.OrdinalIgnoreCase) ? "" : client.DownloadString(url);
-            }
-            catch (WebException)
-            {
-                page = "";
-            }
+            page = Fetch(url);
             current = url;
             LoadCommited?.Invoke(this, new LoadCommitedEventArgs(url));
             LoadFinished?.Invoke(this, new LoadFinishedEventArgs(url));
+        }
+
+        private static string Fetch(string url)
+        {
+            try
+            {
+                using (var client = new WebClient { Encoding = System.Text.Encoding.UTF8 })
+                    return url.StartsWith("about:", StringComparison.OrdinalIgnoreCase) ? "" : client.DownloadString(url);
+            }
+            catch (WebException)
+            {
+                return "";
+            }
         }
     }
 }

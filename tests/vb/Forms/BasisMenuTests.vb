@@ -144,6 +144,14 @@ Namespace Forms
                 ' The browser, with its address bar for typed addresses, begins at the start page.
                 Assert.True(Assert.IsType(Of frmBrowser)(oRun("Browser")).UrlVisible)
                 Assert.True(bWaitFor(Function() lsRequests.Count = 2))
+                ' A dialog disables the window below it, and Mono's control reloads the start page then;
+                ' that is no link followed, so no browser window opens.
+                OnDialog("frmPickList", Function(d)
+                                            d.Close()
+                                            Return True
+                                        End Function)
+                oRun("Auswahllisten")
+                Assert.Equal(2, Application.OpenForms.OfType(Of frmBrowser).Count)
             Finally
                 oListener.Close()
                 Environment.SetEnvironmentVariable("MONO_BROWSER_ENGINE", Nothing)
