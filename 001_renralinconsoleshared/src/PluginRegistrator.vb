@@ -186,7 +186,7 @@ Public Class PluginRegistrator
     ''' file name, which is the key DeletePlugin uses to remove them again.
     ''' </summary>
     Private Function SaveFiles(plugin As clsAvailablePlugin, dependencies As IEnumerable(Of String)) As IEnumerable(Of String)
-        Dim assemblyFile As String = plugin.FileName
+        Dim assemblyFile As String = plugin.AssemblyPath
 
         Dim errorMessage As String = SaveFile(assemblyFile, Nothing)
         Dim errorMessages As New List(Of String)

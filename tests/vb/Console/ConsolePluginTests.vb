@@ -9,7 +9,7 @@ Namespace ConsoleShared
     ''' <summary>Plugins registered in and loaded from the console database (part 001).</summary>
     Public Class ConsolePluginTests
         Private ReadOnly msBin As String = Path.GetDirectoryName(GetType(ConsolePluginTests).Assembly.Location)
-        Private ReadOnly msPlugin As String = Path.Combine(msBin, "renralin.plugins.console.TestPlugin.dll")
+        Private ReadOnly msPlugin As String = PluginServicesTests.TestPluginFile
 
         Public Sub New()
             Prepare()

@@ -9,7 +9,6 @@ Namespace ConsoleShared
 
     ''' <summary>Licences and plugin packages installed into the console database.</summary>
     Public Class InstallTests
-        Private ReadOnly msBin As String = Path.GetDirectoryName(GetType(InstallTests).Assembly.Location)
         Private Const msLicense As String = "<license><module>renralin.plugins.console.TestPlugin</module><clients>{0}</clients></license>"
 
         Public Sub New()
@@ -35,7 +34,7 @@ Namespace ConsoleShared
             Dim sPackage As String = Path.Combine(Path.GetTempPath(), "p001_" & Guid.NewGuid.ToString("N") & ".zip")
             Dim sDir As String = "renralin.plugins.console.TestPlugin/"
             Using oZip As New ZipOutputStream(File.Create(sPackage))
-                For Each oEntry In {New With {.Name = "renralin.plugins.console.TestPlugin.dll", .Data = File.ReadAllBytes(Path.Combine(msBin, "renralin.plugins.console.TestPlugin.dll"))},
+                For Each oEntry In {New With {.Name = "renralin.plugins.console.TestPlugin.dll", .Data = File.ReadAllBytes(PluginServicesTests.TestPluginFile)},
                                     New With {.Name = "licenses.xml", .Data = Text.Encoding.UTF8.GetBytes(String.Format(msLicense, 1))},
                                     New With {.Name = "Tabellen.sql", .Data = Text.Encoding.UTF8.GetBytes("CREATE TABLE TST_Paket (ID int NOT NULL)" & vbLf & "GO" & vbLf & "INSERT INTO TST_Paket (ID) VALUES (1)")}}
                     oZip.PutNextEntry(New ZipEntry(sDir & oEntry.Name))
@@ -43,8 +42,6 @@ Namespace ConsoleShared
                 Next
             End Using
             goData.oAppData.bExecSQL("DROP TABLE IF EXISTS TST_Paket")
-            ' Loaded from bin first, so the plugin stays loadable once the installation folder is gone.
-            Reflection.Assembly.Load(Reflection.AssemblyName.GetAssemblyName(Path.Combine(msBin, "renralin.plugins.console.TestPlugin.dll")))
             Try
                 Assert.True(clsInstallPackage.GetInstance().InstallPackage(sPackage))
 

@@ -8,7 +8,7 @@ Namespace ConsoleShared
 
     ''' <summary>A plugin's menu read from the plugin and from the database, and a broadcast message.</summary>
     Public Class MenuTests
-        Private ReadOnly msPlugin As String = Path.Combine(Path.GetDirectoryName(GetType(MenuTests).Assembly.Location), "renralin.plugins.console.TestPlugin.dll")
+        Private ReadOnly msPlugin As String = PluginServicesTests.TestPluginFile
         Private ReadOnly moPlugin As clsAvailablePlugin
 
         Public Sub New()

@@ -28,7 +28,12 @@ End Namespace
 
 ''' <summary>Part 004: loading, initialising, licensing and messaging console plugins.</summary>
 Public Class PluginServicesTests
-    Private ReadOnly msFile As String = Path.Combine(Path.GetDirectoryName(GetType(PluginServicesTests).Assembly.Location), "renralin.plugins.console.TestPlugin.dll")
+    ''' <summary>
+    ''' The test plugin, built outside the program's folder bin/ (into PluginsInterface/TestPlugin/bin), and
+    ''' loaded beforehand: the console finds its plugins' assemblies by name in its own folder.
+    ''' </summary>
+    Friend Shared ReadOnly TestPluginFile As String = Reflection.Assembly.LoadFrom(Path.Combine(Path.GetDirectoryName(Path.GetDirectoryName(GetType(PluginServicesTests).Assembly.Location)), "tests", "vb", "PluginsInterface", "TestPlugin", "bin", "renralin.plugins.console.TestPlugin.dll")).Location
+    Private ReadOnly msFile As String = TestPluginFile
     Private ReadOnly moServices As clsPluginServices = clsPluginServices.GetInstance()
     Private ReadOnly moErrors As New List(Of Exception)
 
