@@ -19,8 +19,9 @@ namespace renralin.plugins.console.administration
         public AdministrationPlugin()
         {
             MenuEntries.Add(new MenuEntry(Section, "Verwaltung") { FormKey = "adminmenu", CreateForm = () => new AdminMenuView() });
-            MenuEntries.Add(new MenuEntry(Section, "Konfiguration bearbeiten") { FormKey = "konfiguration", CreateForm = () => new frmAppKonfiguration(mdlGlobalConsole.goSettings.gsConfigFile) });
-            MenuEntries.Add(new MenuEntry(Section, "Konfigurationsassistent") { FormKey = "assistent", CreateForm = () => new frmConfigurationAssistant() });
+            // The two configuration windows finish through their DialogResult: they open as modal dialogs.
+            MenuEntries.Add(new MenuEntry(Section, "Konfiguration bearbeiten") { CommandKey = "konfiguration", ShowForm = () => ShowFormDialog(new frmAppKonfiguration(mdlGlobalConsole.goSettings.gsConfigFile)) });
+            MenuEntries.Add(new MenuEntry(Section, "Konfigurationsassistent") { CommandKey = "assistent", ShowForm = () => ShowFormDialog(new frmConfigurationAssistant()) });
             MenuEntries.Add(new MenuEntry(Section, "Plugins registrieren") { CommandKey = "registrieren", ShowForm = RegisterPlugins });
         }
 

@@ -1,4 +1,5 @@
 Imports Infragistics.Win.UltraWinTree
+Imports bravovel.globals.shared.Misc
 Imports renralin.console.plugins.interface
 Imports renralin.console.shared
 Imports renralin.console.shared.Extensions
@@ -8,8 +9,8 @@ Imports renralin.framework.navigation
 Namespace views
 
     ''' <summary>
-    ''' The console's main window: the plugin menu by section (frmPluginMenu's tree), the most used
-    ''' entries as favourites, and the plugins' forms as tabs.
+    ''' The console's main window: the plugin menu by section (frmPluginMenu's tree), the user's
+    ''' favourites and most used entries, and the plugins' forms as tabs.
     ''' </summary>
     Public Class MainView
         Inherits Form
@@ -20,6 +21,9 @@ Namespace views
         Private ReadOnly tabSections As New TabControl With {.Dock = DockStyle.Fill}
         Private ReadOnly lstFavoriten As New ListBox With {.Dock = DockStyle.Bottom, .Height = 140, .BackColor = Color.White, .DisplayMember = "Value", .ValueMember = "Key"}
         Private ReadOnly tabForms As New TabControl With {.Dock = DockStyle.Fill, .TabStop = False}
+        Private ReadOnly mnuTab As New ContextMenuStrip
+        ''' <summary>Checks for updates registered meanwhile and refreshes the favourites.</summary>
+        Private ReadOnly tmrRefresh As New Timer With {.Interval = 10000}
 
         Public Sub New()
             Name = "MainView"
@@ -33,6 +37,51 @@ Namespace views
             Controls.Add(New Splitter With {.Dock = DockStyle.Left})
             Controls.Add(pnlNavigation)
             AddHandler lstFavoriten.DoubleClick, Sub() RunMenuItem(oFindMenuItem(CStr(lstFavoriten.SelectedValue)))
+            ' A tab closes by the middle button or by "Schließen" of its right-click menu.
+            mnuTab.Items.Add("Schließen", Nothing, Sub() CloseTab(tabForms.SelectedTab))
+            AddHandler tabForms.MouseUp, AddressOf tabForms_MouseUp
+            AddHandler Application.Idle, AddressOf CloseFinishedForms
+            AddHandler tmrRefresh.Tick, AddressOf tmrRefresh_Tick
+            tmrRefresh.Start()
+        End Sub
+
+        Private Sub tabForms_MouseUp(sender As Object, e As MouseEventArgs)
+            Dim oPage As TabPage = tabForms.TabPages.Cast(Of TabPage).Where(Function(p, i) tabForms.GetTabRect(i).Contains(e.Location)).FirstOrDefault()
+            If oPage Is Nothing Then Return
+            If e.Button = MouseButtons.Middle Then
+                CloseTab(oPage)
+            ElseIf e.Button = MouseButtons.Right Then
+                tabForms.SelectedTab = oPage
+                mnuTab.Show(tabForms, e.Location)
+            End If
+        End Sub
+
+        Private Sub CloseTab(oPage As TabPage)
+            For Each oForm As Form In If(oPage?.Controls.OfType(Of Form).ToArray(), {})
+                oForm.Close()
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' A form in a tab that sets its DialogResult closes, as a dialog would; when its closing is
+        ''' cancelled, it stays open with its DialogResult reset.
+        ''' </summary>
+        Private Sub CloseFinishedForms(sender As Object, e As EventArgs)
+            For Each oForm As Form In Forms.Where(Function(f) f.DialogResult <> DialogResult.None).ToArray()
+                oForm.Close()
+                If Forms.Contains(oForm) Then oForm.DialogResult = DialogResult.None
+            Next
+        End Sub
+
+        Private Sub tmrRefresh_Tick(sender As Object, e As EventArgs)
+            ' Stopped while the update notice is shown, so that it is shown once.
+            tmrRefresh.Stop()
+            Try
+                Call New PluginUpdateTimeManager().CheckUpdateState()
+                ResetPluginFavoritsVisibility()
+            Finally
+                If Not IsDisposed Then tmrRefresh.Start()
+            End Try
         End Sub
 
         ''' <summary>
@@ -74,25 +123,43 @@ Namespace views
         End Function
 
         ''' <summary>
-        ''' Runs a menu entry's command (its plugin's form or command) and counts it for the favourites.
+        ''' Runs a menu entry's command (its plugin's form or command) and counts it for the favourites
+        ''' when it ran: its form opened, or a command of a plugin that needs no licence or has a valid one.
         ''' </summary>
         Public Sub RunMenuItem(oItem As clsMenuItem)
             Dim oCommand As clsNavigationCommand = TryCast(oItem?.Command, clsNavigationCommand)
             If oCommand Is Nothing Then Return
-            oCommand.Execute()
+            Dim oPlugin As clsAvailablePlugin = oCommand.Plugin
+            If goCreateForm(oPlugin, oCommand.CommandKey, oCommand.FormKey) Is Nothing AndAlso
+               (oCommand.FormKey <> "" OrElse oPlugin?.Plugin Is Nothing OrElse
+                (CBool(GlobalMisc.Nz(oPlugin.Plugin.goMessage(Nothing, gsIMsgLicenceRequired, Nothing, False), True)) AndAlso Not If(oPlugin.License?.bValid, False))) Then Return
             PluginFavoritsProvider.AddFavoritEntry(oCommand.Plugin.Name, oItem.Section.Key & "\" & oItem.Path, oCommand.FormKey, oItem.Text, Nothing)
         End Sub
 
         ''' <summary>
-        ''' Shows the signed-in user's most used entries; the list is hidden while there are none.
+        ''' Shows the signed-in user's favourites (APP_Favorites, added by frmPluginMenu's right click) by
+        ''' rank, then the most used entries; the list is hidden while there are none.
         ''' </summary>
         Public Sub ResetPluginFavoritsVisibility()
             Dim oParams As New Dictionary(Of String, Object) From {{"@UserID", goUserData.UserID}}
+            Dim oEntries As New List(Of KeyValuePair(Of String, String))
+            Using oTable As DataTable = goData.oAppData.GetQueryData("SELECT SectionKey, Path FROM APP_Favorites WHERE UserID = @UserID ORDER BY Rang", oParams)
+                For Each oRow As DataRow In oTable.Rows
+                    Dim sKey As String = oRow("SectionKey") & "\" & oRow("Path")
+                    Dim oItem As clsMenuItem = oFindMenuItem(sKey)
+                    If oItem IsNot Nothing Then oEntries.Add(New KeyValuePair(Of String, String)(sKey, oItem.Text))
+                Next
+            End Using
             Using oTable As DataTable = goData.oAppData.GetQueryData("SELECT MenuKey, MAX(MenuCaption) AS MenuCaption FROM SYS_FavoritesPlugins WHERE UserID = @UserID " &
                                                                      "GROUP BY MenuKey ORDER BY COUNT(*) DESC", oParams)
-                lstFavoriten.DataSource = oTable.Rows.Cast(Of DataRow).Take(10).Select(Function(r) New KeyValuePair(Of String, String)(CStr(r("MenuKey")), CStr(r("MenuCaption")))).ToList()
-                lstFavoriten.Visible = oTable.Rows.Count > 0
+                oEntries.AddRange(oTable.Rows.Cast(Of DataRow).Take(10).Select(Function(r) New KeyValuePair(Of String, String)(CStr(r("MenuKey")), CStr(r("MenuCaption")))).
+                                  Where(Function(p) Not oEntries.Any(Function(o) o.Key = p.Key)).ToList())
             End Using
+            ' Set only when changed, so that the refresh keeps the selection.
+            Dim oShown = TryCast(lstFavoriten.DataSource, List(Of KeyValuePair(Of String, String)))
+            If oShown IsNot Nothing AndAlso oShown.SequenceEqual(oEntries) Then Return
+            lstFavoriten.DataSource = oEntries
+            lstFavoriten.Visible = oEntries.Count > 0
         End Sub
 
         ''' <summary>
@@ -158,6 +225,12 @@ Namespace views
                 oForm.Close()
             Next
             Call New LoginHandler().Logout()
+        End Sub
+
+        Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+            tmrRefresh.Dispose()
+            RemoveHandler Application.Idle, AddressOf CloseFinishedForms
+            MyBase.OnFormClosed(e)
         End Sub
 
     End Class
