@@ -227,10 +227,12 @@ Namespace views
             Call New LoginHandler().Logout()
         End Sub
 
-        Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
-            tmrRefresh.Dispose()
-            RemoveHandler Application.Idle, AddressOf CloseFinishedForms
-            MyBase.OnFormClosed(e)
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then
+                tmrRefresh.Dispose()
+                RemoveHandler Application.Idle, AddressOf CloseFinishedForms
+            End If
+            MyBase.Dispose(disposing)
         End Sub
 
     End Class
