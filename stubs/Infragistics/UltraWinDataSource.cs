@@ -82,23 +82,21 @@ namespace Infragistics.Win.UltraWinDataSource
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
-    /// <summary>A row of the source; one DataRow of its table. Unset values read as Nothing.</summary>
+    /// <summary>A row of the source; one DataRow of its table. Values read back as stored (DBNull as DBNull).</summary>
     public class UltraDataRow
     {
         internal UltraDataRow(UltraDataSource source, DataRow row) { Source = source; Row = row; }
         internal UltraDataSource Source { get; }
         internal DataRow Row { get; }
 
-        public object this[string key] { get { return Read(Row[key]); } set { Row[key] = value ?? DBNull.Value; } }
-        public object this[int index] { get { return Read(Row[index]); } set { Row[index] = value ?? DBNull.Value; } }
+        public object this[string key] { get { return Row[key]; } set { Row[key] = value ?? DBNull.Value; } }
+        public object this[int index] { get { return Row[index]; } set { Row[index] = value ?? DBNull.Value; } }
         public object this[UltraDataColumn column] { get { return this[column.Key]; } set { this[column.Key] = value; } }
 
         public object GetCellValue(string key) { return this[key]; }
         public void SetCellValue(string key, object value) { this[key] = value; }
         public int Index { get { return Source.Table.Rows.IndexOf(Row); } }
         public object Tag { get; set; }
-
-        private static object Read(object value) { return value is DBNull ? null : value; }
     }
 
     public class UltraDataRowsCollection : IEnumerable
