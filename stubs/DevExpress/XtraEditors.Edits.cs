@@ -248,13 +248,21 @@ namespace DevExpress.XtraEditors
         private bool isNull;
         private bool setting;
 
-        public DateEdit() { Format = DateTimePickerFormat.Short; }
+        public DateEdit()
+        {
+            Format = DateTimePickerFormat.Short;
+            Value = System.DateTime.Today;
+            // Mono's picker reports only a day that differs from its value; an empty editor takes any picked day.
+            var calendar = typeof(DateTimePicker).GetField("month_calendar", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)?.GetValue(this) as MonthCalendar;
+            if (calendar != null) calendar.DateSelected += (s, e) => { if (isNull) Take(); };
+        }
 
         public event EventHandler EditValueChanged;
 
         public RepositoryItemDateEdit Properties => properties ?? (properties = new RepositoryItemDateEdit());
         public IStyleController StyleController { get; set; }
 
+        /// <summary>The date, or null when the editor is empty (also when DateTime is set to the null date, DateTime.MinValue).</summary>
         [Bindable(true)]
         public object EditValue
         {
@@ -265,10 +273,9 @@ namespace DevExpress.XtraEditors
                 setting = true;
                 try
                 {
-                    isNull = value == null || value is DBNull;
-                    if (!isNull) Value = Convert.ToDateTime(value, CultureInfo.CurrentCulture);
-                    Format = isNull ? DateTimePickerFormat.Custom : DateTimePickerFormat.Short;
-                    CustomFormat = isNull ? " " : null;
+                    isNull = value == null || value is DBNull || (value is DateTime d && d == DateTime.MinValue);
+                    Value = isNull ? System.DateTime.Today : Convert.ToDateTime(value, CultureInfo.CurrentCulture);
+                    ShowEmpty(isNull && !Focused);
                 }
                 finally { setting = false; }
                 if (!Equals(old, EditValue)) EditValueChanged?.Invoke(this, EventArgs.Empty);
@@ -281,12 +288,35 @@ namespace DevExpress.XtraEditors
             set => EditValue = value;
         }
 
+        private void ShowEmpty(bool empty)
+        {
+            Format = empty ? DateTimePickerFormat.Custom : DateTimePickerFormat.Short;
+            CustomFormat = empty ? " " : null;
+        }
+
+        /// <summary>The shown date becomes the value.</summary>
+        private void Take()
+        {
+            isNull = false;
+            ShowEmpty(false);
+            EditValueChanged?.Invoke(this, EventArgs.Empty);
+        }
+
+        /// <summary>An empty editor shows today's date while it has the focus, for typing over; it stays empty until a day is typed or picked.</summary>
+        protected override void OnEnter(EventArgs e) { if (isNull) ShowEmpty(false); base.OnEnter(e); }
+        protected override void OnLeave(EventArgs e) { if (isNull) ShowEmpty(true); base.OnLeave(e); }
+
+        protected override void OnKeyPress(KeyPressEventArgs e)
+        {
+            if (isNull && char.IsDigit(e.KeyChar)) Take();
+            base.OnKeyPress(e);
+        }
+
         protected override void OnValueChanged(EventArgs eventargs)
         {
             base.OnValueChanged(eventargs);
             if (setting) return;
-            if (isNull) { isNull = false; Format = DateTimePickerFormat.Short; }
-            EditValueChanged?.Invoke(this, EventArgs.Empty);
+            if (isNull) Take(); else EditValueChanged?.Invoke(this, EventArgs.Empty);
         }
 
         void ISupportInitialize.BeginInit() { }
