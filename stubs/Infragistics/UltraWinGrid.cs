@@ -848,7 +848,11 @@ namespace Infragistics.Win.UltraWinGrid
             foreach (DataGridViewRow row in SelectedRows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow).ToList())
             {
                 rows.Remove(row);
-                base.Rows.Remove(row);
+                // A bound row goes from its list (the grid follows); taking it out of the grid alone would leave the list behind the shown rows.
+                object item = row.DataBoundItem;
+                if (item is DataRowView view) view.Delete();
+                else if (item != null && BoundList != null) BoundList.Remove(item);
+                else base.Rows.Remove(row);
             }
         }
 

@@ -29,6 +29,7 @@ Namespace Forms
                                                     oFields.ClearSelection()
                                                     oFields.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(0).Value) = "USER_Gewicht").Selected = True
                                                     oFind(Of Button)(d, "cmdAdd").PerformClick()
+                                                    Assert.Equal(3, oMember(Of Infragistics.Win.UltraWinDataSource.UltraDataSource)(d, "udsFields").Rows.Count)
                                                     oFind(Of Button)(d, "cmdOK").PerformClick()
                                                     Return True
                                                 End Function)
