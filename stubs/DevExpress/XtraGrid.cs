@@ -49,14 +49,29 @@ namespace DevExpress.XtraGrid.Views.Base
         public void RestoreLayoutFromStream(Stream stream)
         {
             var layout = XElement.Load(stream);
+            var order = new List<DataGridViewColumn>();
             foreach (var saved in layout.Elements("Column").OrderBy(e => (int)e.Attribute("DisplayIndex")))
             {
                 var column = GridControl.Columns[(string)saved.Attribute("Name")];
                 if (column == null) continue;
                 column.Width = (int)saved.Attribute("Width");
                 column.Visible = (bool)saved.Attribute("Visible");
-                column.DisplayIndex = Math.Min((int)saved.Attribute("DisplayIndex"), GridControl.Columns.Count - 1);
+                order.Add(column);
             }
+            // The saved columns, then those the layout doesn't know, each moved to the end in turn.
+            order.AddRange(GridControl.Columns.Cast<DataGridViewColumn>().Except(order).OrderBy(c => c.DisplayIndex).ToList());
+            foreach (var column in order) MoveToEnd(column);
+        }
+
+        /// <summary>
+        /// Mono's grid sorts columns of equal DisplayIndex by their index, so a column given the last
+        /// one may stay in front of the last column; an index past the end puts it last there, while
+        /// WinForms on .NET takes only the last index.
+        /// </summary>
+        private void MoveToEnd(DataGridViewColumn column)
+        {
+            try { column.DisplayIndex = GridControl.Columns.Count; }
+            catch (ArgumentOutOfRangeException) { column.DisplayIndex = GridControl.Columns.Count - 1; }
         }
     }
 }

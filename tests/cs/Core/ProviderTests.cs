@@ -45,6 +45,13 @@ namespace tests.cs.Core
             }
         }
 
+        private static void MoveLast(DataGridView grid, string name)
+        {
+            var column = grid.Columns[name];
+            grid.Columns.Remove(column);
+            grid.Columns.Add(column);
+        }
+
         [Fact]
         public void LayoutProvider_SavesLoadsAndTransfersAFormAndAGrid()
         {
@@ -62,12 +69,15 @@ namespace tests.cs.Core
                 layouts.SaveLayout(grid);
                 form.Bounds = new Rectangle(50, 60, 400, 300);
                 grid.Columns["A"].Width = 120;
+                MoveLast(grid, "A");
                 layouts.SaveLayout(grid);
                 grid.Columns["A"].Width = 150;
+                MoveLast(grid, "B");
                 layouts.LoadLayout(form);
                 layouts.LoadLayout(grid);
                 Assert.Equal(new Rectangle(10, 20, 300, 200), form.Bounds);
                 Assert.Equal(120, grid.Columns["A"].Width);
+                Assert.Equal("BA", string.Concat(grid.Columns.Cast<DataGridViewColumn>().OrderBy(c => c.DisplayIndex).Select(c => c.Name)));
 
                 layouts.TransferLayout(form);
                 layouts.TransferLayout(grid);
