@@ -19,6 +19,8 @@ namespace Belrevex.MailSystem.Core
             if (!settings.SMTPActive || string.IsNullOrWhiteSpace(settings.SMTPServer))
                 throw new InvalidOperationException("Der Mailversand über SMTP ist nicht eingerichtet.");
             var encoding = string.IsNullOrWhiteSpace(settings.Encoding) ? System.Text.Encoding.UTF8 : System.Text.Encoding.GetEncoding(settings.Encoding);
+            // UTF-8 without its byte-order mark, which would otherwise begin the body of a mail with attachments.
+            if (encoding.CodePage == 65001) encoding = new System.Text.UTF8Encoding(false);
 
             using (var message = new MailMessage())
             using (var client = new SmtpClient(settings.SMTPServer, settings.SMTPPort) { EnableSsl = settings.SMTPSsl })

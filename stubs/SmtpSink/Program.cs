@@ -1,5 +1,5 @@
-// Stand-in for a mail server: a small SMTP sink on a loopback port that accepts every mail and
-// keeps it as an .eml file in a folder, for runs and tests of the product's mail sending.
+// Stand-in for a mail server: a small SMTP sink on a loopback port that accepts every mail with a
+// recipient and keeps it as an .eml file in a folder, for runs and tests of the product's mail sending.
 // Usage: SmtpSink.exe <port> <folder>
 using System;
 using System.IO;
@@ -49,6 +49,8 @@ static class Program
                         writer.WriteLine("250 OK");
                         break;
                     case "DATA":
+                        // As a mail server: no mail without a recipient.
+                        if (!envelope.ToString().Contains("X-Envelope: RCPT")) { writer.WriteLine("503 5.5.1 Error: need RCPT command"); break; }
                         writer.WriteLine("354 End data with <CR><LF>.<CR><LF>");
                         var data = new StringBuilder(envelope.ToString());
                         while ((line = reader.ReadLine()) != null && line != ".")

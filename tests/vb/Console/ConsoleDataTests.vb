@@ -78,6 +78,10 @@ Namespace ConsoleShared
             Dim sMail As String = Directory.GetFiles(sSink, "*.eml").Select(Function(f) File.ReadAllText(f)).Single(Function(t) t.Contains(sSubject))
             Assert.Contains("kunde@example.test", sMail)
             Assert.Contains("Bericht_p001.txt", sMail)
+            ' The body "Hallo" in base64, without a byte-order mark before it.
+            Assert.Contains(vbCrLf & "SGFsbG8=" & vbCrLf, sMail)
+            ' Without a recipient the mail server refuses the mail.
+            Assert.Throws(Of Exception)(Function() gbSendMail("", "Leer " & sSubject, "Hallo", oError))
         End Sub
 
         <Fact>
