@@ -23,6 +23,10 @@ Namespace Forms
             Assert.Equal(0, oGrid.Rows.Count)
 
             OnDialog("frmZeitenEintragen", Function(d)
+                                               ' Leaving the empty date keeps both dates empty.
+                                               d.ActiveControl = oFind(Of DateEdit)(d, "uccDatum")
+                                               d.ActiveControl = oFind(Of TimeSpanEdit)(d, "dteBeginn")
+                                               Assert.Null(oFind(Of DateEdit)(d, "uccDatumEnde").EditValue)
                                                oFind(Of DateEdit)(d, "uccDatum").EditValue = #2024-03-04#
                                                oFind(Of TimeSpanEdit)(d, "dteBeginn").EditValue = New TimeSpan(9, 0, 0)
                                                oFind(Of SpinEdit)(d, "txtDauer").EditValue = 45D
