@@ -103,7 +103,8 @@ namespace DevExpress.XtraGrid.Views.Grid
 
         private void Bind()
         {
-            foreach (var b in bindings) b.Control.DataBindings.Remove(b);
+            // Mono's binding keeps writing into its old row after Remove: it is stopped first.
+            foreach (var b in bindings) { b.DataSourceUpdateMode = DataSourceUpdateMode.Never; b.Control.DataBindings.Remove(b); }
             bindings.Clear();
             if (dataSource == null) return;
             foreach (var field in fields)

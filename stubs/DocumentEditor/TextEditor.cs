@@ -24,6 +24,7 @@ namespace DocumentEditor.StandIn
             {
                 var doc = new clsDocument(lDokID);
                 string file = Path.Combine(Path.GetTempPath(), "edit_" + lDokID + "_" + doc.sDateiName);
+                File.Delete(file); // a copy left by an earlier edit: the document is written afresh
                 if (!doc.bSaveDocument(file)) throw new IOException("Das Dokument " + lDokID + " konnte nicht gelesen werden.");
                 var editor = new frmTextEditor(doc.sTitel, File.ReadAllText(file, Encoding.UTF8));
                 editor.FormClosed += (s, e) =>

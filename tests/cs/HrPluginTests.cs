@@ -216,7 +216,11 @@ namespace tests.cs
                 form.Show();
                 Application.DoEvents();
                 Field<DataGridView>(form, "grid").Rows[1].Selected = true;
-                Assert.Equal("zweiter", Field<TextEdit>(Field<hRApiConnectionEditor>(form, "editor"), "textEdit1").Text);
+                var user = Field<TextEdit>(Field<hRApiConnectionEditor>(form, "editor"), "textEdit1");
+                Assert.Equal("zweiter", user.Text);
+                // A typed value reaches the picked connection alone, not the one edited before.
+                user.Text = "dritter";
+                Assert.Equal(new[] { Connection().User, "dritter" }, settings.Connections.Data.Select(c => c.User));
             }
         }
 
