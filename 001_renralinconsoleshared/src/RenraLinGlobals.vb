@@ -34,7 +34,7 @@ Public NotInheritable Class RenraLinGlobals
 
 
     ''' <summary>
-    ''' Each item pairs a unique display name with its lower-cased file path.
+    ''' Each item pairs a unique display name with its file path.
     ''' </summary>
     Public Shared Function GetConfigFilesListItems() As IEnumerable(Of clsListItem)
         Return GetConfigFiles().Select(Function(file) New clsListItem(file.Key, file.Value)).ToList()
@@ -77,7 +77,7 @@ Public NotInheritable Class RenraLinGlobals
         For Each oConfig As clsSettings In lConfigs
             ' Keys must be unique, so repeated names get a suffix: three configs named "Main"
             ' become "Main", "Main (2)" and "Main (3)". Key comparison is case-sensitive.
-            Call oConfigPathsAndNames.Add(GetFreeFileName(oConfigPathsAndNames, oConfig.gsConfigName, 1), LCase(oConfig.gsConfigFile))
+            Call oConfigPathsAndNames.Add(GetFreeFileName(oConfigPathsAndNames, oConfig.gsConfigName, 1), oConfig.gsConfigFile)
         Next
 
         Return oConfigPathsAndNames

@@ -329,8 +329,7 @@ Public Class clsZeiteintrag
         If _dauer = 0.0 Then
             sqlStr = sqlStr & "NULL, "
         Else
-            ' "F" rounds to the culture's default decimals, typically two: 1.256 becomes "1.26".
-            sqlStr = sqlStr & _dauer.ToString("F").gsFormatSQLNumString() & ", "
+            sqlStr = sqlStr & bravovel.globals.[shared].Database.gsFormatSQLNumString(_dauer) & ", "
         End If
 
         sqlStr = sqlStr & _memo.gsSQLString() & ", "
@@ -369,7 +368,7 @@ Public Class clsZeiteintrag
         If _dauer = 0.0 Then
             sqlStr = sqlStr & "Duration = " & "NULL, "
         Else
-            sqlStr = sqlStr & "Duration = " & _dauer.ToString("F").gsFormatSQLNumString() & ", "
+            sqlStr = sqlStr & "Duration = " & bravovel.globals.[shared].Database.gsFormatSQLNumString(_dauer) & ", "
         End If
 
         sqlStr = sqlStr & "Memo = " & _memo.gsSQLString & ", "
@@ -400,7 +399,7 @@ Public Class clsZeiteintrag
         If _dauer = 0.0 Then
             sqlStr = sqlStr & "Duration = " & "NULL, "
         Else
-            sqlStr = sqlStr & "Duration = " & _dauer.ToString("F").gsFormatSQLNumString() & ", "
+            sqlStr = sqlStr & "Duration = " & bravovel.globals.[shared].Database.gsFormatSQLNumString(_dauer) & ", "
         End If
 
         sqlStr = sqlStr & "Memo = " & _memo.gsSQLString & ", "
@@ -473,6 +472,13 @@ Public Class clsZeiteintrag
             RaiseEvent AfterSave(Me)
         End If
         Return bOK
+    End Function
+
+    Public Function bDelete() As Boolean
+        Dim oParam As Common.DbParameter = goData.oAppData.oDatabaseInterface.oCreateParamter
+        oParam.ParameterName = "@TimeID"
+        oParam.Value = _timeID
+        Return goData.oAppData.bExecSQL("DELETE FROM DAT_Zeiterfassung WHERE TimeID = @TimeID", {oParam}, Nothing)
     End Function
 
     Public Shared Function dtGetLastOpen() As clsZeiteintrag

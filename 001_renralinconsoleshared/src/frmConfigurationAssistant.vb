@@ -70,8 +70,11 @@ Public Class frmConfigurationAssistant
                 Case "configexistingdb"
                 Case "openconfigfile"
                     If System.IO.File.Exists(txtKonfigFile.Text) Then
-                        System.IO.File.Copy(txtKonfigFile.Text, System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Application.ExecutablePath), "cfg\" + System.IO.Path.GetFileName(txtKonfigFile.Text)))
-                        moSettings.gsConfigFile = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Application.ExecutablePath), "cfg\" + System.IO.Path.GetFileName(txtKonfigFile.Text))
+                        ' Each leave (Prev too) copies the file again, over the earlier copy; a
+                        ' file chosen in the cfg folder is used as it is.
+                        Dim sCopy As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Application.ExecutablePath), "cfg", System.IO.Path.GetFileName(txtKonfigFile.Text))
+                        If System.IO.Path.GetFullPath(txtKonfigFile.Text) <> sCopy Then System.IO.File.Copy(txtKonfigFile.Text, sCopy, True)
+                        moSettings.gsConfigFile = sCopy
                         goData.gbConnect(moSettings.oDatabaseSettings)
                     End If
                 Case "dbconnectionol"
@@ -221,7 +224,7 @@ Public Class frmConfigurationAssistant
     Private Function mbCheckOLDB() As Boolean
         Dim oDB As IDatabaseConnector
         Dim oConnect As clsDatabaseConnection
-        Dim oTripleDES As New clsTripleDES("<encryption-key>", "<encryption-iv>")
+        Dim oTripleDES As New clsTripleDES("ApplicationFramework#001", "$crypt#2")
         Dim oSettings As clsDatabaseSettings
 
         Dim sVersion As String

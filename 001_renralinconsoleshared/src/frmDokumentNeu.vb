@@ -293,9 +293,9 @@ Public Class frmDokumentNeu
             Else
                 If DialogResult = DialogResult.OK Then
                     If utcDokumentNeu.SelectedTab.TabPage Is pagNeuesDokument Then
-                        ' A new clsDocument replaces whatever was passed to the constructor, so
-                        ' the edit case also yields a fresh object.
-                        moDocument = New clsDocument
+                        ' The edit case keeps the document passed to the constructor, so it is
+                        ' saved in place.
+                        If moDocument Is Nothing Then moDocument = New clsDocument
                         moDocument.sTitel = txtTitel.Text
                         moDocument.sBeschreibung = txtBeschreibung.Text
                         moDocument.sDokNr = txtDokNr.Text

@@ -694,7 +694,7 @@ Public Class frmDokumente
 
                 If oFrm.ShowDialog = DialogResult.OK Then
                     If oFrm.oResult.bSave Then
-                        mInsertDocument(oDoc)
+                        mEinlesenDaten()
                         MessageBox.Show(AbkapselungExtensions.Translate("Die Änderungen wurden erfolgreich gespeichert!"), AbkapselungExtensions.Translate("Verweis bearbeiten"), MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
                         MessageBox.Show(AbkapselungExtensions.Translate("Die Änderungen konnten nicht gespeichert werden!"), AbkapselungExtensions.Translate("Verweis bearbeiten"), MessageBoxButtons.OK, MessageBoxIcon.Error)

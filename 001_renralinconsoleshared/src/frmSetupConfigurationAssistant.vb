@@ -110,13 +110,13 @@ Public Class frmSetupConfigurationAssistant
                 Case "openconfigfile"
                     If File.Exists(txtKonfigFile.Text) Then
                         ' Leaving this tab in either direction (Next or Prev) copies the chosen
-                        ' file into the cfg folder beside the executable. File.Copy without
-                        ' overwrite throws if a file of that name is already there, including when
-                        ' the chosen file already sits in that folder.
-                        File.Copy(txtKonfigFile.Text, Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "cfg\" & Path.GetFileName(txtKonfigFile.Text)))
+                        ' file into the cfg folder beside the executable, over an earlier copy; a
+                        ' file chosen in that folder is used as it is.
+                        Dim sCopy As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "cfg", Path.GetFileName(txtKonfigFile.Text))
+                        If Path.GetFullPath(txtKonfigFile.Text) <> sCopy Then File.Copy(txtKonfigFile.Text, sCopy, True)
                         ' The copy, not the source file, becomes the active configuration, and
                         ' gbConnect then uses the settings read through it.
-                        moSettings.gsConfigFile = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "cfg\" & Path.GetFileName(txtKonfigFile.Text))
+                        moSettings.gsConfigFile = sCopy
                         goData.gbConnect(moSettings.oDatabaseSettings)
                     End If
 

@@ -294,12 +294,12 @@ Public Class frmZeiten
         End If
     End Sub
 
-    Private Sub mDelete(oDoc As clsDocument)
+    Private Sub mDelete(oZeit As clsZeiteintrag)
         Dim iIndexDoc As Integer = -1
         Dim oUltraRow As UltraDataRow
 
         For Each oUltraRow In udsZeiten.Rows.OfType(Of UltraDataRow)()
-            If oUltraRow(0).Equals(oDoc.lDokID) Then
+            If oUltraRow(0) = oZeit.lTimeID Then
                 iIndexDoc = udsZeiten.Rows.IndexOf(oUltraRow)
             End If
         Next
@@ -329,8 +329,24 @@ Public Class frmZeiten
     End Sub
 
     Private Sub ugZeiten_AfterSelectChange(sender As Object, e As AfterSelectChangeEventArgs) Handles ugZeiten.AfterSelectChange
-        ' Edit is usable only while a row is selected.
+        ' Edit and delete are usable only while a row is selected.
         cmdEditTime.Enabled = ugZeiten.Selected.Rows.Count > 0
+        cmdDelTime.Enabled = cmdEditTime.Enabled
+    End Sub
+
+    Private Sub cmdDelTime_Click(sender As Object, e As EventArgs) Handles cmdDelTime.Click
+        Dim oBeforeDeleteArg As New BeforeDeleteEventArgs
+
+        If ugZeiten.Selected.Rows.Count = 0 OrElse MessageBox.Show(msMsgZeitLoeschen, Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.Yes Then Exit Sub
+
+        Dim oZeit As New clsZeiteintrag(CLng(ugZeiten.Selected.Rows(0).Cells("TimeID").Value))
+        RaiseEvent BeforeDelete(oZeit, oBeforeDeleteArg)
+        If oBeforeDeleteArg.Cancel Then Exit Sub
+
+        If oZeit.bDelete Then
+            mDelete(oZeit)
+            RaiseEvent AfterDelete(oZeit)
+        End If
     End Sub
 
     Private Sub cmdEditTime_Click(sender As Object, e As EventArgs) Handles cmdEditTime.Click
@@ -471,10 +487,9 @@ Public Class frmZeiten
 
     Public Sub gEnableButtons(ByVal bEnable As Boolean)
         cmdEditTime.Enabled = bEnable
-        ' Even when enabling, Add needs a class and a record ID above 0. Delete is always
-        ' switched off.
+        ' Even when enabling, Add needs a class and a record ID above 0.
         cmdAddTime.Enabled = bEnable And (msObjectClass <> "" And mlObjectID > 0)
-        cmdDelTime.Enabled = False
+        cmdDelTime.Enabled = bEnable
     End Sub
 
 End Class

@@ -158,7 +158,7 @@ Public Module mdlGlobalComm
     ''' The mapping keys below are the same registry values that gsGetRegistry reads, so both paths
     ''' share one configuration.
     ''' </summary>
-    Private Function GetSettingsProvider(overrideFrom As String) As Belrevex.MailSystem.Core.Contracts.ISettingsProvider
+    Private Function GetSettingsProvider(overrideFrom As String, Optional handedIn As Provider.SimpleSettingsProvider = Nothing) As Belrevex.MailSystem.Core.Contracts.ISettingsProvider
         Dim settings = New Provider.DBSettingsProvider(goData.oAppData.oConnection)
         ' Property is built as 'Administration\' plus the key. The Token and Property pair must
         ' match in all three queries, or a saved value would never be read back.
@@ -177,23 +177,24 @@ Public Module mdlGlobalComm
         ' path decrypts with.
         settings.CryptoProvider = New mailcrypt()
 
-        ' With no override, the database-backed provider is returned unchanged and loads its
-        ' values itself.
-        If String.IsNullOrWhiteSpace(overrideFrom) Then
+        ' With nothing handed in, the database-backed provider is returned unchanged and loads
+        ' its values itself.
+        If String.IsNullOrWhiteSpace(overrideFrom) AndAlso handedIn Is Nothing Then
             Return settings
         End If
 
         ' Loads the stored settings once and copies every value into an in-memory provider. Only
-        ' Sender, DisplayName and GraphUserName are replaced by the override address. A setting
-        ' added to the provider must also be copied here.
+        ' Sender and GraphUserName are replaced by the override address, and server, port, login,
+        ' sender name and reply address by the values handed in. A setting added to the provider
+        ' must also be copied here.
         Dim s = settings.Load()
-        Dim overrideSettings = New Provider.SimpleSettingsProvider
-        overrideSettings.DisplayName = overrideFrom
+        Dim overrideSettings = If(handedIn, New Provider.SimpleSettingsProvider With {.DisplayName = s.DisplayName, .SMTPPassword = s.SMTPPassword, .SMTPPort = s.SMTPPort, .SMTPServer = s.SMTPServer, .SMTPUserName = s.SMTPUserName})
+        If String.IsNullOrWhiteSpace(overrideSettings.Recipient) Then overrideSettings.Recipient = s.Recipient
         overrideSettings.Encoding = s.Encoding
         overrideSettings.GraphAuthority = s.GraphAuthority
         overrideSettings.GraphClientId = s.GraphClientId
         overrideSettings.GraphClientSecret = s.GraphClientSecret
-        overrideSettings.GraphUserName = overrideFrom
+        overrideSettings.GraphUserName = If(String.IsNullOrWhiteSpace(overrideFrom), s.GraphUserName, overrideFrom)
         overrideSettings.IMAPActive = s.IMAPActive
         overrideSettings.IMAPPassword = s.IMAPPassword
         overrideSettings.IMAPPort = s.IMAPPort
@@ -201,14 +202,9 @@ Public Module mdlGlobalComm
         overrideSettings.IMAPSsl = s.IMAPSsl
         overrideSettings.IMAPUserName = s.IMAPUserName
         overrideSettings.LogLevel = s.LogLevel
-        overrideSettings.Recipient = s.Recipient
-        overrideSettings.Sender = overrideFrom
+        overrideSettings.Sender = If(String.IsNullOrWhiteSpace(overrideFrom), s.Sender, overrideFrom)
         overrideSettings.SMTPActive = s.SMTPActive
-        overrideSettings.SMTPPassword = s.SMTPPassword
-        overrideSettings.SMTPPort = s.SMTPPort
-        overrideSettings.SMTPServer = s.SMTPServer
         overrideSettings.SMTPSsl = s.SMTPSsl
-        overrideSettings.SMTPUserName = s.SMTPUserName
         overrideSettings.Type = s.Type
 
         Return overrideSettings
@@ -230,16 +226,16 @@ Public Module mdlGlobalComm
     ''' <param name="ex">Exception Fehlerobjekt</param>
     ''' <returns>Boolean</returns>
     Public Function gbSendMailWithAttachment(ByVal sServer As String, ByVal sUser As String, ByVal sPassword As String, ByVal sFrom As String, ByVal sFromText As String, ByVal sReply As String, ByVal sRecipients As String, ByVal sCC As String, ByVal sBCC As String, ByVal sSubject As String, ByVal sMailBody As String, ByVal files() As String, ByRef ex As Exception, Optional ByVal smtpPort As Integer = 25) As Boolean
-        Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFromText, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, False)
+        Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFromText, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, False, smtpPort)
     End Function
 
     ''' <summary>
     ''' The first failure is logged as a warning and retried once after 5 seconds. A second failure
     ''' stores the exception in ex and throws a new exception that carries its message.
     ''' </summary>
-    Public Function gbSendMailWithAttachmentWaited(ByVal sServer As String, ByVal sUser As String, ByVal sPassword As String, ByVal sFrom As String, ByVal sFromText As String, ByVal sReply As String, ByVal sRecipients As String, ByVal sCC As String, ByVal sBCC As String, ByVal sSubject As String, ByVal sMailBody As String, ByVal files() As String, ByRef ex As Exception, second As Boolean) As Boolean
+    Public Function gbSendMailWithAttachmentWaited(ByVal sServer As String, ByVal sUser As String, ByVal sPassword As String, ByVal sFrom As String, ByVal sFromText As String, ByVal sReply As String, ByVal sRecipients As String, ByVal sCC As String, ByVal sBCC As String, ByVal sSubject As String, ByVal sMailBody As String, ByVal files() As String, ByRef ex As Exception, second As Boolean, Optional ByVal smtpPort As Integer = 25) As Boolean
         Try
-            SendAsyncMail(sFrom, sRecipients, sCC, sBCC, sSubject, sMailBody, files)
+            SendAsyncMail(sFrom, sRecipients, sCC, sBCC, sSubject, sMailBody, files, New Provider.SimpleSettingsProvider With {.SMTPServer = sServer, .SMTPPort = smtpPort, .SMTPUserName = sUser, .SMTPPassword = sPassword, .DisplayName = sFromText, .Recipient = sReply})
             Return True
         Catch oEx As Exception
             If second Then
@@ -257,7 +253,7 @@ Public Module mdlGlobalComm
                 LogProvider.Warn("Nach einem Wartezyklus ")
                 ' Blocks the calling thread for 5 seconds before retrying.
                 Threading.Thread.Sleep(5000)
-                Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFromText, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, True)
+                Return gbSendMailWithAttachmentWaited(sServer, sUser, sPassword, sFrom, sFromText, sReply, sRecipients, sCC, sBCC, sSubject, sMailBody, files, ex, True, smtpPort)
             End If
         End Try
     End Function
@@ -269,6 +265,7 @@ Public Module mdlGlobalComm
     Private _async_lock As Object = New Object
     Private _async_mail As Models.Mail
     Private _async_overridefrom As String
+    Private _async_server As Provider.SimpleSettingsProvider
     Private _async_done As Boolean
     Private _async_result As Boolean
     Private _async_error As Exception
@@ -277,7 +274,7 @@ Public Module mdlGlobalComm
     ''' Builds the mail and sends it on a worker thread. The caller stays blocked while window
     ''' messages are still pumped, and a failure is rethrown on the calling thread.
     ''' </summary>
-    Public Sub SendAsyncMail(sFrom As String, sRecipients As String, sCC As String, sBCC As String, sSubject As String, sMailBody As String, files() As String)
+    Public Sub SendAsyncMail(sFrom As String, sRecipients As String, sCC As String, sBCC As String, sSubject As String, sMailBody As String, files() As String, Optional oServer As Provider.SimpleSettingsProvider = Nothing)
         SyncLock _async_lock
             ' The result fields are reset before each send so that a previous outcome cannot leak
             ' into this one.
@@ -318,6 +315,7 @@ Public Module mdlGlobalComm
             ' The sender passed here becomes the override in GetSettingsProvider. An empty or
             ' blank value sends with the stored sender settings.
             _async_overridefrom = sFrom
+            _async_server = oServer
 
             Dim t As New Threading.Thread(New Threading.ThreadStart(AddressOf SendMail))
             t.Start()
@@ -335,12 +333,12 @@ Public Module mdlGlobalComm
     End Sub
 
     ''' <summary>
-    ''' Runs on the worker thread. The server, port and credentials come from the database settings,
-    ''' not from the caller's arguments.
+    ''' Runs on the worker thread, with the server, port and credentials handed to SendAsyncMail,
+    ''' else those of the database settings.
     ''' </summary>
     Public Sub SendMail()
         Try
-            Dim p = New MailProvider(GetSettingsProvider(_async_overridefrom))
+            Dim p = New MailProvider(GetSettingsProvider(_async_overridefrom, _async_server))
             p.SendMail(_async_mail)
             _async_result = True
         Catch ex As Exception

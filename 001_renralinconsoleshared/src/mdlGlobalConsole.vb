@@ -488,8 +488,8 @@ Public Module mdlGlobalConsole
     End Sub
 
     ''' <summary>
-    ''' Returns True as soon as any plugin with a promotion code has licence type "2", whether
-    ''' or not a reminder is shown.
+    ''' Returns True as soon as any plugin with a promotion code has a valid licence of type "2",
+    ''' whether or not a reminder is shown.
     ''' </summary>
     Public Function CheckPromotionCodes() As Boolean
         Dim sInstallationDate As String
@@ -505,7 +505,7 @@ Public Module mdlGlobalConsole
             For Each plugin_key As String In dicPromotionCodes.Keys
                 Dim plugin As clsAvailablePlugin = clsPluginServices.GetInstance().Item(plugin_key)
                 If plugin Is Nothing Then Continue For
-                If (plugin.License Is Nothing) OrElse (plugin.License Is Nothing) Then Continue For
+                If (plugin.License Is Nothing) OrElse (Not plugin.License.bValid) Then Continue For
                 If plugin.License.sLizenztyp = "2" Then
                     bPromoCodeValid = True
 

@@ -240,8 +240,8 @@ Namespace Misc
 
                     ' Keywert als Rückgabewert setzen
                     Dim sTmp As String = Nz(oHash.Item(sKey), "")
-                    ' IsNumeric and CDbl use the current culture, so the decimal separator
-                    ' accepted here depends on the machine's settings.
+                    ' IsNumeric uses the current culture, but Val always reads "." as the decimal
+                    ' separator and stops at the first other character: "1.5" gives 1.5, "1,5" 1.
                     If sTmp <> "" And IsNumeric(sTmp) Then nRetVal = Val(sTmp)
 
                 End If

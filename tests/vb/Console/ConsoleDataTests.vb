@@ -81,6 +81,18 @@ Namespace ConsoleShared
         End Sub
 
         <Fact>
+        Public Sub Mail_ToAGivenServer_CarriesTheSendersName()
+            Dim sSink As String = If(Environment.GetEnvironmentVariable("SMTPSINK_DIR"), "/tmp/smtpsink")
+            Dim sSubject As String = "Test " & Guid.NewGuid.ToString("N")
+
+            ' The database names no mail server: the server and port handed in are used.
+            Assert.True(gbSendMail("127.0.0.1", "", "", "console@example.test", "Vertrieb", "kunde@example.test", "", "", sSubject, "Hallo", Nothing, CInt(If(Environment.GetEnvironmentVariable("SMTPSINK_PORT"), "2525"))))
+
+            Dim sMail As String = Directory.GetFiles(sSink, "*.eml").Select(Function(f) File.ReadAllText(f)).Single(Function(t) t.Contains(sSubject))
+            Assert.Contains("From: ""Vertrieb"" <console@example.test>", sMail)
+        End Sub
+
+        <Fact>
         Public Sub Durations_ConvertedAndParsed()
             Assert.Equal(960.0, gnCalculateMinutes(2, "t"c, 8))
             Assert.Equal(90.0, gnCalculateMinutes(1.5, "h"c, 8))

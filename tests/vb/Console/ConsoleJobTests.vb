@@ -29,14 +29,14 @@ Namespace ConsoleShared
 
         <Fact>
         Public Sub ConfigFile_WrittenListedReadAndChecked()
-            Dim sFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cfg", "test_" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim sFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cfg", "Test_" & Guid.NewGuid.ToString("N") & ".cfg")
             Directory.CreateDirectory(Path.GetDirectoryName(sFile))
             Try
                 Dim oWrite As New clsSettings With {.oDatabaseSettings = oSettings(msDatabase), .gsConfigName = "Testmandant"}
                 Assert.True(oWrite.SaveFile(sFile))
                 Assert.DoesNotContain(oSettings("x").sPassword, File.ReadAllText(sFile))
 
-                Assert.Equal(sFile.ToLower, RenraLinGlobals.GetConfigFiles()("Testmandant"))
+                Assert.Equal(sFile, RenraLinGlobals.GetConfigFiles()("Testmandant"))
                 Assert.Contains(goGetConfigFiles().Cast(Of bravovel.globals.shared.Misc.clsListItem), Function(i) i.ToString = "Testmandant")
                 Dim oRead As New clsSettings With {.gsConfigFile = sFile}
                 Assert.True(oRead.gbValid)
@@ -96,6 +96,7 @@ Namespace ConsoleShared
             ' Mo 30.9. to Su 6.10.2024: the 3rd of October and the weekend are no working days.
             Assert.Equal(4, gnArbeitstage(#9/30/2024#, #10/6/2024#))
             Assert.Equal(10, gnGetKW(#3/4/2024#))
+            Assert.Equal(1, gnGetKW(#12/30/2025#))
             Assert.Equal(#3/4/2024#, gdtGetFirstDateOfWeek(2024, 10))
         End Sub
 
@@ -114,10 +115,12 @@ Namespace ConsoleShared
             Assert.Equal({"Telefonat", "7"}, {oOpen.sMemo, CStr(oOpen.OrderID)})
 
             oOpen.gStop(#3/4/2024 10:30:00 AM#)
+            oOpen.nDauer = 2.25
             Assert.True(oOpen.bSave())
             Dim oDone As New clsZeiteintrag(oEntry.lTimeID)
             Assert.False(oDone.bIsOpen)
             Assert.Equal(#3/4/2024 10:30:00 AM#, oDone.dtEnde)
+            Assert.Equal(2.25, oDone.nDauer)
             Assert.Equal(7, oDone.OrderID)
         End Sub
 

@@ -51,15 +51,15 @@ Namespace ConsoleShared
         End Sub
 
         <Fact>
-        Public Sub PromotionCode_OfALoadedPlugin_StartsItsInstallationCount()
+        Public Sub PromotionCode_OfAnUnlicensedPlugin_ShowsNoReminder()
             goData.oAppData.bExecSQL("INSERT INTO APP_Licenses (Plugin, License) VALUES ('renralin.plugins.console.TestPlugin', '<license><module>renralin.plugins.console.TestPlugin</module><type>2</type><items><item key=""PromotionCode"">abc1</item></items></license>')")
             Dim oLoader As New PluginLoader
             Assert.True(oLoader.LoadPlugin({}, clsPluginServices.GetInstance(), oLoader.GetLicenses(), msPlugin))
 
-            ' The reminder goes by the licence type alone; the licence itself stays invalid.
-            Assert.True(CheckPromotionCodes())
-            Assert.NotEqual("", gsGetRegistry("System", "Installation", "renralin.plugins.console.TestPlugin", "Installation", ""))
+            ' An unsigned licence of type 2 is no valid licence: no reminder, no installation count.
             Assert.False(clsPluginServices.GetInstance().Item("TestPlugin").License.bValid)
+            Assert.False(CheckPromotionCodes())
+            Assert.Equal("", gsGetRegistry("System", "Installation", "renralin.plugins.console.TestPlugin", "Installation", ""))
         End Sub
 
     End Class

@@ -148,6 +148,18 @@ Namespace Forms
                 Assert.True(goData.oAppData.bExecSQL("UPDATE DAT_Dokumente SET Titel = 'Angebot 2024'"))
                 Click(oForm, "mniDokumenteAktualisieren")
                 Assert.Equal({"Angebot 2024"}, asTitles(oForm))
+
+                ' Properties: the document is saved in place.
+                Choose(oForm, "Angebot 2024")
+                OnDialog("frmDokumentNeu", Function(d)
+                                               oFind(Of Control)(d, "txtTitel").Text = "Angebot 2025"
+                                               AnswerMessage("OK", lsMessages)
+                                               oFind(Of Button)(d, "cmdOK").PerformClick()
+                                               Return True
+                                           End Function)
+                Click(oForm, "mniDokumentVerweisBearbeiten")
+                Assert.Equal({"Angebot 2025"}, asTitles(oForm))
+                Assert.Equal(2, CInt(goData.oAppData.oLookup("COUNT(*)", "DAT_Dokumente", "")))
             Finally
                 Environment.SetEnvironmentVariable("SHELLEXECUTE_OPENER", Nothing)
                 Environment.SetEnvironmentVariable("SHELLEXECUTE_SPOOL", Nothing)

@@ -26,6 +26,21 @@ Namespace Forms
         End Sub
 
         ''' <summary>
+        ''' Connects with the connectors of bin, drops the database that the test is to create (if
+        ''' any) and names a new .cfg.
+        ''' </summary>
+        Private Shared Function sPrepare(Optional sNewDatabase As String = Nothing) As String
+            Connect()
+            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
+            If sNewDatabase IsNot Nothing Then
+                Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), moServer.ToString())
+                oMaster.bExecSQL("DROP DATABASE IF EXISTS " & sNewDatabase)
+                oMaster.Close()
+            End If
+            Return Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+        End Function
+
+        ''' <summary>
         ''' The copy of db\base.sql beside the running program (here the test runner), as the
         ''' console installs it.
         ''' </summary>
@@ -43,12 +58,7 @@ Namespace Forms
         ''' </summary>
         <Fact>
         Public Sub AppKonfiguration_CreatesAndChecksTheDatabase_AndWritesTheCfg()
-            Connect()
-            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
-            Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), moServer.ToString())
-            oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001_neu")
-            oMaster.Close()
-            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim sCfg As String = sPrepare("forms001_neu")
             Dim bDb As Boolean = bInstallBaseSql()
             Try
                 Dim lsMessages As New List(Of String)
@@ -102,12 +112,7 @@ Namespace Forms
         ''' </summary>
         <Fact>
         Public Sub ConfigurationAssistant_NewDatabase_WritesTheCfgAndLinksOfficeLine()
-            Connect()
-            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
-            Dim oMaster As New clsDatabaseConnection(goData.goGetDatabaseConnector("MSSQL"), moServer.ToString())
-            oMaster.bExecSQL("DROP DATABASE IF EXISTS forms001_wiz")
-            oMaster.Close()
-            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim sCfg As String = sPrepare("forms001_wiz")
             Dim bDb As Boolean = bInstallBaseSql()
             Dim lsMessages As New List(Of String)
             Try
@@ -152,6 +157,9 @@ Namespace Forms
                 Assert.Equal("forms001_wiz", New clsSettings With {.gsConfigFile = sCfg}.oDatabaseSettings.sDatabase)
                 Assert.Equal("forms001_wiz", goData.oAppData.oExecScalar("SELECT DB_NAME()", "").ToString())
                 Assert.Equal("forms001_ol", gsGetRegistry("OLDB", "Database", ""))
+                ' The console opens the linked Office Line database with the login written.
+                Assert.True(goData.gbConnect(oSettings("forms001_wiz")))
+                Assert.NotNull(goData.oOLData)
                 Assert.Equal("OfficeLine 8.1", gsGetRegistry("System", "Fremddatenbanken\Connection", "Administration", "Office Line", ""))
             Finally
                 If bDb Then Directory.Delete(Path.Combine(Application.StartupPath, "db"), True)
@@ -166,9 +174,7 @@ Namespace Forms
         ''' </summary>
         <Fact>
         Public Sub SetupAssistant_ExistingDatabase_WritesTheCfgAndFinishes()
-            Connect()
-            clsDatabaseSystems.GetInstance.RegisterDatabaseConnectors(goData, Path.Combine(sRoot, "bin"))
-            Dim sCfg As String = Path.Combine(Path.GetTempPath(), "forms-" & Guid.NewGuid.ToString("N") & ".cfg")
+            Dim sCfg As String = sPrepare()
             Dim lsMessages As New List(Of String)
             Try
                 OnDialog("frmSetupConfigurationAssistant",
@@ -202,6 +208,44 @@ Namespace Forms
             Finally
                 File.Delete(sCfg)
                 Assert.True(goData.gbConnect(oSettings("forms001")))
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' The setup assistant imports a .cfg into the cfg folder beside the program, also when
+        ''' the user goes back and on again.
+        ''' </summary>
+        <Fact>
+        Public Sub SetupAssistant_ImportsACfg_AlsoAfterGoingBack()
+            Dim sCfg As String = sPrepare()
+            Dim sCopy As String = Path.Combine(Application.StartupPath, "cfg", Path.GetFileName(sCfg))
+            Directory.CreateDirectory(Path.GetDirectoryName(sCopy))
+            Assert.True(New clsSettings With {.oDatabaseSettings = oSettings("forms001"), .gsConfigName = "Import"}.SaveFile(sCfg))
+            Try
+                OnDialog("frmSetupConfigurationAssistant",
+                    Function(f)
+                        Dim oNext = oFind(Of Button)(f, "cmdNext")
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of RadioButton)(f, "rbKonfigDatei").PerformClick()
+                        oNext.PerformClick()
+                        oFind(Of Control)(f, "txtKonfigFile").Text = sCfg
+                        oFind(Of Button)(f, "cmdPrev").PerformClick()
+                        oNext.PerformClick()
+                        oNext.PerformClick()
+                        Assert.Equal("dbconnectionol", oFind(Of UltraTabControl)(f, "utcWizard").SelectedTab.Key)
+                        AnswerMessage("Yes")
+                        oFind(Of Button)(f, "cmdCancel").PerformClick()
+                        Return True
+                    End Function)
+                Using oWizard As New frmSetupConfigurationAssistant
+                    oWizard.ShowDialog()
+                End Using
+                Assert.Equal("Import", New clsSettings With {.gsConfigFile = sCopy}.gsConfigName)
+            Finally
+                File.Delete(sCfg)
+                File.Delete(sCopy)
             End Try
         End Sub
 

@@ -45,6 +45,20 @@ Namespace Forms
             oFind(Of Button)(oForm, "cmdEditTime").PerformClick()
             Assert.Equal("04.03.2024 10:30|90", String.Join("|", {"StopTime", "Duration"}.Select(Function(c) oGrid.Rows(0).Cells(c).Value)))
             Assert.Equal(90.0, CDbl(goData.oAppData.oLookup("Duration", "DAT_Zeiterfassung", "ClassID = 'Kunde' AND ObjectID = 7")))
+
+            ' Delete asks first; BeforeDelete may cancel it.
+            Dim lsMessages As New List(Of String)
+            Dim bCancel As Boolean = True
+            AddHandler oForm.BeforeDelete, Sub(s, e) e.Cancel = bCancel
+            AnswerMessage("Yes", lsMessages)
+            oFind(Of Button)(oForm, "cmdDelTime").PerformClick()
+            Assert.Equal({oForm.sMessageZeitLoeschen}, lsMessages)
+            Assert.Equal(1, oGrid.Rows.Count)
+            bCancel = False
+            AnswerMessage("Yes")
+            oFind(Of Button)(oForm, "cmdDelTime").PerformClick()
+            Assert.Equal(0, oGrid.Rows.Count)
+            Assert.Equal(0, CInt(goData.oAppData.oLookup("COUNT(*)", "DAT_Zeiterfassung", "ClassID = 'Kunde'")))
         End Sub
 
     End Class
