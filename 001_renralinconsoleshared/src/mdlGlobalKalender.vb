@@ -378,8 +378,8 @@ Public Module mdlGlobalKalender
         Dim gwGeregelt As Globalization.CalendarWeekRule = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.CalendarWeekRule
         Dim gdWeekStart As DayOfWeek = System.Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.FirstDayOfWeek
 
-        ' GetWeekOfYear counts the days of a week up to 31.12. in the old year; the week's fourth
-        ' day (Thursday with a Monday start) decides the year, as described above.
+        ' GetWeekOfYear counts late December days in the old year even when their week belongs to
+        ' the next; the week's fourth day (Thursday with a Monday start) decides, as above.
         If gwGeregelt = Globalization.CalendarWeekRule.FirstFourDayWeek Then Value = Value.AddDays(3 - (Value.DayOfWeek - gdWeekStart + 7) Mod 7)
         Return gCal.GetWeekOfYear(Value, gwGeregelt, gdWeekStart)
     End Function
