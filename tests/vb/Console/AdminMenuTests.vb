@@ -56,6 +56,10 @@ Namespace ConsoleShared
         <Fact>
         Public Sub AdminMenu_ItemsInTheirContainers_AndActivated()
             clsPluginServices.GetInstance().Clear()
+            ' The menu is read once a process: other tests (the console's start) may have read it.
+            For Each sField In {"mContainers", "mMenuItems"}
+                GetType(AdminMenuSettings).Assembly.GetType("renralin.console.shared.AdminMenu.AdminMenuItemHandler").GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+            Next
             clsPluginServices.GetInstance().Add(New clsAvailablePlugin(GetType(Global.renralin.plugins.console.Failing.Plugin).Assembly, GetType(Global.renralin.plugins.console.Failing.Plugin).FullName))
 
             Dim oItems = New AdminMenuCreator().Create().ToList()
