@@ -110,7 +110,8 @@ namespace DevExpress.XtraGrid.Views.Grid
             foreach (var field in fields)
             {
                 var property = TypeDescriptor.GetProperties(field.Key)["EditValue"] != null ? "EditValue" : "Text";
-                var binding = new Binding(property, dataSource, field.Value, true, DataSourceUpdateMode.OnPropertyChanged);
+                // An emptied editor writes null into its field, not Mono's default DBNull (no string field takes it).
+                var binding = new Binding(property, dataSource, field.Value, true, DataSourceUpdateMode.OnPropertyChanged) { DataSourceNullValue = null };
                 field.Key.DataBindings.Add(binding);
                 bindings.Add(binding);
             }

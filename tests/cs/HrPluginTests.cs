@@ -210,7 +210,7 @@ namespace tests.cs
         {
             var settings = new HRPluginSettings();
             settings.Connections.Data.Add(Connection());
-            settings.Connections.Data.Add(new HRApisettings(HrUrl, "zweiter", "Geheim!42", "HR01", 1));
+            settings.Connections.Data.Add(new HRApisettings { User = "zweiter" }); // as "Neu" makes it: no URL yet
             using (var form = new HRPluginSettingsForm(settings))
             {
                 form.Show();
