@@ -408,7 +408,11 @@ namespace DevExpress.XtraEditors
             for (var i = 0; i < Properties.Items.Count; i++)
                 if (Equals(Properties.Items[i].Value, editValue)) { index = i; break; }
             syncing = true;
-            try { if (SelectedIndex != index) SelectedIndex = index; }
+            try
+            {
+                if (SelectedIndex != index) SelectedIndex = index;
+                if (index < 0) Text = string.Empty; // Mono's combo kept the last item's text
+            }
             finally { syncing = false; }
         }
 

@@ -221,6 +221,8 @@ namespace tests.cs
                 // A typed value reaches the picked connection alone, not the one edited before.
                 user.Text = "dritter";
                 Assert.Equal(new[] { Connection().User, "dritter" }, settings.Connections.Data.Select(c => c.User));
+                form.ValidateChildren();
+                Assert.Equal(new[] { "Personal Test", "" }, settings.Connections.Data.Select(c => c.Database));
             }
         }
 
