@@ -331,7 +331,7 @@ namespace DevExpress.XtraEditors
     {
         private RepositoryItemImageComboBox properties;
         private object editValue;
-        private bool syncing;
+        private bool syncing, droppingDown;
 
         public event EventHandler EditValueChanged;
 
@@ -367,6 +367,16 @@ namespace DevExpress.XtraEditors
         public void ShowPopup()
         {
             if (IsHandleCreated && Visible) DroppedDown = true;
+        }
+
+        protected override void OnDropDown(EventArgs e)
+        {
+            // ShowPopup in a DropDown handler shows the list afresh without raising DropDown again
+            // (Mono's did, so a handler that filled no items called itself without end).
+            if (droppingDown) return;
+            droppingDown = true;
+            try { base.OnDropDown(e); }
+            finally { droppingDown = false; }
         }
 
         protected override void OnSelectedIndexChanged(EventArgs e)

@@ -190,6 +190,9 @@ namespace tests.cs
                 url.EditValue = "kein Ort";
                 texts = ClosingMessageBoxes(() => click.Invoke(url, new object[] { url.Properties.Buttons[0] }));
                 Assert.Contains("keine gültige Firmen URL", Assert.Single(texts));
+                // A list that can't be fetched is asked for once, not again from the drop-down it opens.
+                databases.DroppedDown = false;
+                Assert.Single(ClosingMessageBoxes(() => databases.DroppedDown = true));
 
                 ((Button)form.AcceptButton).PerformClick();
             }
