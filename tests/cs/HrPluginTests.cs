@@ -218,7 +218,8 @@ namespace tests.cs
             {
                 form.Show();
                 Application.DoEvents();
-                Field<DataGridView>(form, "grid").Rows[1].Selected = true;
+                var grid = Field<DataGridView>(form, "grid");
+                grid.Rows[1].Selected = true;
                 var user = Field<TextEdit>(Field<hRApiConnectionEditor>(form, "editor"), "textEdit1");
                 Assert.Equal("zweiter", user.Text);
                 // A typed value reaches the picked connection alone, not the one edited before.
@@ -226,6 +227,11 @@ namespace tests.cs
                 Assert.Equal(new[] { Connection().User, "dritter" }, settings.Connections.Data.Select(c => c.User));
                 form.ValidateChildren();
                 Assert.Equal(new[] { "Personal Test", "" }, settings.Connections.Data.Select(c => c.Database));
+                // Löschen of the first connection edits the one left.
+                grid.ClearSelection();
+                grid.Rows[0].Selected = true;
+                Field<Button>(form, "removeButton").PerformClick();
+                Assert.Equal("dritter", user.Text);
             }
         }
 

@@ -40,6 +40,8 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Views
         private void removeButton_Click(object sender, EventArgs e)
         {
             if (this.SelectedConnection is HRApisettings c) this.connections.Remove(c);
+            // The grid told its new selection while the removed row was still in it: edit that row now.
+            this.ShowConnection(this.SelectedConnection);
         }
 
         private void saveButton_Click(object sender, EventArgs e)
