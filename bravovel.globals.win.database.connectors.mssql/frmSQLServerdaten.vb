@@ -15,6 +15,7 @@ Public Class frmSQLServerdaten
     Protected Overrides Function oReadDatabases() As List(Of String)
         Dim oDatabases As New List(Of String)
         With oDatabaseSettings
+            If .sServer = "" Then Return oDatabases
             Dim oConnection As New clsDatabaseConnection(moDatabaseConnector, gsGetServerParameterString(.sServerSystem, .sServer, .sUser, .sPassword, "master"))
             Dim oTable As DataTable = oConnection.oGetQueryData("SELECT name FROM sys.databases ORDER BY name")
             oConnection.Close()
