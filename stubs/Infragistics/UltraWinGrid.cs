@@ -466,7 +466,7 @@ namespace Infragistics.Win.UltraWinGrid
                     replacement = combo;
                 }
                 else if (value is CheckEditor check)
-                    replacement = current as DataGridViewCheckBoxCell ?? new DataGridViewCheckBoxCell { ThreeState = check.ThreeState };
+                    replacement = current as DataGridViewCheckBoxCell ?? new CheckCell { ThreeState = check.ThreeState };
                 else if (!(current is DataGridViewTextBoxCell))
                     replacement = new DataGridViewTextBoxCell();
                 if (replacement != null && replacement != current)
@@ -596,6 +596,29 @@ namespace Infragistics.Win.UltraWinGrid
         public void Clear() { grid.ClearSelection(); }
         public void Add(UltraGridRow row) { row.Selected = true; }
         public IEnumerator GetEnumerator() { return Rows.GetEnumerator(); }
+    }
+
+    /// <summary>A check box cell that shows a stored number (a smallint 0/-1 of the database) as
+    /// unchecked/checked, as the check editor does; Mono's cell shows any value that is neither
+    /// bool nor CheckState as indeterminate, and a click on it starts from there.</summary>
+    internal class CheckCell : DataGridViewCheckBoxCell
+    {
+        private static bool IsNumber(object value) { return value is IConvertible && !(value is bool) && !(value is Enum) && !(value is string) && !(value is DBNull); }
+
+        protected override void Paint(Graphics graphics, Rectangle clipBounds, Rectangle cellBounds, int rowIndex, DataGridViewElementStates elementState, object value, object formattedValue, string errorText, DataGridViewCellStyle cellStyle, DataGridViewAdvancedBorderStyle advancedBorderStyle, DataGridViewPaintParts paintParts)
+        {
+            bool number = IsNumber(value) && (paintParts & DataGridViewPaintParts.ContentForeground) != 0;
+            base.Paint(graphics, clipBounds, cellBounds, rowIndex, elementState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, number ? paintParts & ~DataGridViewPaintParts.ContentForeground : paintParts);
+            if (number)
+                CheckBoxRenderer.DrawCheckBox(graphics, new Point(cellBounds.X + (cellBounds.Width - 13) / 2, cellBounds.Y + (cellBounds.Height - 13) / 2),
+                    Convert.ToDouble(value) != 0 ? System.Windows.Forms.VisualStyles.CheckBoxState.CheckedNormal : System.Windows.Forms.VisualStyles.CheckBoxState.UncheckedNormal);
+        }
+
+        protected override void OnContentClick(DataGridViewCellEventArgs e)
+        {
+            if (!ReadOnly && IsNumber(Value)) Value = Convert.ToDouble(Value) != 0;
+            base.OnContentClick(e);
+        }
     }
 
     public class Selected

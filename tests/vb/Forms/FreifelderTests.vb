@@ -45,6 +45,26 @@ Namespace Forms
             Assert.False(oFind(Of Button)(oForm, "cmdSave").Enabled)
         End Sub
 
+        ''' <summary>A yes/no free field stored as 0 is unchecked: a click checks it and saves -1.</summary>
+        <Fact>
+        Public Sub Freifelder_AYesNoFieldStoredAsZeroIsCheckedByAClick()
+            Connect()
+            Assert.True(goData.oAppData.bExecSQL("DELETE FROM APP_Registry WHERE Section LIKE 'Freifeldanzeige\%'"))
+            Assert.True(gbWriteRegistry("System", "OLViewer\BDF\USER_Stammkunde", "Freifeld", "Anzeigen", "-1"))
+            Assert.True(gbWriteRegistry(1, "*", "User", "Freifeldanzeige\KHKAdressen\USER_Stammkunde", "Adresse", "Bezeichnung", "USER_Stammkunde", "Tabelle:=KHKAdressen;Feldname:=USER_Stammkunde"))
+            Assert.True(goData.oOLData.bExecSQL("UPDATE KHKAdressen SET USER_Stammkunde = 0 WHERE Adresse = 10002"))
+            Dim oForm As New frmFreifelder(goData.oOLData, New ArrayList From {"KHKAdressen"}, "Adresse")
+            Show(oForm)
+            oForm.gUpdate("KHKAdressen:=Mandant = 1 AND Adresse = 10002;Mandant:=1")
+            Application.DoEvents()
+            Dim oGrid = oFind(Of UltraGrid)(oForm, "ugFreifelder")
+            oGrid.CurrentCell = oGrid(oGrid.Columns("Wert").Index, 0)
+            oGrid.GetType().GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGrid, {New DataGridViewCellEventArgs(oGrid.CurrentCell.ColumnIndex, 0)})
+            oGrid.EndEdit()
+            oFind(Of Button)(oForm, "cmdSave").PerformClick()
+            Assert.Equal(-1, CInt(goData.oOLData.oLookup("USER_Stammkunde", "KHKAdressen", "Adresse = 10002")))
+        End Sub
+
     End Class
 
 End Namespace
