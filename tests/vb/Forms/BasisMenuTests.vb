@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Net
 Imports System.Windows.Forms
 Imports DevExpress.XtraEditors
 Imports Infragistics.Win.UltraWinEditors
@@ -113,37 +112,16 @@ Namespace Forms
         ''' <summary>The start page and the browser load the address of the console setting.</summary>
         <Fact>
         Public Sub Startseite_AndBrowser_LoadTheConfiguredPage()
-            Dim sEngine As String = Path.Combine(Application.StartupPath, "mono-webkit.dll")
-            Dim bEngine As Boolean = Not File.Exists(sEngine)
-            If bEngine Then File.Copy(Path.Combine(sRoot, "bin", "mono-webkit.dll"), sEngine)
-            Environment.SetEnvironmentVariable("MONO_BROWSER_ENGINE", "webkit")
-            Dim lsRequests As New List(Of String)
-            Dim oListener As New HttpListener
-            oListener.Prefixes.Add("http://127.0.0.1:18732/")
-            oListener.Start()
-            Dim oAnswer As AsyncCallback = Nothing
-            oAnswer = Sub(r)
-                          Try
-                              Dim oContext = oListener.EndGetContext(r)
-                              SyncLock lsRequests
-                                  lsRequests.Add(oContext.Request.Url.AbsolutePath)
-                              End SyncLock
-                              oContext.Response.Close()
-                              oListener.BeginGetContext(oAnswer, Nothing)
-                          Catch ex As Exception
-                          End Try
-                      End Sub
-            oListener.BeginGetContext(oAnswer, Nothing)
-            Try
+            Using oPages As New TestPages(18732)
                 Assert.True(gbWriteRegistry("System", "Konsole", "Startseite", "URL", "http://127.0.0.1:18732/start"))
                 Dim oStart = Assert.IsType(Of frmBrowser)(oRun("Startseite"))
-                Assert.True(bWaitFor(Function() lsRequests.Contains("/start")))
+                Assert.True(bWaitFor(Function() oPages.Requests.Contains("/start")))
                 Assert.False(oStart.UrlVisible)
                 Assert.Equal(1, Application.OpenForms.OfType(Of frmBrowser).Count)
 
                 ' The browser, with its address bar for typed addresses, begins at the start page.
                 Assert.True(Assert.IsType(Of frmBrowser)(oRun("Browser")).UrlVisible)
-                Assert.True(bWaitFor(Function() lsRequests.Count = 2))
+                Assert.True(bWaitFor(Function() oPages.Requests.Count = 2))
                 ' A dialog disables the window below it, and Mono's control reloads the start page then;
                 ' that is no link followed, so no browser window opens.
                 OnDialog("frmPickList", Function(d)
@@ -152,11 +130,7 @@ Namespace Forms
                                         End Function)
                 oRun("Auswahllisten")
                 Assert.Equal(2, Application.OpenForms.OfType(Of frmBrowser).Count)
-            Finally
-                oListener.Close()
-                Environment.SetEnvironmentVariable("MONO_BROWSER_ENGINE", Nothing)
-                If bEngine Then File.Delete(sEngine)
-            End Try
+            End Using
         End Sub
 
         ''' <summary>Auswahllisten opens as a dialog, where an item is picked and OK ends it; no tab stays.</summary>

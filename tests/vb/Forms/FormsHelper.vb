@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports System.IO
+Imports System.Net
 Imports bravovel.globals.shared.Cryptography
 Imports bravovel.globals.shared.Database
 Imports bravovel.globals.shared.database.connectors.mssql
@@ -123,5 +124,49 @@ Namespace Forms
         End Sub
 
     End Module
+
+    ''' <summary>
+    ''' The browser engine stand-in, as the console's start picks it (MONO_BROWSER_ENGINE), and one
+    ''' small page served on a loopback port, keeping each path asked for; Dispose undoes both.
+    ''' </summary>
+    Friend Class TestPages
+        Implements IDisposable
+
+        Friend ReadOnly Requests As New List(Of String)
+        Private ReadOnly moListener As New HttpListener
+        Private ReadOnly msEngine As String = Path.Combine(Application.StartupPath, "mono-webkit.dll")
+        Private ReadOnly mbEngine As Boolean = Not File.Exists(msEngine)
+
+        Friend Sub New(nPort As Integer)
+            If mbEngine Then File.Copy(Path.Combine(sRoot, "bin", "mono-webkit.dll"), msEngine)
+            Environment.SetEnvironmentVariable("MONO_BROWSER_ENGINE", "webkit")
+            moListener.Prefixes.Add("http://127.0.0.1:" & nPort & "/")
+            moListener.Start()
+            moListener.BeginGetContext(AddressOf Answer, Nothing)
+        End Sub
+
+        Private Sub Answer(r As IAsyncResult)
+            Dim oContext As HttpListenerContext
+            Try
+                oContext = moListener.EndGetContext(r)
+            Catch ex As Exception
+                Return
+            End Try
+            SyncLock Requests
+                Requests.Add(oContext.Request.Url.AbsolutePath)
+            End SyncLock
+            Dim abPage = Text.Encoding.UTF8.GetBytes("<html><head><title>Startseite der Tests</title></head><body>Willkommen</body></html>")
+            oContext.Response.OutputStream.Write(abPage, 0, abPage.Length)
+            oContext.Response.Close()
+            moListener.BeginGetContext(AddressOf Answer, Nothing)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            moListener.Close()
+            Environment.SetEnvironmentVariable("MONO_BROWSER_ENGINE", Nothing)
+            If mbEngine Then File.Delete(msEngine)
+        End Sub
+
+    End Class
 
 End Namespace
