@@ -467,7 +467,7 @@ Public Module mdlGlobalConsole
     ''' count of 0 means unlimited, and a plugin with an open window passes without another
     ''' login being counted.
     ''' </summary>
-    Private Function gbCheckLicense(plugin As renralin.console.plugins.interface.clsAvailablePlugin) As Boolean
+    Public Function gbCheckLicense(plugin As renralin.console.plugins.interface.clsAvailablePlugin) As Boolean
         If plugin.Plugin Is Nothing Then Return False
 
         Dim bExists As Boolean = False

@@ -1,5 +1,4 @@
 Imports Infragistics.Win.UltraWinTree
-Imports bravovel.globals.shared.Misc
 Imports renralin.console.plugins.interface
 Imports renralin.console.shared
 Imports renralin.console.shared.Extensions
@@ -131,8 +130,7 @@ Namespace views
             If oCommand Is Nothing Then Return
             Dim oPlugin As clsAvailablePlugin = oCommand.Plugin
             If goCreateForm(oPlugin, oCommand.CommandKey, oCommand.FormKey) Is Nothing AndAlso
-               (oCommand.FormKey <> "" OrElse oPlugin?.Plugin Is Nothing OrElse
-                (CBool(GlobalMisc.Nz(oPlugin.Plugin.goMessage(Nothing, gsIMsgLicenceRequired, Nothing, False), True)) AndAlso Not If(oPlugin.License?.bValid, False))) Then Return
+               (oCommand.FormKey <> "" OrElse oPlugin Is Nothing OrElse Not gbCheckLicense(oPlugin)) Then Return
             PluginFavoritsProvider.AddFavoritEntry(oCommand.Plugin.Name, oItem.Section.Key & "\" & oItem.Path, oCommand.FormKey, oItem.Text, Nothing)
         End Sub
 
