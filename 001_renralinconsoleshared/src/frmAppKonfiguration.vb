@@ -73,6 +73,7 @@ Public Class frmAppKonfiguration
 				' Every failed check cancels the close, so the user keeps the input and can
 				' correct it.
 				e.Cancel = True
+				mbClosing = False
 				Exit Sub
 			End If
 			' A name made only of spaces counts as empty, but a valid name is stored
@@ -81,6 +82,7 @@ Public Class frmAppKonfiguration
 				MessageBox.Show(Translate("Bitte geben Sie eine Konfigurationsbezeichnung ein!"), Translate("Konfiguration bearbeiten"), MessageBoxButtons.OK,
 												MessageBoxIcon.Exclamation)
 				e.Cancel = True
+				mbClosing = False
 				Exit Sub
 			Else
 				moSettings.gsConfigName = txtKonfiguration.Text
@@ -90,6 +92,7 @@ Public Class frmAppKonfiguration
 				MessageBox.Show(Translate("Beim Speichern der Konfiguration ist ein Fehler aufgetreten!"), Translate("Konfiguration bearbeiten"), MessageBoxButtons.OK,
 												MessageBoxIcon.Exclamation)
 				e.Cancel = True
+				mbClosing = False
 				Exit Sub
 			End If
 		End If

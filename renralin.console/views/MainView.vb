@@ -175,8 +175,8 @@ Namespace views
                                              tabForms.TabPages.Remove(oPage)
                                              gReleaseForm(oForm)
                                          End Sub
-            oForm.Show()
             tabForms.SelectedTab = oPage
+            oForm.Show()
         End Sub
 
         Public Sub FocusSingleForm(oForm As Form) Implements IMainView.FocusSingleForm

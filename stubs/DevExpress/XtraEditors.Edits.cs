@@ -379,14 +379,27 @@ namespace DevExpress.XtraEditors
             finally { droppingDown = false; }
         }
 
+        // Mono's combo raises SelectedValueChanged before SelectedIndexChanged: EditValue holds the
+        // chosen item's value for the handlers of either.
+        protected override void OnSelectedValueChanged(EventArgs e)
+        {
+            TakeSelectedValue();
+            base.OnSelectedValueChanged(e);
+        }
+
         protected override void OnSelectedIndexChanged(EventArgs e)
+        {
+            TakeSelectedValue();
+            base.OnSelectedIndexChanged(e);
+        }
+
+        private void TakeSelectedValue()
         {
             if (!syncing && SelectedItem is ImageComboBoxItem item && !Equals(editValue, item.Value))
             {
                 editValue = item.Value;
                 EditValueChanged?.Invoke(this, EventArgs.Empty);
             }
-            base.OnSelectedIndexChanged(e);
         }
 
         protected override void OnSizeChanged(EventArgs e)

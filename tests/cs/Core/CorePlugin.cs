@@ -50,11 +50,16 @@ namespace renralin.plugins.console.coretest
         public abxControlWrapper Parent;
         public FormTag Data;
         public int ShownCount, ClosingCount;
+        public bool ShownUninitialized;
 
         public void Initialize(IAbxHost view, IFramework framework, abxControlWrapper parent, FormTag data) =>
             (Host, Framework, Parent, Data) = (view, framework, parent, data);
 
-        public void Shown() => ShownCount++;
+        public void Shown()
+        {
+            ShownUninitialized |= Host == null;
+            ShownCount++;
+        }
 
         public void Closing(ref bool cancel) => cancel = ++ClosingCount == 1;
     }

@@ -51,6 +51,23 @@ namespace tests.cs.Core
         }
 
         [Fact]
+        public void TemplateView_OpenedInTheConsoleBesideAnotherTab_InitializesItsControlsBeforeShowingThem()
+        {
+            var framework = CoreFixture.Framework;
+            using (var main = new renralin.console.views.MainView())
+            {
+                main.Show();
+                main.AddForm(new Form { Text = "Offen" });
+                var view = (abxListEditElement)new CorePlugin().goGetForm("liste");
+                view.Tag = new clsFormTag("liste", null);
+                main.AddForm(view);
+                Application.DoEvents();
+                var master = (KundenControl)view.Controls.OfType<SplitContainer>().Single().Panel1.Controls[0];
+                Assert.Equal((framework, 1, false), (master.Framework, master.ShownCount, master.ShownUninitialized));
+            }
+        }
+
+        [Fact]
         public void FormTag_GetParameter_TakesTheObjectOrFillsOneFromText()
         {
             var kunde = new Kunde { Name = "Meier" };

@@ -53,8 +53,8 @@ Namespace Forms
         End Function
 
         ''' <summary>
-        ''' A configuration edited: a database without SYS_Users is refused, a new one is created
-        ''' from db\base.sql and validated, and the .cfg is written with it.
+        ''' A configuration edited: a database without SYS_Users is refused by Speichern and by the
+        ''' test, a new one is created from db\base.sql and validated, and the .cfg is written with it.
         ''' </summary>
         <Fact>
         Public Sub AppKonfiguration_CreatesAndChecksTheDatabase_AndWritesTheCfg()
@@ -66,6 +66,9 @@ Namespace Forms
                     Function(f)
                         Dim oPanel = oFind(Of Panel)(f, "pnlAppServer")
                         EnterDatabase(oPanel, "forms001_ol")
+                        ' Speichern is refused; the connection test still reports afterwards.
+                        AnswerMessage("OK", lsMessages)
+                        oFind(Of Button)(f, "cmdSave").PerformClick()
                         AnswerMessage("OK", lsMessages)
                         AllControls(oPanel).OfType(Of Button).Single().PerformClick()
                         OnDialog("frmNewDatabase", Function(d)
@@ -86,7 +89,7 @@ Namespace Forms
                 Using oForm As New frmAppKonfiguration(sCfg)
                     Assert.Equal(DialogResult.OK, oForm.ShowDialog())
                 End Using
-                Assert.Equal({"Die angegebene Datenbank ist keine app.box 3.0 Datenbank!", "Die angegebene Datenbankverbindung wurde erfolgreich getestet!"}, lsMessages)
+                Assert.Equal({"Die angegebene Datenverbindung ist nicht gültig!", "Die angegebene Datenbank ist keine app.box 3.0 Datenbank!", "Die angegebene Datenbankverbindung wurde erfolgreich getestet!"}, lsMessages)
                 Dim oSaved As New clsSettings With {.gsConfigFile = sCfg}
                 Assert.True(oSaved.gbValid)
                 Assert.Equal("Testkonfiguration", oSaved.gsConfigName)

@@ -11,7 +11,7 @@ Namespace Forms
 
         ''' <summary>
         ''' The times of one record: an entry added with a typed duration and no end, then edited
-        ''' with an end that sets its duration; the list and the table follow.
+        ''' with an end that sets its duration and shown in hours; the list and the table follow.
         ''' </summary>
         <Fact>
         Public Sub Zeiten_ListsAddsAndEditsTheEntriesOfARecord()
@@ -43,6 +43,9 @@ Namespace Forms
             OnDialog("frmZeitenEintragen", Function(d)
                                                Assert.Equal(45.0, CDbl(oFind(Of SpinEdit)(d, "txtDauer").EditValue))
                                                oFind(Of TimeSpanEdit)(d, "dteEnde").EditValue = New TimeSpan(10, 30, 0)
+                                               ' Stunden shows the same duration in hours; it is saved in minutes.
+                                               oFind(Of ImageComboBoxEdit)(d, "cboEinheit").SelectedIndex = 1
+                                               Assert.Equal(0.75, CDbl(oFind(Of SpinEdit)(d, "txtDauer").EditValue))
                                                oFind(Of Button)(d, "SimpleButton1").PerformClick()
                                                Return True
                                            End Function)
