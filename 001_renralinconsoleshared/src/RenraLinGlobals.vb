@@ -83,6 +83,16 @@ Public NotInheritable Class RenraLinGlobals
         Return oConfigPathsAndNames
     End Function
 
+    ''' <summary>
+    ''' Copies a .cfg file into the cfg folder beside the executable, over an earlier copy, and
+    ''' returns the copy's path; a file chosen in that folder is used as it is.
+    ''' </summary>
+    Public Shared Function ImportConfigFile(sFile As String) As String
+        Dim sCopy As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "cfg", Path.GetFileName(sFile))
+        If Path.GetFullPath(sFile) <> sCopy Then File.Copy(sFile, sCopy, True)
+        Return sCopy
+    End Function
+
     Private Shared Function GetAllConfigurationPaths() As IEnumerable(Of String)
         Dim sAppDir As String = AppDomain.CurrentDomain.BaseDirectory
         Dim sConfigDir As String = IO.Path.Combine(sAppDir, "cfg")

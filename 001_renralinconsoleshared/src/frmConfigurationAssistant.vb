@@ -70,11 +70,8 @@ Public Class frmConfigurationAssistant
                 Case "configexistingdb"
                 Case "openconfigfile"
                     If System.IO.File.Exists(txtKonfigFile.Text) Then
-                        ' Each leave (Prev too) copies the file again, over the earlier copy; a
-                        ' file chosen in the cfg folder is used as it is.
-                        Dim sCopy As String = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Application.ExecutablePath), "cfg", System.IO.Path.GetFileName(txtKonfigFile.Text))
-                        If System.IO.Path.GetFullPath(txtKonfigFile.Text) <> sCopy Then System.IO.File.Copy(txtKonfigFile.Text, sCopy, True)
-                        moSettings.gsConfigFile = sCopy
+                        ' Each leave (Prev too) copies the file again.
+                        moSettings.gsConfigFile = RenraLinGlobals.ImportConfigFile(txtKonfigFile.Text)
                         goData.gbConnect(moSettings.oDatabaseSettings)
                     End If
                 Case "dbconnectionol"

@@ -110,13 +110,10 @@ Public Class frmSetupConfigurationAssistant
                 Case "openconfigfile"
                     If File.Exists(txtKonfigFile.Text) Then
                         ' Leaving this tab in either direction (Next or Prev) copies the chosen
-                        ' file into the cfg folder beside the executable, over an earlier copy; a
-                        ' file chosen in that folder is used as it is.
-                        Dim sCopy As String = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "cfg", Path.GetFileName(txtKonfigFile.Text))
-                        If Path.GetFullPath(txtKonfigFile.Text) <> sCopy Then File.Copy(txtKonfigFile.Text, sCopy, True)
-                        ' The copy, not the source file, becomes the active configuration, and
-                        ' gbConnect then uses the settings read through it.
-                        moSettings.gsConfigFile = sCopy
+                        ' file into the cfg folder beside the executable. The copy, not the source
+                        ' file, becomes the active configuration, and gbConnect then uses the
+                        ' settings read through it.
+                        moSettings.gsConfigFile = RenraLinGlobals.ImportConfigFile(txtKonfigFile.Text)
                         goData.gbConnect(moSettings.oDatabaseSettings)
                     End If
 
