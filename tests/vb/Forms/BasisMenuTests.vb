@@ -53,13 +53,7 @@ Namespace Forms
             Try
                 Dim oForm = Assert.IsType(Of frmDokumente)(oRun("Dokumente", "Schmidt Bau GmbH"))
                 Assert.Equal("Dokumente: Schmidt Bau GmbH", oForm.Text)
-                OnDialog("frmDokumentNeu", Function(d)
-                                               oFind(Of Control)(d, "txtTitel").Text = "Angebot Schmidt"
-                                               oFind(Of Control)(d, "txtDatei").Text = sFile
-                                               oFind(Of Button)(d, "cmdOK").PerformClick()
-                                               Return True
-                                           End Function)
-                oFind(Of Button)(oForm, "cmdAddDoc").PerformClick()
+                AddDocument(oForm, "Angebot Schmidt", sFile)
                 Assert.Equal("Angebot Schmidt", oFind(Of DataGridView)(oForm, "ugDokumente").Rows(0).Cells("Titel").Value)
                 Assert.Equal("10002", goData.oAppData.oLookup("ObjektID", "DAT_DokumenteLinks", "ObjektKlasse = 'Adresse'"))
             Finally

@@ -63,13 +63,7 @@ Namespace Forms
                 Assert.Empty(asTitles(oForm))
 
                 ' A new file
-                OnDialog("frmDokumentNeu", Function(d)
-                                               oFind(Of Control)(d, "txtTitel").Text = "Angebot"
-                                               oFind(Of Control)(d, "txtDatei").Text = Path.Combine(sDir, "angebot.txt")
-                                               oFind(Of Button)(d, "cmdOK").PerformClick()
-                                               Return True
-                                           End Function)
-                oFind(Of Button)(oForm, "cmdAddDoc").PerformClick()
+                AddDocument(oForm, "Angebot", Path.Combine(sDir, "angebot.txt"))
                 ' From the library folder
                 OnDialog("frmDokumentNeu", Function(d)
                                                Dim oTabs = oFind(Of UltraTabControl)(d, "utcDokumentNeu")
@@ -181,13 +175,7 @@ Namespace Forms
                 Assert.True(goData.oAppData.bExecSQL("DELETE FROM DAT_DokumenteLinks WHERE ObjektKlasse = 'Benutzer'"))
                 Dim oOne As New frmDokumente("Benutzer", goData.oAppData, "Mode:=3;ObjectID:=1")
                 Show(oOne)
-                OnDialog("frmDokumentNeu", Function(d)
-                                               oFind(Of Control)(d, "txtTitel").Text = "Vertrag"
-                                               oFind(Of Control)(d, "txtDatei").Text = sFile
-                                               oFind(Of Button)(d, "cmdOK").PerformClick()
-                                               Return True
-                                           End Function)
-                oFind(Of Button)(oOne, "cmdAddDoc").PerformClick()
+                AddDocument(oOne, "Vertrag", sFile)
                 Assert.Equal({"Vertrag"}, asTitles(oOne))
 
                 Dim oAll As New frmDokumente("Benutzer", "SYS_Users", "UserID", "UserName")
