@@ -23,12 +23,34 @@ runner=$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2
 mkdir -p tests/results
 rm -f tests/results/*.xml
 # One Mono process an assembly: the threads that one leaves must not meet the next.
+# Such a process can end without results: Mono 6.8 can abort (a runtime assertion) when the run ends
+# threads, and the runner can hang for good as it unloads the tests' AppDomain after the last test
+# (xunit's disposal starts a timer just then, the unload aborts Mono's timer thread inside its sort,
+# the runner's handler for that exception calls Environment.Exit, and the unload waits for that
+# thread). A process still there a minute after its "Finished:" line is ended.
+run_assembly() {
+  local t=$1 out=tests/results/$1.out since=""
+  xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -xml tests/results/$t.xml > "$out" 2>&1 &
+  local pid=$!
+  tail -n +1 -f --pid=$pid "$out" &
+  while kill -0 $pid 2>/dev/null; do
+    sleep 2
+    if [ -z "$since" ]; then
+      grep -q "Finished: *$t\$" "$out" && since=$SECONDS
+    elif [ $((SECONDS - since)) -ge 60 ]; then
+      echo "$t: the Mono process still runs a minute after its last test; ending it"
+      pkill -KILL -P $pid -x mono
+      break
+    fi
+  done
+  wait
+}
 for t in tests.vb tests.cs; do
-  xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -xml tests/results/$t.xml
-  # Mono 6.8 can abort (a runtime assertion) when the run ends threads; such a run has no results.
-  if [ ! -s tests/results/$t.xml ]; then
+  run_assembly $t
+  # A run without results is repeated once, unless it has already reported a failing test.
+  if [ ! -s tests/results/$t.xml ] && ! grep -q '\[FAIL\]' tests/results/$t.out; then
     echo "$t: the Mono process ended without results; running it once more"
-    xvfb-run -a mono "$runner" bin/$t.dll -noshadow -parallel none -xml tests/results/$t.xml
+    run_assembly $t
   fi
   [ -s tests/results/$t.xml ] || echo "<assembly name=\"$t\" total=\"1\" failed=\"1\" />" > tests/results/$t.xml
 done
