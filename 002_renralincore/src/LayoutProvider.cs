@@ -153,7 +153,7 @@ namespace renralin.core
         private void TransferLayout(string @namespace, string element, string type)
         {
             const string sqlText = @"
-if EXISTS(SELECT TOP 1 * FROM APP_Layouts WHERE [Namespace] = @Namespace  AND [Element] = @Element AND [TypeName] = @TypeName AND [User] = '')
+if EXISTS(SELECT TOP 1 * FROM APP_Layouts WHERE [Namespace] = @Namespace  AND [Element] = @Element AND [TypeName] = @TypeName AND [User] = '') AND EXISTS(SELECT TOP 1 * FROM APP_Layouts WHERE [Namespace] = @Namespace  AND [Element] = @Element AND [TypeName] = @TypeName AND [User] = @User)
    UPDATE [APP_Layouts] 
    SET [Layout] = (SELECT [Layout] FROM APP_Layouts WHERE [Namespace] = @Namespace  AND [Element] = @Element AND [TypeName] = @TypeName AND [User] = @User)
    WHERE ID = (SELECT TOP 1 ID FROM APP_Layouts WHERE [Namespace] = @Namespace  AND [Element] = @Element AND [TypeName] = @TypeName AND [User] = '')

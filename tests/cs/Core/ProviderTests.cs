@@ -82,12 +82,16 @@ namespace tests.cs.Core
                 layouts.TransferLayout(form);
                 layouts.TransferLayout(grid);
                 layouts.TransferLayout(grid);
+                // The shared default stays when the admin has no saved row of their own.
+                CoreFixture.App.ExecuteSQL("DELETE FROM APP_Layouts WHERE [User] = '7' AND [TypeName] = 'Form'");
+                layouts.TransferLayout(form);
             }
             var rows = CoreFixture.App.GetQueryData("SELECT [User], [Namespace], [Element], [TypeName], [Layout] FROM APP_Layouts ORDER BY [User], [Element]").Rows.Cast<System.Data.DataRow>().ToList();
-            Assert.Equal(new[] { "|frmLayout|Form", "|gridView1|BaseView", "7|frmLayout|Form", "7|gridView1|BaseView" },
+            Assert.Equal(new[] { "|frmLayout|Form", "|gridView1|BaseView", "7|gridView1|BaseView" },
                 rows.Select(r => $"{r["User"]}|{r["Element"]}|{r["TypeName"]}"));
             Assert.All(rows, r => Assert.Equal(typeof(Form).FullName, r["Namespace"]));
-            Assert.Equal(rows[3]["Layout"], rows[1]["Layout"]);
+            Assert.Equal(rows[2]["Layout"], rows[1]["Layout"]);
+            Assert.NotEqual(DBNull.Value, rows[0]["Layout"]);
         }
 
         [Fact]
