@@ -645,7 +645,7 @@ namespace renralin.core.Models {
             							var conv = Convert.ChangeType(val, pi.PropertyType);
             							pi.SetValue(obj, conv);
             						}
-            						catch (Exception ex) { System.Diagnostics.Debugger.Break(); }
+            						catch (Exception ex) { if (System.Diagnostics.Debugger.IsAttached) System.Diagnostics.Debugger.Break(); }
             					}
             				}
             			}
