@@ -15,7 +15,7 @@ namespace renralin.core.Models
            
         } 
         public MenuEntry(string name)
-            : this(string.Empty, name, string.Empty)
+            : this(string.Empty, string.Empty, name)
         {
                
         }
