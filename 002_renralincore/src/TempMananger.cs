@@ -106,8 +106,8 @@ namespace renralin.core
 
         /// <summary>
         /// Not IDisposable, so it must be called explicitly. A file that fails to delete is logged
-        /// and skipped. The folder is removed only when no files remain in it; if the user folder
-        /// was never set up, that folder is the shared Temp folder.
+        /// and skipped. The folder is removed only when no files remain in it and the user folder
+        /// was set up; the shared Temp folder is never removed.
         /// </summary>
         public static void Dispose()
         {
@@ -130,7 +130,7 @@ namespace renralin.core
                 }
             }
 
-            if (Directory.Exists(_path) && Directory.GetFiles(_path).Count() == 0)
+            if (_loaded && Directory.Exists(_path) && Directory.GetFiles(_path).Count() == 0)
             {
                 LogProvider.Info("Lösche Temppfad: " + _path);
                 try
