@@ -31,11 +31,11 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Controls
             SetBoundFieldName(this.toggle2, "AddVorname");
             SetBoundFieldName(this.toggle3, "AddNamenszusatz");
             SetBoundFieldName(this.toggle4, "AddNachname");
-            SetBoundFieldName(this.KDEVAHKvie, "AddFullname");
-            SetBoundFieldName(this.ypDEZnTIOR, "AddAVorname");
+            SetBoundFieldName(this.toggleFullname, "AddFullname");
+            SetBoundFieldName(this.toggleAVorname, "AddAVorname");
             SetBoundFieldName(this.toggle35, "AddANachname");
             SetBoundFieldName(this.toggle36, "AddAFullname");
-            SetBoundFieldName(this.RUTI9qwnCe, "AFilter");
+            SetBoundFieldName(this.textEditAFilter, "AFilter");
         }
 
         /// <summary>

@@ -5,9 +5,9 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Controls
         /// <summary>
         /// The switches and the text field of the screening settings that are declared only here.
         /// </summary>
-        private DevExpress.XtraEditors.ToggleSwitch KDEVAHKvie;
-        private DevExpress.XtraEditors.ToggleSwitch ypDEZnTIOR;
-        private DevExpress.XtraEditors.TextEdit RUTI9qwnCe;
+        private DevExpress.XtraEditors.ToggleSwitch toggleFullname;
+        private DevExpress.XtraEditors.ToggleSwitch toggleAVorname;
+        private DevExpress.XtraEditors.TextEdit textEditAFilter;
 
         #region Component Designer generated code
 
@@ -37,11 +37,11 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Controls
             this.toggle2 = new DevExpress.XtraEditors.ToggleSwitch();
             this.toggle3 = new DevExpress.XtraEditors.ToggleSwitch();
             this.toggle4 = new DevExpress.XtraEditors.ToggleSwitch();
-            this.KDEVAHKvie = new DevExpress.XtraEditors.ToggleSwitch();
-            this.ypDEZnTIOR = new DevExpress.XtraEditors.ToggleSwitch();
+            this.toggleFullname = new DevExpress.XtraEditors.ToggleSwitch();
+            this.toggleAVorname = new DevExpress.XtraEditors.ToggleSwitch();
             this.toggle35 = new DevExpress.XtraEditors.ToggleSwitch();
             this.toggle36 = new DevExpress.XtraEditors.ToggleSwitch();
-            this.RUTI9qwnCe = new DevExpress.XtraEditors.TextEdit();
+            this.textEditAFilter = new DevExpress.XtraEditors.TextEdit();
             this.layoutControl1.SuspendLayout();
             this.SuspendLayout();
             //
@@ -92,14 +92,14 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Controls
             this.layoutGroup3.Text = "Mitarbeiter";
             this.layoutGroup3.Items.AddRange(new DevExpress.XtraLayout.BaseLayoutItem[] {
             Item(this.toggle1, "Vorsatzworte"), Item(this.toggle2, "Vorname"), Item(this.toggle3, "Namenszusatz"),
-            Item(this.toggle4, "Nachname"), Item(this.KDEVAHKvie, "Vor- und Nachname")});
+            Item(this.toggle4, "Nachname"), Item(this.toggleFullname, "Vor- und Nachname")});
             //
             // tab "Bewerber": the name parts that are screened and the states left out
             //
             this.layoutGroup4.Text = "Bewerber";
             this.layoutGroup4.Items.AddRange(new DevExpress.XtraLayout.BaseLayoutItem[] {
-            Item(this.ypDEZnTIOR, "Vorname"), Item(this.toggle35, "Nachname"), Item(this.toggle36, "Vollständiger Name"),
-            Item(this.RUTI9qwnCe, "Ausgeschlossene Status (mit ; getrennt)")});
+            Item(this.toggleAVorname, "Vorname"), Item(this.toggle35, "Nachname"), Item(this.toggle36, "Vollständiger Name"),
+            Item(this.textEditAFilter, "Ausgeschlossene Status (mit ; getrennt)")});
             //
             // tabGroup, layoutGroup1, layoutControl1
             //
@@ -113,8 +113,8 @@ namespace BELREVEX.Sanktionslisten.HR.Plugin.Controls
             this.layoutGroup1.Items.AddRange(new DevExpress.XtraLayout.BaseLayoutItem[] { this.tabGroup });
             this.layoutControl1.Controls.AddRange(new System.Windows.Forms.Control[] {
             this.checkEdit1, this.numberSpinEdit, this.buttonEdit2, this.textEdit1, this.buttonEdit1, this.databaseCombo,
-            this.imageComboBox2, this.toggle1, this.toggle2, this.toggle3, this.toggle4, this.KDEVAHKvie, this.ypDEZnTIOR,
-            this.toggle35, this.toggle36, this.RUTI9qwnCe});
+            this.imageComboBox2, this.toggle1, this.toggle2, this.toggle3, this.toggle4, this.toggleFullname, this.toggleAVorname,
+            this.toggle35, this.toggle36, this.textEditAFilter});
             this.layoutControl1.Dock = System.Windows.Forms.DockStyle.Fill;
             this.layoutControl1.Name = "layoutControl1";
             this.layoutControl1.Root = this.layoutGroup1;
