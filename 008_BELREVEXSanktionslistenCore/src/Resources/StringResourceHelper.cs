@@ -72,13 +72,13 @@ namespace BELREVEX.Sanktionslisten.Core.Resources
             {
                 // Bit i-1 stands for day i, so day 1 is 1 and day 31 is 2^30 (1073741824). The
                 // cast goes through uint so the higher powers fit without a signed overflow.
-                DaysOfMonth testValueMonth = (DaysOfMonth)(uint)Math.Pow(2, i - 1);
+                DaysOfMonth testValueDay = (DaysOfMonth)(uint)Math.Pow(2, i - 1);
                 
-                if (dom.HasFlag(testValueMonth))
+                if (dom.HasFlag(testValueDay))
                 {
                     // The day text comes from the enum member name with "DaysOfMonth" removed,
                     // followed by a period. Renaming those members changes the displayed text.
-                    list.Add(testValueMonth.ToString().Replace("DaysOfMonth", string.Empty) + ".");
+                    list.Add(testValueDay.ToString().Replace("DaysOfMonth", string.Empty) + ".");
                 }
             }
 

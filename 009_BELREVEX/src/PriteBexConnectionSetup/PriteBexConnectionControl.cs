@@ -69,10 +69,10 @@ namespace PriteBexConnectionSetup
             // other tag shows it.
             btedit.Properties.UseSystemPasswordChar = command == "INVISIBLE_PASSWORD";
 
-            var btnVisiblePassword = btedit.Properties.Buttons.ToList();
+            var buttons = btedit.Properties.Buttons.ToList();
             // Shows all buttons, then hides the clicked one, so only the opposite toggle stays
             // visible.
-            btnVisiblePassword.ForEach(f => f.Visible = true);
+            buttons.ForEach(f => f.Visible = true);
 
             buttonPressedEventArgs.Button.Visible = false;
         }
