@@ -406,7 +406,6 @@ namespace Belrevex.HR.Core
         /// </summary>
         public static int GetTan(this DBFramework framework, string key)
         {
-            var retVal = 0;
             using (var connection = framework.ToConnection())
             {
                 if (connection.ExcecuteScalar<int>("select 1 from sysobjects where name = @name and type = N'P'", new Dictionary<string, object> { { "@name", "stp_get_tan_value" } }) == 1)
@@ -434,8 +433,7 @@ namespace Belrevex.HR.Core
                             cmd.ExecuteNonQuery();
                             // Goes through a string, so a null output value makes ToString throw,
                             // and the exception propagates to the caller.
-                            retVal = Convert.ToInt32(p.Value.ToString());
-                            return retVal;
+                            return Convert.ToInt32(p.Value.ToString());
                         }
                         catch (Exception)
                         {
@@ -487,8 +485,7 @@ namespace Belrevex.HR.Core
                         {
                             // Field<int> requires TANValue to be an int column. A bigint column
                             // would fail the cast here.
-                            retVal = data.Rows[0].Field<int>("TANValue");
-                            return retVal;
+                            return data.Rows[0].Field<int>("TANValue");
                         }
                     }
                 }

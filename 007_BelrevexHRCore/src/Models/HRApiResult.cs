@@ -60,7 +60,7 @@ namespace Belrevex.HR.Core.Models
             else
             {
                 // Blank content gives default(T) instead of a deserialization error.
-                this.Data = (T)Newtonsoft.Json.JsonConvert.DeserializeObject<T>(content);
+                this.Data = Newtonsoft.Json.JsonConvert.DeserializeObject<T>(content);
             }
             this.StatusCode = status;
             this.StatusMessage = statusmessage;
@@ -93,7 +93,7 @@ namespace Belrevex.HR.Core.Models
                 string content = response.Content;
                 if (!string.IsNullOrWhiteSpace(content))
                 {
-                    this.Data = (T)Newtonsoft.Json.JsonConvert.DeserializeObject<T>(content);
+                    this.Data = Newtonsoft.Json.JsonConvert.DeserializeObject<T>(content);
                 }
             }
             else

@@ -187,8 +187,7 @@ namespace BELREVEX.Sanktionslisten.Core.Main.Inquiry
         {            
             // The Source value replaces any query already present in baseUrl.
             var builder = new UriBuilder(baseUrl) { Query = "reguvis_nr=" + reguvisNumber };
-            var journalUrl = builder.Uri.ToString();
-            return journalUrl;
+            return builder.Uri.ToString();
         }
     }
 }

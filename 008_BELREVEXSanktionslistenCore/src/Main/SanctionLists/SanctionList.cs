@@ -76,13 +76,12 @@ namespace BELREVEX.Sanktionslisten.Core.Main.SanctionLists
         {
             try
             {
-                var s = new SanctionListEntityNameEntry
+                return new SanctionListEntityNameEntry
                 {
                     NameID = c.Attribute("id").Value,
                     EditDate = DateTime.TryParse(c.Attribute("dateofissue").Value, out var d1) ? d1 : DateTime.MinValue,
                     OriginalName = c.Element("wholename1c").Value,
                 };
-                return s;
             }
             catch (Exception)
             {
