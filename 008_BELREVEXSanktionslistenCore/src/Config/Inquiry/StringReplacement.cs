@@ -14,7 +14,7 @@ namespace BELREVEX.Sanktionslisten.Core.Config.Inquiry
         {
             get
             {
-                return "StringReplacement";
+                return StringReplacementXmlElementNames.StringReplacement;
             }
         }
         /// <summary>

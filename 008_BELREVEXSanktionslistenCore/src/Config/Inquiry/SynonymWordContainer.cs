@@ -34,7 +34,7 @@ namespace BELREVEX.Sanktionslisten.Core.Config.Inquiry
 
             var tmp = new List<SynonymWordsItem>();
 
-            foreach (XElement ce in xml.Elements("Child"))
+            foreach (XElement ce in xml.Elements(SynonymWordsItemXmlElementNames.SynonymWords))
             {
                 var t = new SynonymWordsItem();
                 t.FromXml(ce);
