@@ -27,7 +27,7 @@ namespace BELREVEX.Sanktionslisten.Core.Config.Inquiry
     private readonly CommonWordsContainer _commonWords;
     private readonly SynonymWordContainer _synonymWords;
     private StringReplacementContainer _subStringReplacements;
-    private readonly List<char> _uncightChars;
+    private readonly List<char> _separatorChars;
     #endregion
 
     #region Constructors
@@ -45,7 +45,7 @@ namespace BELREVEX.Sanktionslisten.Core.Config.Inquiry
       _subStringReplacements = new StringReplacementContainer(InquiryConfigXmlElementNames.SubStringReplacements);
       // Separator, quote and whitespace characters handled specially during matching. Plain spaces
       // are not in the list.
-      _uncightChars = new List<char>() { ',', '.', ':', ';', '-', '/', '_', '\\', '\'', '"', '\t', '\r', '\n' };
+      _separatorChars = new List<char>() { ',', '.', ':', ';', '-', '/', '_', '\\', '\'', '"', '\t', '\r', '\n' };
     }
     #endregion
 
@@ -74,7 +74,7 @@ namespace BELREVEX.Sanktionslisten.Core.Config.Inquiry
 
     public CommonWordsContainer CommonWords => _commonWords;
 
-    internal List<char> UncightChars => _uncightChars;
+    internal List<char> SeparatorChars => _separatorChars;
 
     public SynonymWordContainer SynonymWords => _synonymWords;
     public StringReplacementContainer SubStringReplacements

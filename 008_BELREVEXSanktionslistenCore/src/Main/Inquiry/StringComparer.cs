@@ -27,7 +27,7 @@ namespace BELREVEX.Sanktionslisten.Core.Main.Inquiry
         public StringComparer(InquiryConfig config)
         {
             _config = config;
-            _separators = config.UncightChars.Concat(new[] { ' ' }).ToArray();
+            _separators = config.SeparatorChars.Concat(new[] { ' ' }).ToArray();
             // A word standing in several groups takes the ReplaceWord of the first.
             foreach (var item in config.SynonymWords.Items)
                 foreach (var word in item.Words)
