@@ -47,7 +47,7 @@ Public Class frmSetupConfigurationAssistant
     ''' Both connection panels are built from the MSSQL connector forms. Without them the wizard
     ''' cannot work, so loading throws.
     ''' </summary>
-    Private Sub frmConfigurationAssistant_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSetupConfigurationAssistant_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
 
         Dim SystemDBControl As IDatabaseConnectorForms
 
@@ -83,7 +83,7 @@ Public Class frmSetupConfigurationAssistant
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub frmConfigurationAssistant_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub frmSetupConfigurationAssistant_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Reached through cmdCancel, whose DialogResult is Cancel; cmdClose sets OK and closes
         ' without asking. Filename reads empty once a cancel is attempted, whatever the answer,
         ' until dbconnectionabx sets it again.
@@ -273,20 +273,20 @@ Public Class frmSetupConfigurationAssistant
         Dim oConnector As IDatabaseConnector
         Dim oConn As clsDatabaseConnection
 
-        Dim oSettingsOL As clsDatabaseSettings
+        Dim oAppSettings As clsDatabaseSettings
         Dim oCrypto As New clsTripleDES("ApplicationFramework#001", "$crypt#2")
 
         Dim sVersion As String
         Dim sOLInstK As String
         Dim sOLInst As String
 
-        oSettingsOL = moFormServer.oDatabaseSettings
+        oAppSettings = moFormServer.oDatabaseSettings
 
         oConnector = goData.goGetDatabaseConnector(moFormServerOL.oDatabaseSettings.sServerSystem)
         oConn = New clsDatabaseConnection(oConnector, moFormServerOL.oDatabaseSettings.ToString)
 
         'Standard OfficeLine Db schreiben
-        goData.gbConnect(oSettingsOL)
+        goData.gbConnect(oAppSettings)
 
         If oConn.bConnectionOpen Then
 
@@ -453,7 +453,7 @@ Public Class frmSetupConfigurationAssistant
         Dim oConnector As IDatabaseConnector
         Dim oConn As clsDatabaseConnection
         Dim oDatatable As DataTable
-        Dim sServer As String
+        Dim sConnectionString As String
 
         ' Starts as False, so every path that does not find SYS_Auth reports an invalid
         ' connection.
@@ -463,9 +463,9 @@ Public Class frmSetupConfigurationAssistant
         sSQL &= "WHERE Id = OBJECT_ID(N'[SYS_Auth]') AND OBJECTPROPERTY(Id, N'IsUserTable') = 1"
 
         If sSQL <> "" Then
-            sServer = gsGetServerParameterString("MSSQL", Settings.sServer, Settings.sUser, Settings.sPassword, Settings.sDatabase)
+            sConnectionString = gsGetServerParameterString("MSSQL", Settings.sServer, Settings.sUser, Settings.sPassword, Settings.sDatabase)
             oConnector = goData.goGetDatabaseConnector("MSSQL")
-            oConn = New clsDatabaseConnection(oConnector, sServer)
+            oConn = New clsDatabaseConnection(oConnector, sConnectionString)
             If oConn.bCheckConnection Then
                 oDatatable = oConn.oGetQueryData(sSQL)
                 If oDatatable IsNot Nothing Then
@@ -504,7 +504,7 @@ Public Class frmSetupConfigurationAssistant
         Dim oConnector As IDatabaseConnector
         Dim oConn As clsDatabaseConnection
         Dim oDatatable As DataTable
-        Dim sServer As String
+        Dim sConnectionString As String
 
         ValidationResult = False
 
@@ -512,9 +512,9 @@ Public Class frmSetupConfigurationAssistant
         sSQL &= "WHERE Id = OBJECT_ID(N'[KHKMandanten]') AND OBJECTPROPERTY(Id, N'IsUserTable') = 1"
 
         If sSQL <> "" Then
-            sServer = gsGetServerParameterString("MSSQL", Settings.sServer, Settings.sUser, Settings.sPassword, Settings.sDatabase)
+            sConnectionString = gsGetServerParameterString("MSSQL", Settings.sServer, Settings.sUser, Settings.sPassword, Settings.sDatabase)
             oConnector = goData.goGetDatabaseConnector("MSSQL")
-            oConn = New clsDatabaseConnection(oConnector, sServer)
+            oConn = New clsDatabaseConnection(oConnector, sConnectionString)
             If oConn.bCheckConnection Then
                 oDatatable = oConn.oGetQueryData(sSQL)
                 If oDatatable IsNot Nothing Then
@@ -575,7 +575,7 @@ Public Class frmSetupConfigurationAssistant
 
     ''' <summary>
     ''' Close with the Cancel result routes through the confirmation in
-    ''' frmConfigurationAssistant_FormClosing.
+    ''' frmSetupConfigurationAssistant_FormClosing.
     ''' </summary>
     Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
         Me.Close()

@@ -228,8 +228,8 @@ Public Class frmZeitenEintragen
     ''' </summary>
     Private Function mbCalcZeitraum(ByRef sValue As String) As Boolean
 
-        Dim nFaktor As Double = 0
-        Dim bFehler As Boolean = False
+        Dim nDauer As Double = 0
+        Dim bBerechnet As Boolean = False
         Dim dtStart As Date
         Dim dtStop As Date
         If uccDatum.EditValue IsNot Nothing And dteBeginn.EditValue IsNot Nothing Then
@@ -248,39 +248,39 @@ Public Class frmZeitenEintragen
                 If dtStart < dtStop Then
 
                     If cboEinheit.EditValue?.ToString = "0" Then
-                        nFaktor = dtStop.Subtract(dtStart).TotalMinutes
+                        nDauer = dtStop.Subtract(dtStart).TotalMinutes
                     Else
-                        nFaktor = dtStop.Subtract(dtStart).TotalHours
+                        nDauer = dtStop.Subtract(dtStart).TotalHours
                     End If
 
-                    bFehler = True
+                    bBerechnet = True
 
                 End If
 
             End If
 
         End If
-        sValue = nFaktor.ToString("F")
+        sValue = nDauer.ToString("F")
 
-        Return bFehler
+        Return bBerechnet
 
     End Function
 
     Private Sub cboEinheit_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboEinheit.SelectedValueChanged
 
-        Dim nFaktor As Double
+        Dim nDauer As Double
 
         ' Converts the number to the newly selected unit. For example, 1.5 hours becomes 90.00
         ' minutes, and 90 minutes becomes 1.50 hours.
         If Trim(txtDauer.Text) <> "" And IsNumeric(txtDauer.Text) Then
 
             If cboEinheit.EditValue.ToString = "0" Then
-                nFaktor = CDbl(txtDauer.Text) * 60
+                nDauer = CDbl(txtDauer.Text) * 60
             Else
-                nFaktor = CDbl(txtDauer.Text) / 60
+                nDauer = CDbl(txtDauer.Text) / 60
             End If
 
-            txtDauer.Text = nFaktor.ToString("F")
+            txtDauer.Text = nDauer.ToString("F")
             mAnzeigeZeitspanne()
 
         End If
@@ -291,7 +291,7 @@ Public Class frmZeitenEintragen
     ''' Checks only on OK. Cancelling the event keeps the dialog open. The checks run in order and
     ''' only the first failure is reported.
     ''' </summary>
-    Private Sub frmZeiteintrag_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub frmZeitenEintragen_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         Dim sFehler As String = ""
 
