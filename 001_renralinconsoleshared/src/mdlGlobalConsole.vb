@@ -299,7 +299,7 @@ Public Module mdlGlobalConsole
     ''' </summary>
     Public Function goCreateForm(Plugin As clsAvailablePlugin, CommandKey As String, FormKey As String, Parameter As Object) As Form
         Dim formTag As clsFormTag
-        Dim Exists As Boolean = False
+        Dim bHandled As Boolean = False
         Dim ExistingForm As Form = Nothing
 
         If (Plugin Is Nothing) OrElse (Plugin.Plugin Is Nothing) Then
@@ -317,7 +317,7 @@ Public Module mdlGlobalConsole
         If Not String.IsNullOrEmpty(FormKey) Then
             ' A missing answer to "abx.OpenFormMultiple" counts as True, so the search for an
             ' existing form runs only when the plugin explicitly forbids multiple instances.
-            If Not GlobalMisc.Nz(Plugin.Plugin.goMessage(Nothing, "abx.OpenFormMultiple", FormKey, Exists), True) Then
+            If Not GlobalMisc.Nz(Plugin.Plugin.goMessage(Nothing, "abx.OpenFormMultiple", FormKey, bHandled), True) Then
                 For Each mdiChild As Form In RenraLinFormHandler.OpenForms
                     If (mdiChild.Tag Is Nothing) OrElse (mdiChild.Tag.GetType IsNot GetType(clsFormTag)) Then Continue For
                     'The Form Has a tag, and the tag is a FormTag
@@ -333,7 +333,7 @@ Public Module mdlGlobalConsole
 
 
             If ExistingForm Is Nothing Then
-                ExistingForm = CType(Plugin.Plugin.goMessage(Nothing, "abx.GetForm", FormKey, Exists), Form)
+                ExistingForm = CType(Plugin.Plugin.goMessage(Nothing, "abx.GetForm", FormKey, bHandled), Form)
                 If ExistingForm IsNot Nothing Then
                     ' Only forms with controls are tagged and registered. The tag is what the
                     ' form searches here and in goFindForm match on.
@@ -348,7 +348,7 @@ Public Module mdlGlobalConsole
             End If
         End If
         If CommandKey <> "" Then
-            Plugin.Plugin.goMessage(Nothing, "abx.Entry", CommandKey, Exists)
+            Plugin.Plugin.goMessage(Nothing, "abx.Entry", CommandKey, bHandled)
         End If
 
         Return ExistingForm
@@ -411,12 +411,12 @@ Public Module mdlGlobalConsole
     Public Function goFindForm(Plugin As clsAvailablePlugin, FormKey As String) As Form
         Dim ExistingForm As Form = Nothing
         Dim formTag As clsFormTag
-        Dim bExists As Boolean
+        Dim bHandled As Boolean
 
         If (Plugin IsNot Nothing) AndAlso (Plugin.Plugin IsNot Nothing) Then
 
             If (FormKey <> "") Then
-                If Not GlobalMisc.Nz(Plugin.Plugin.goMessage(Nothing, "abx.OpenFormMultiple", FormKey, bExists), True) Then
+                If Not GlobalMisc.Nz(Plugin.Plugin.goMessage(Nothing, "abx.OpenFormMultiple", FormKey, bHandled), True) Then
 
                     For Each mdiChild As Form In RenraLinFormHandler.OpenForms
                         If (mdiChild.Tag IsNot Nothing) AndAlso (mdiChild.Tag.GetType Is GetType(clsFormTag)) Then
