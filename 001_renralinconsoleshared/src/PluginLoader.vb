@@ -37,8 +37,8 @@ Public Class PluginLoader
     End If
 
     Dim licenses = GetLicenses()
-    Const PluginRegEx As String = "renralin.plugins.console.*.dll"
-    For Each sFile In IO.Directory.GetFiles(IO.Path.GetDirectoryName(Application.ExecutablePath), PluginRegEx)
+    Const PluginFilePattern As String = "renralin.plugins.console.*.dll"
+    For Each sFile In IO.Directory.GetFiles(IO.Path.GetDirectoryName(Application.ExecutablePath), PluginFilePattern)
       ' The splash message is shown before LoadPlugin checks the file, so files that are skipped
       ' still appear in it.
       splashlog.Invoke("Lade " + IO.Path.GetFileNameWithoutExtension(sFile))

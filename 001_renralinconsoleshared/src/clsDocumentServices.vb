@@ -36,21 +36,21 @@ Public Class clsDocumentServices
         Dim oTempDomain As AppDomain
         Dim asFilesToExamine() As String
         Dim iDLL As Integer
-        Dim asPlugInFolder As String
+        Dim sPlugInFolder As String
 
         ' Assemblies are loaded into a separate domain first so that this domain can be unloaded
         ' after inspection.
         oTempDomain = AppDomain.CreateDomain("app.box.temp.docdomain")
-        asPlugInFolder = Path.Combine(Application.StartupPath, "doc")
-        If Directory.Exists(asPlugInFolder) Then
-            asFilesToExamine = System.IO.Directory.GetFiles(asPlugInFolder, "*.dll")
+        sPlugInFolder = Path.Combine(Application.StartupPath, "doc")
+        If Directory.Exists(sPlugInFolder) Then
+            asFilesToExamine = System.IO.Directory.GetFiles(sPlugInFolder, "*.dll")
             For iDLL = 0 To asFilesToExamine.Length - 1
                 Try
                     ' A file that is not a loadable .NET assembly throws and is skipped. An
                     ' exception inside ExamineAssembly also skips that DLL's remaining types.
                     Dim oTempDLL As System.Reflection.Assembly = oTempDomain.Load(System.Reflection.AssemblyName.GetAssemblyName(asFilesToExamine(iDLL)))
                     ExamineAssembly(oTempDLL, aoFound)
-                Catch generatedExceptionName As Exception
+                Catch ex As Exception
                 End Try
             Next
         End If

@@ -180,7 +180,7 @@ Public Class clsResourceManager
     Public Shared Sub ApplyAllResources(ByVal oForm As System.Windows.Forms.Form, ByVal culture As CultureInfo)
         Dim resources As List(Of String) = New List(Of String)()
         Dim sControl As String
-        Dim sPropertyName As String
+        Dim sDesignerText As String
         Dim sResourceText As String = ""
         Dim oCtrl As Object
         Dim rm As ResourceManager = New ResourceManager(oForm.[GetType]())
@@ -192,14 +192,13 @@ Public Class clsResourceManager
 
         While em.MoveNext()
             If Not CStr(em.Key).StartsWith(">>") And Not CStr(em.Key).StartsWith("Appearance") And em.Value.[GetType]().Equals(GetType(String)) Then
-                ' sPropertyName holds the designer text, used as default and as the inserted
-                ' value.
-                sPropertyName = CStr(em.Value)
+                ' The designer text is the default and the inserted value.
+                sDesignerText = CStr(em.Value)
                 ' Keys must have the form control.Property, e.g. "btnSave.Text" gives "btnSave"; a
                 ' key without a dot makes Substring throw and ends the method.
                 sControl = em.Key.ToString.Substring(0, em.Key.ToString.IndexOf("."))
                 oCtrl = oForm.Controls.Find(sControl, True).FirstOrDefault()
-                sResourceText = clsResourceReader.GetInstance().gsGetResourceString(oForm.[GetType]().FullName, CStr(em.Key), clsResourceReader.GetInstance().sCultureKey, sPropertyName)
+                sResourceText = clsResourceReader.GetInstance().gsGetResourceString(oForm.[GetType]().FullName, CStr(em.Key), clsResourceReader.GetInstance().sCultureKey, sDesignerText)
                 Try
                     oGetObj(oCtrl, em.Key.ToString()).SetValue(oCtrl, sResourceText, Nothing)
                 Catch ex As Exception
@@ -214,7 +213,7 @@ Public Class clsResourceManager
     ''' </summary>
     Public Overrides Sub ApplyResources(ByVal value As Object, ByVal objectName As String, ByVal culture As CultureInfo)
         Dim resources As New List(Of String)()
-        Dim sPropertyName As String
+        Dim sDesignerText As String
         Dim sResourceText As String = ""
 
         MyBase.ApplyResources(value, objectName, culture)
@@ -240,7 +239,7 @@ Public Class clsResourceManager
                 If em.Key.ToString.StartsWith(objectName & ".") Then
                     If Not em.Value Is Nothing Then
                         If Not CStr(em.Key).StartsWith(">>") AndAlso Not CStr(em.Key).StartsWith("Appearance") AndAlso em.Value.[GetType]().Equals(GetType(String)) Then
-                            sPropertyName = CStr(em.Value)
+                            sDesignerText = CStr(em.Value)
 
                             If mResourceStringDict.ContainsKey(CStr(em.Key)) Then
                                 sResourceText = mResourceStringDict(CStr(em.Key)).ToString
@@ -248,7 +247,7 @@ Public Class clsResourceManager
                                 If mResourceStringDictDefault.ContainsKey(CStr(em.Key)) Then
                                     sResourceText = mResourceStringDictDefault(CStr(em.Key)).ToString
                                 Else
-                                    sResourceText = sPropertyName
+                                    sResourceText = sDesignerText
                                 End If
                             End If
 

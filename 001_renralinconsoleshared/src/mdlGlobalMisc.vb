@@ -163,13 +163,13 @@ Public Module mdlGlobalMisc
 
         ' Normalisieren und Zahl übrig lassen
         Dim normalized = value.ToLower().Replace(".", ",").Replace(" ", String.Empty)
-        Dim moveToken = InternalExtensions.ReplaceAll(normalized.ToLower(), New String() {"d", "t", "m", "s", "h", ","}, String.Empty)
-        If Not InternalExtensions.IsNumber(moveToken) Then Return False
+        Dim digitsOnly = InternalExtensions.ReplaceAll(normalized.ToLower(), New String() {"d", "t", "m", "s", "h", ","}, String.Empty)
+        If Not InternalExtensions.IsNumber(digitsOnly) Then Return False
 
         ' Alle Stellen haben eine Zahl und eine maximal einen String davor?
         If Not IsTimeDescriptor(normalized.Last) Then normalized &= baseChar
-        Dim notNumbers = InternalExtensions.SkipLast(normalized.Split(New String() {"d", "t", "m", "s", "h", ","}, StringSplitOptions.None), 1)
-        Return notNumbers.All(Function(s) Not String.IsNullOrWhiteSpace(s))
+        Dim numberParts = InternalExtensions.SkipLast(normalized.Split(New String() {"d", "t", "m", "s", "h", ","}, StringSplitOptions.None), 1)
+        Return numberParts.All(Function(s) Not String.IsNullOrWhiteSpace(s))
     End Function
 
     Private Function IsTimeDescriptor(ByVal toEvaluate As Char) As Boolean

@@ -16,8 +16,8 @@ Namespace ExceptionHandling
             Dim bugSettings As New BugScoutSettings(summary, exceptionText, False)
 
             Dim errorInfo As New ErrorInfo(msgBoxCaption, msgBoxDescription, exceptionText)
-            Dim exType = TypeOf ex Is Reflection.ReflectionTypeLoadException
-            If exType = True Then
+            Dim bIsTypeLoadException = TypeOf ex Is Reflection.ReflectionTypeLoadException
+            If bIsTypeLoadException = True Then
                 Dim typeLoadException = TryCast(ex, Reflection.ReflectionTypeLoadException)
                 Dim loaderExceptions = typeLoadException.LoaderExceptions
                 ' Each FileNotFoundException message is cut after its first double quote and up to
