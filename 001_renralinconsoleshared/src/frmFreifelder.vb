@@ -43,7 +43,7 @@ Public Class frmFreifelder
     Private Sub mEinlesenDaten(sClause As String)
         Dim sSQL As String
         Dim sFilterSQL As String
-        Dim oReader As DataTable
+        Dim oTable As DataTable
         Dim oRow As DataRow
         Dim oNewRow As UltraDataRow
         Dim oValue As Object
@@ -75,11 +75,11 @@ Public Class frmFreifelder
             sSQL &= "AND Section LIKE 'Freifeldanzeige\%' "
             sSQL &= "AND Class = " & gsSQLString(msClassName)
 
-            oReader = CType(goData.oAppData.oGetQueryData(sSQL), DataTable)
+            oTable = goData.oAppData.oGetQueryData(sSQL)
 
-            If (oReader IsNot Nothing) Then
+            If (oTable IsNot Nothing) Then
                 'Felder und Spalten abrufen
-                For Each oRow In oReader.Rows
+                For Each oRow In oTable.Rows
                     sData = oRow("Memo").ToString()
                     sTable = gsParamStr("Tabelle", sData, ":=", ";", "")
                     sField = gsParamStr("Feldname", sData, ":=", ";", "")
@@ -160,7 +160,7 @@ Public Class frmFreifelder
         Dim sClass As String
         Dim sField As String
         Dim sSQL As String
-        Dim oReader As DataTable
+        Dim oTable As DataTable
         Dim oRow As DataRow
 
         If (sKey <> "") Then
@@ -188,10 +188,10 @@ Public Class frmFreifelder
                     sSQL &= "WHERE Class = " & gsSQLString(sClass)
                     sSQL &= "AND Field = " & gsSQLString(sField)
 
-                    oReader = CType(goData.oOLData.oGetQueryData(sSQL), DataTable)
+                    oTable = goData.oOLData.oGetQueryData(sSQL)
 
-                    If (oReader IsNot Nothing) AndAlso oReader.Rows.Count > 0 Then
-                        oRow = oReader.Rows(0)
+                    If (oTable IsNot Nothing) AndAlso oTable.Rows.Count > 0 Then
+                        oRow = oTable.Rows(0)
                         oResult = New clsEditableGridFieldData()
                         oResult.sClass = sClass
                         oResult.sField = oRow("Field").ToString()
@@ -245,7 +245,7 @@ Public Class frmFreifelder
     Private Sub moEditableGridFields_LoadListByGroup(sender As Object, oListItem As clsEditableGridFieldData, ByRef oValueList As Infragistics.Win.ValueList) Handles moEditableGridFields.LoadListByGroup
         Dim lGroupType As Long
         Dim sSQL As String
-        Dim oReader As DataTable
+        Dim oTable As DataTable
         Dim oRow As DataRow
 
         If moData Is goData.oOLData Then
@@ -257,10 +257,10 @@ Public Class frmFreifelder
                 sSQL &= "WHERE Typ = " & lGroupType & " "
                 sSQL &= "AND Mandant = " & Nz(gsParamStr("Mandant", oListItem.sParam, ":=", ";", ""), 0)
 
-                oReader = CType(goData.oOLData.oGetQueryData(sSQL), DataTable)
+                oTable = goData.oOLData.oGetQueryData(sSQL)
 
-                If (oReader IsNot Nothing) Then
-                    For Each oRow In oReader.Rows
+                If (oTable IsNot Nothing) Then
+                    For Each oRow In oTable.Rows
                         If oValueList Is Nothing Then
                             oValueList = New ValueList()
                         End If
@@ -461,7 +461,7 @@ Public Class frmFreifelder
     ''' </summary>
     Private Sub cmdSave_Click(sender As Object, e As EventArgs) Handles cmdSave.Click
         Dim sSQL As String = ""
-        Dim sFilterSQL As String = ""
+        Dim sSetClause As String = ""
         Dim oEntity As clsEditableGridFieldData
         Dim oTableFields As Dictionary(Of String, String)
         Dim bResult As Boolean
@@ -476,40 +476,40 @@ Public Class frmFreifelder
                 ' The class is the dictionary key, so every changed field of one table ends up in
                 ' the same SET list.
                 If oTableFields.ContainsKey(oEntity.sClass) Then
-                    sFilterSQL = oTableFields.Item(oEntity.sClass)
+                    sSetClause = oTableFields.Item(oEntity.sClass)
                 Else
                     oTableFields.Add(oEntity.sClass, "")
-                    sFilterSQL = ""
+                    sSetClause = ""
                 End If
 
-                If sFilterSQL <> "" Then
-                    sFilterSQL &= ", "
+                If sSetClause <> "" Then
+                    sSetClause &= ", "
                 End If
 
-                sFilterSQL = sFilterSQL & oEntity.sField & " = "
+                sSetClause = sSetClause & oEntity.sField & " = "
 
                 If oRow.Cells("Wert").Value Is System.DBNull.Value Then
-                    sFilterSQL &= "NULL"
+                    sSetClause &= "NULL"
                 Else
                     ' Field types: 1 is written as a 0/1 integer, 3 and 4 as integers, 5 as a
                     ' formatted decimal, 8 as an SQL date and 10 as a quoted string.
                     Select Case oEntity.iType
                         Case 1
-                            sFilterSQL &= gnBoolToInt(CBool(oRow.Cells("Wert").Value))
+                            sSetClause &= gnBoolToInt(CBool(oRow.Cells("Wert").Value))
                         Case 3
-                            sFilterSQL &= CInt(oRow.Cells("Wert").Value)
+                            sSetClause &= CInt(oRow.Cells("Wert").Value)
                         Case 4
-                            sFilterSQL &= CInt(oRow.Cells("Wert").Value)
+                            sSetClause &= CInt(oRow.Cells("Wert").Value)
                         Case 5
-                            sFilterSQL &= gsFormatSQLNumString(CDec(oRow.Cells("Wert").Value), "")
+                            sSetClause &= gsFormatSQLNumString(CDec(oRow.Cells("Wert").Value), "")
                         Case 8
-                            sFilterSQL &= gsSQLDateString(CDate(oRow.Cells("Wert").Value))
+                            sSetClause &= gsSQLDateString(CDate(oRow.Cells("Wert").Value))
                         Case 10
-                            sFilterSQL &= gsSQLString(oRow.Cells("Wert").Value.ToString())
+                            sSetClause &= gsSQLString(oRow.Cells("Wert").Value.ToString())
                     End Select
                 End If
 
-                oTableFields(oEntity.sClass) = sFilterSQL
+                oTableFields(oEntity.sClass) = sSetClause
             End If
         Next
 
@@ -522,18 +522,18 @@ Public Class frmFreifelder
             bResult = True
 
             For Each sKey In oTableFields.Keys
-                sFilterSQL = oTableFields.Item(sKey)
+                sSetClause = oTableFields.Item(sKey)
                 sSQL = "UPDATE {0} SET {1} WHERE {2}"
 
                 Select Case LCase(sKey)
                     Case "adresse"
-                        sSQL = String.Format(sSQL, "KHKAdressen", sFilterSQL, gsParamStr("khkadressen", msClause, ":=", ";", ""))
+                        sSQL = String.Format(sSQL, "KHKAdressen", sSetClause, gsParamStr("khkadressen", msClause, ":=", ";", ""))
                     Case "ansprechpartner"
-                        sSQL = String.Format(sSQL, "KHKAnsprechpartner", sFilterSQL, gsParamStr("khkansprechpartner", msClause, ":=", ";", ""))
+                        sSQL = String.Format(sSQL, "KHKAnsprechpartner", sSetClause, gsParamStr("khkansprechpartner", msClause, ":=", ";", ""))
                     Case "kontokorrent"
-                        sSQL = String.Format(sSQL, "KHKKontokorrent", sFilterSQL, gsParamStr("khkkontokorrent", msClause, ":=", ";", ""))
+                        sSQL = String.Format(sSQL, "KHKKontokorrent", sSetClause, gsParamStr("khkkontokorrent", msClause, ":=", ";", ""))
                     Case "artikel"
-                        sSQL = String.Format(sSQL, "KHKArtikel", sFilterSQL, gsParamStr("khkartikel", msClause, ":=", ";", ""))
+                        sSQL = String.Format(sSQL, "KHKArtikel", sSetClause, gsParamStr("khkartikel", msClause, ":=", ";", ""))
                 End Select
 
                 ' The first failing UPDATE stops the loop. The rollback then also undoes the
