@@ -44,7 +44,7 @@ Public Class clsNavigationMenu
         ' Without a loaded plugin instance no items are added.
         If Not Plugin.Plugin Is Nothing Then
             'Menüpunkte holen
-            aMenuItems = CType(Nz(Plugin.Plugin.goMessage(Nothing, "abx.GetMenuItems", Nothing, bHasMenu), CType(New String() {}, String())), String())
+            aMenuItems = CType(Nz(Plugin.Plugin.goMessage(Nothing, "abx.GetMenuItems", Nothing, bHasMenu), New String() {}), String())
             'Prüfen ob sinnvolle Daten rückgegeben wurden
             If bHasMenu Then
                 'Menüpunkte übernehmen

@@ -136,10 +136,10 @@ Public Class clsPluginServices
 
     Public ReadOnly Property Item(ByVal plugin As IPlugin) As clsAvailablePlugin
         Get
-            Dim test As clsAvailablePlugin = _pluginDictionary.Values.Where(Function(savedPlugin) savedPlugin IsNot Nothing AndAlso savedPlugin.Plugin Is plugin).FirstOrDefault()
+            Dim exactMatch As clsAvailablePlugin = _pluginDictionary.Values.Where(Function(savedPlugin) savedPlugin IsNot Nothing AndAlso savedPlugin.Plugin Is plugin).FirstOrDefault()
 
             ' The exact instance was found; otherwise the lookup below tries a second match.
-            If test IsNot Nothing Then Return test
+            If exactMatch IsNot Nothing Then Return exactMatch
 
             Return _pluginDictionary.Values.Where(Function(savedPlugin) _
                                                       savedPlugin IsNot Nothing AndAlso savedPlugin.Plugin.ToString() = plugin.ToString()).FirstOrDefault()
@@ -212,12 +212,12 @@ Public Class clsPluginServices
             ' Interfaces count as abstract, so they are excluded. The interface is matched by
             ' name, ignoring case, not by type identity. Only the first matching type is used;
             ' other plugin types in the same assembly are ignored.
-            Dim assembliedPlugin As clsAvailablePlugin = pluginAssembly.GetTypes().Where(Function(type As Type) type.IsPublic). 'assembly exports public types
+            Dim foundPlugin As clsAvailablePlugin = pluginAssembly.GetTypes().Where(Function(type As Type) type.IsPublic). 'assembly exports public types
                                                              Where(Function(type As Type) ((type.Attributes And TypeAttributes.Abstract) <> TypeAttributes.Abstract) AndAlso (type.GetInterface(GetType(IPlugin).Name, True) IsNot Nothing)). 'assembly has types that indeed implement this plugin interface
                                                              Select(Function(type As Type) New clsAvailablePlugin(pluginAssembly.Location, type.FullName)).FirstOrDefault() 'assembly has instances of the interface implementers
 
             'Returns the Plugin
-            Return assembliedPlugin
+            Return foundPlugin
         Catch rfl As System.Reflection.ReflectionTypeLoadException
             'In the rare case that a little part of the assembly cannot be deciphered at runtime, this
             'ReflectionTypeLoadException makes easier for the user to track the errant plugin.
@@ -285,7 +285,7 @@ Public Class clsPluginServices
                 End Try
 
                 ' A negative InitCode is what removes the plugin from the collection.
-                If plugin.InitCode < CLng(0) Then
+                If plugin.InitCode < 0 Then
                     MessageBox.Show(String.Format("Das Plugin '{0}' konnte nicht korrekt initialisiert werden. Die Funktionen dieses Plugins stehen daher nicht zur Verfügung!",
                                               plugin.ClassName
                                           ),
