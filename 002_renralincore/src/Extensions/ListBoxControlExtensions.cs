@@ -68,8 +68,8 @@ namespace renralin.core.Extensions
 
             foreach (var i in selected)
             {
-                if (i is KeyTextPair<T> selected1)
-                    liste.Add(selected1.Key);
+                if (i is KeyTextPair<T> pair)
+                    liste.Add(pair.Key);
             }
 
             return liste;
@@ -86,8 +86,7 @@ namespace renralin.core.Extensions
 
             var auswahl = control.Items.OfType<KeyTextPair<T>>();
 
-            return auswahl?.Select(i => new { o = i, k = i })
-                             .Select(b => b.k).ToDictionary(k => k.Key, v => v.Text) ?? new Dictionary<T, string>();
+            return auswahl.ToDictionary(k => k.Key, v => v.Text);
         }
     }
 }

@@ -143,13 +143,13 @@ namespace renralin.core.FSQL
         /// </summary>
         protected virtual void CheckClass()
         {
-            List<string> test = _properties.Where(p =>
+            List<string> foundKeyFields = _properties.Where(p =>
                                 _primKeyFields.Contains(p.Name)).Select(p => p.Name).ToList();
 
             // Every configured key field must exist as a read/write property of T. A duplicate in
             // AdditonalKeys also trips this check, because the list of found names holds each
             // property only once.
-            if (test.Count != _primKeyFields.Count)
+            if (foundKeyFields.Count != _primKeyFields.Count)
             {
                 throw new ArgumentException("Primary Property missing");
             }
@@ -459,9 +459,7 @@ namespace renralin.core.FSQL
             }
 
 
-            var result = _connection.ExecuteSQL(sql.Command, sql.Parameter);
-
-            return result;
+            return _connection.ExecuteSQL(sql.Command, sql.Parameter);
         }
 
         public int Delete(T entry)

@@ -145,8 +145,7 @@ namespace renralin.core.Models {
 				name = "renralin.plugins.console." + name;
 
 			try {
-                console.plugins.@interface.clsAvailablePlugin p = console.plugins.@interface.clsPluginServices.GetInstance().get_Item(name);
-				return p;
+                return console.plugins.@interface.clsPluginServices.GetInstance().get_Item(name);
 			}
 			catch (Exception) {
 				return null;
