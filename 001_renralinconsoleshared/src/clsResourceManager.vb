@@ -268,8 +268,7 @@ Public Class clsResourceManager
                                             value.Caption = sResourceText
                                         End If
                                     Case Else
-                                        Dim obj = New Object
-                                        obj = Me.oGetObj(value, em.Key.ToString)
+                                        Dim obj As Object = Me.oGetObj(value, em.Key.ToString)
                                         obj.SetValue(value, sResourceText, Nothing)
                                 End Select
 

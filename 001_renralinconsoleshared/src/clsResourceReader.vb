@@ -66,11 +66,10 @@ Public Class clsResourceReader
         ' With no result the list is empty, which makes ReApplyResources run ApplyAllResources.
         If Not objResultData Is Nothing Then
             objResultSet.AddRange(objResultData.Rows.Cast(Of Object).Select(Function(row)
-                                                                                Dim obj = New ResourceSettings() With {.Aktiv = CType(row("Aktiv"), Boolean),
+                                                                                Return New ResourceSettings() With {.Aktiv = CType(row("Aktiv"), Boolean),
                                                                                                         .Form = row("Form").ToString,
                                                                                                         .PropertyName = row("Property").ToString,
                                                                                                         .Value = row("Value").ToString}
-                                                                                Return obj
                                                                             End Function).ToList)
         End If
         Return objResultSet

@@ -53,7 +53,7 @@ Namespace ExceptionHandling
         ''' per report.
         ''' </summary>
         Public Shared Function DefaultBug(description As String, text As String, forceNewBug As Boolean, area As String) As BugScout
-            Dim bug As New BugScout() With {
+            Return New BugScout() With {
                 .URL = "http://bugtracker.example/scoutSubmit.asp",
                 .UserName = "Zu haben",
                 .Project = "Automatisierte Fehlermeldungen",
@@ -62,7 +62,6 @@ Namespace ExceptionHandling
                 .Extra = text,
                 .ForceNewBug = forceNewBug
             }
-            Return bug
         End Function
     End Class
 End Namespace

@@ -72,10 +72,7 @@ Namespace Misc
         ''' </summary>
         Public Function gnBoolToInt(ByVal value As Boolean) As Integer
 
-            Dim nResult As Integer = 0
-
-            nResult = If(value, -1, 0)
-            Return nResult
+            Return If(value, -1, 0)
 
         End Function
 
