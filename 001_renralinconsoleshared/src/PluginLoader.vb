@@ -111,11 +111,11 @@ Public Class PluginLoader
     End If
   End Function
 
-  Private Shared Sub InitializePlugins(plashlog As Action(Of String))
-    plashlog.Invoke("Inititalisiere Plug-Ins")
+  Private Shared Sub InitializePlugins(splashlog As Action(Of String))
+    splashlog.Invoke("Inititalisiere Plug-Ins")
 
     Dim oPluginSvc = clsPluginServices.GetInstance()
-    oPluginSvc.Initialize(plashlog, AddressOf LogProvider.Debug, AddressOf LogProvider.Error)
+    oPluginSvc.Initialize(splashlog, AddressOf LogProvider.Debug, AddressOf LogProvider.Error)
   End Sub
 
 End Class

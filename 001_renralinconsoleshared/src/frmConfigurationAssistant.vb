@@ -95,10 +95,10 @@ Public Class frmConfigurationAssistant
     End Sub
 
     Private Sub mTabChanged()
-        Dim swNewButtonState, swPrevButtonState As Boolean
+        Dim bEnableNext, bEnablePrev As Boolean
 
-        swNewButtonState = True
-        swPrevButtonState = True
+        bEnableNext = True
+        bEnablePrev = True
 
         lblCaption.Text = Me.utcWizard.SelectedTab.Text
 
@@ -106,22 +106,22 @@ Public Class frmConfigurationAssistant
             Case "start"
             Case "configmode"
             Case "createdatabase"
-                swNewButtonState = mbNewDatabaseValid
+                bEnableNext = mbNewDatabaseValid
             Case "dbconnectionabx"
-                swNewButtonState = mbNewDatabaseValid And txtBezeichnung.Text.Trim <> ""
+                bEnableNext = mbNewDatabaseValid And txtBezeichnung.Text.Trim <> ""
             Case "configexistingdb"
             Case "openconfigfile"
-                swNewButtonState = System.IO.File.Exists(txtKonfigFile.Text)
+                bEnableNext = System.IO.File.Exists(txtKonfigFile.Text)
             Case "dbconnectionol"
-                swNewButtonState = mbNewOLDatabaseValid And txtBezeichnungOL.Text.Trim <> ""
+                bEnableNext = mbNewOLDatabaseValid And txtBezeichnungOL.Text.Trim <> ""
             Case "pluginpackage"
-                swNewButtonState = txtPlugins.Text.Trim = "" OrElse System.IO.File.Exists(txtPlugins.Text)
+                bEnableNext = txtPlugins.Text.Trim = "" OrElse System.IO.File.Exists(txtPlugins.Text)
             Case "licenses"
-                swNewButtonState = txtLicense.Text.Trim = "" OrElse System.IO.File.Exists(txtLicense.Text)
+                bEnableNext = txtLicense.Text.Trim = "" OrElse System.IO.File.Exists(txtLicense.Text)
         End Select
 
-        cmdNext.Enabled = swNewButtonState
-        cmdPrev.Enabled = swPrevButtonState
+        cmdNext.Enabled = bEnableNext
+        cmdPrev.Enabled = bEnablePrev
 
     End Sub
 
@@ -282,18 +282,18 @@ Public Class frmConfigurationAssistant
 
     Private Sub cmdNewDatabaseWizard_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNewDatabaseWizard.Click
         Dim oDBParent As IDatabaseConnectorForms
-        Dim oForm2 As Form
+        Dim oNewDatabaseForm As Form
 
         oDBParent = renralin.console.shared.database.clsDatabaseSystems.GetInstance().GetConnectorForms("MSSQL")
         If Not oDBParent Is Nothing Then
-            oForm2 = oDBParent.GetFormNewDatabase("SELECT * FROM SYS_Users", System.IO.Path.Combine(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Application.ExecutablePath), "db"), "base.sql"))
-            If oForm2.ShowDialog = Windows.Forms.DialogResult.OK Then
+            oNewDatabaseForm = oDBParent.GetFormNewDatabase("SELECT * FROM SYS_Users", System.IO.Path.Combine(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Application.ExecutablePath), "db"), "base.sql"))
+            If oNewDatabaseForm.ShowDialog = Windows.Forms.DialogResult.OK Then
                 mbSilent = True
                 moFormServer.ReloadAvailableSevers()
-                moFormServer.oDatabaseSettings.sServer = CType(oForm2, INewDatabaseForm).Server
-                moFormServer.oDatabaseSettings.sUser = CType(oForm2, INewDatabaseForm).User
-                moFormServer.oDatabaseSettings.sPassword = CType(oForm2, INewDatabaseForm).Password
-                moFormServer.oDatabaseSettings.sDatabase = CType(oForm2, INewDatabaseForm).Database
+                moFormServer.oDatabaseSettings.sServer = CType(oNewDatabaseForm, INewDatabaseForm).Server
+                moFormServer.oDatabaseSettings.sUser = CType(oNewDatabaseForm, INewDatabaseForm).User
+                moFormServer.oDatabaseSettings.sPassword = CType(oNewDatabaseForm, INewDatabaseForm).Password
+                moFormServer.oDatabaseSettings.sDatabase = CType(oNewDatabaseForm, INewDatabaseForm).Database
                 moFormServer.ValidateDatabase()
                 Call mTabChanged()
                 mbSilent = False

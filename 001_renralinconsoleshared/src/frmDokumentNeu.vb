@@ -102,8 +102,8 @@ Public Class frmDokumentNeu
     Private Sub mEinlesenDaten()
         Dim sSQL As String
         Dim oDat As bravovel.globals.[shared].Database.clsDatabaseConnection
-        Dim oResultDoc As DataTable
-        Dim oResult As DataRow
+        Dim oTable As DataTable
+        Dim oRow As DataRow
         Dim oDoc As clsDocument
         Dim iCount As Integer
 
@@ -140,21 +140,21 @@ Public Class frmDokumentNeu
         ' Clears old rows so a reload doesn't show them twice.
         udsDokumente.Rows.Clear()
 
-        oResultDoc = goData.oAppData.oGetQueryData(sSQL)
+        oTable = goData.oAppData.oGetQueryData(sSQL)
 
         iCount = 1
 
-        If Not oResultDoc Is Nothing Then
-            For Each oResult In oResultDoc.Rows
+        If Not oTable Is Nothing Then
+            For Each oRow In oTable.Rows
                 'Dokumentenobjekt erstellen
                 If _userFilter IsNot Nothing Then
                     If _userFilter <> "" Then
-                        If oResult("Adresse").ToString = "" Or oResult("Mandant").ToString = "" Then
+                        If oRow("Adresse").ToString = "" Or oRow("Mandant").ToString = "" Then
                             Continue For
                         End If
                         Dim sDokSql = " select A.Mandant,A.Adresse, K.Mandant , K.Kto from KHKAdressen A "
                         sDokSql &= " left join KHKKontokorrent K on K.Mandant=A.Mandant and K.Adresse=A.Adresse"
-                        sDokSql &= String.Format(" where A.Mandant={0} and A.Adresse={1} and {2}", gsSQLString(oResult("Mandant").ToString), gsSQLString(oResult("Adresse").ToString), _userFilter)
+                        sDokSql &= String.Format(" where A.Mandant={0} and A.Adresse={1} and {2}", gsSQLString(oRow("Mandant").ToString), gsSQLString(oRow("Adresse").ToString), _userFilter)
                         Dim odtDokSqlResult = goData.oOLData.oGetQueryData(sDokSql)
                         If odtDokSqlResult IsNot Nothing Then
                             If odtDokSqlResult.Rows.Count = 0 Then
@@ -164,13 +164,13 @@ Public Class frmDokumentNeu
                     End If
 
                 End If
-                oDoc = New clsDocument(CLng(oResult("DokID")))
+                oDoc = New clsDocument(CLng(oRow("DokID")))
                 'In Datengrid schreiben
                 mInsertDocument(oDoc)
 
                 ' Skipped rows never advance iCount, so the bar may stop short of 100. Example: 4
                 ' rows with the third shown as the third kept row gives CInt(3 / 4 * 100) = 75.
-                upbReadArchive.Value = CInt((iCount / oResultDoc.Rows.Count) * 100)
+                upbReadArchive.Value = CInt((iCount / oTable.Rows.Count) * 100)
                 iCount += 1
                 upbReadArchive.Refresh()
                 ' Repaints the progress bar and keeps the dialog responsive while each document is

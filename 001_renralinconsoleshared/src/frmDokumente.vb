@@ -734,9 +734,9 @@ Public Class frmDokumente
     Private Sub mDocument_DocumentClosed(ByVal lDokID As Long, ByVal sFilename As String)
         Debug.WriteLine(AbkapselungExtensions.Translate("Dokument speichern: ") & lDokID & ", " & sFilename)
 
-        Dim oClass As New clsDocumentThread(lDokID, sFilename)
+        Dim oDocumentThread As New clsDocumentThread(lDokID, sFilename)
 
-        Dim oThread As New Thread(AddressOf oClass.WaitForDocumentClosed)
+        Dim oThread As New Thread(AddressOf oDocumentThread.WaitForDocumentClosed)
 
         ' The DokID in the thread name tells parallel save threads apart.
         oThread.Name = gsApplicationName & "_Document_" & lDokID
@@ -751,7 +751,7 @@ Public Class frmDokumente
 
         ''' <summary>
         '''  Die Klasse wird erweitert um die Funktion zu
-        '''  WaitForDocumentClosed case #1025
+        '''  WaitForDocumentClosed
         ''' </summary>
         ''' <param name="lDokID">Dokument ID</param>
         ''' <param name="sFilename">Dokument Pfad</param>

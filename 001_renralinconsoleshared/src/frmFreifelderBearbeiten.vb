@@ -232,7 +232,7 @@ Public Class frmFreifelderBearbeiten
     ''' still written.
     ''' </summary>
     Private Function mbSaveData() As Boolean
-        Dim vsTable As String
+        Dim vsSection As String
         Dim voRow As UltraDataRow
         Dim vsMemo As String
         Dim sSQL As String
@@ -247,11 +247,11 @@ Public Class frmFreifelderBearbeiten
         If goData.oAppData.bExecSQL(sSQL) Then
 
             For Each voRow In udsFreifelder.Rows
-                vsTable = "Freifeldanzeige\" & voRow("Tabelle") & "\" & voRow("Feldname")
+                vsSection = "Freifeldanzeige\" & voRow("Tabelle") & "\" & voRow("Feldname")
                 ' This format is read back in mbLoadData with ":=" and ";", for example
                 ' Tabelle:=Kunden;Feldname:=Ort, so both sides must change together.
                 vsMemo = "Tabelle:=" & voRow("Tabelle") & ";Feldname:=" & voRow("Feldname")
-                If Not gbWriteRegistry(goUserData.UserID, "*", "User", vsTable, msClassName, "Bezeichnung", voRow("Bezeichnung"), vsMemo) Then
+                If Not gbWriteRegistry(goUserData.UserID, "*", "User", vsSection, msClassName, "Bezeichnung", voRow("Bezeichnung"), vsMemo) Then
                     MessageBox.Show("Fehler beim Speichern der Freifeld-Einstellungen! Feld: " & voRow("Tabelle") & "." & voRow("Feldname"), "Speichern", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     mbSaveData = False
                 End If
