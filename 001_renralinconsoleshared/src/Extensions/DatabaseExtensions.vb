@@ -67,27 +67,25 @@ Namespace Extensions
       ' SqlConnection enlists in the ambient transaction only when it opens. The caller must call
       ' Complete before disposing the scope, or the work is rolled back.
       dbConnection.oConnection.Close()
-      Dim re As TransactionScope = New TransactionScope()
+      Dim scope As TransactionScope = New TransactionScope()
       dbConnection.oConnection.Open()
       ' Closed once the transaction ends, so the next call opens the connection again outside
       ' it (Mono's SqlClient refuses a connection still bound to a finished transaction).
       AddHandler Transaction.Current.TransactionCompleted, Sub(sender, e) dbConnection.oConnection.Close()
-      Return re
+      Return scope
     End Function
 
     <System.Runtime.CompilerServices.Extension>
     Public Function CreateTransactionScope(dbConnection As clsDatabaseConnection, timeout As Integer) As TransactionScope
       dbConnection.oConnection.Close()
-      Dim option1 As TransactionScopeOption, re As TransactionScope
-      option1 = TransactionScopeOption.Required
       ' timeout is in seconds, so 90 gives 1:30. Required joins an existing ambient transaction or
       ' starts a new one.
-      re = New TransactionScope(option1, New TimeSpan(0, 0, timeout))
+      Dim scope As New TransactionScope(TransactionScopeOption.Required, New TimeSpan(0, 0, timeout))
       dbConnection.oConnection.Open()
       ' Closed once the transaction ends, so the next call opens the connection again outside
       ' it (Mono's SqlClient refuses a connection still bound to a finished transaction).
       AddHandler Transaction.Current.TransactionCompleted, Sub(sender, e) dbConnection.oConnection.Close()
-      Return re
+      Return scope
     End Function
 
     <System.Runtime.CompilerServices.Extension>
