@@ -75,7 +75,7 @@ namespace renralin.core.Extensions
                 { "@Tabelle", key }
             };
 
-            var sql = "SELECT [TAN] FROM [SYS_TAN] WHERE [Tabelle] = @Tabelle";
+            var sql = "SET XACT_ABORT ON; BEGIN TRAN; SELECT [TAN] FROM [SYS_TAN] WITH (UPDLOCK, HOLDLOCK) WHERE [Tabelle] = @Tabelle";
 
             using (var dt = con.GetQueryData(sql, param))
             {
@@ -89,7 +89,7 @@ namespace renralin.core.Extensions
 
             // The counter is read again after the write, so the value returned is the one just
             // stored.
-            sql = "SELECT [TAN] FROM [SYS_TAN] WHERE [Tabelle] = @Tabelle";
+            sql = "SELECT [TAN] FROM [SYS_TAN] WHERE [Tabelle] = @Tabelle; COMMIT TRAN;";
 
             using (var dt = con.GetQueryData(sql, param))
             {
