@@ -21,11 +21,12 @@ Namespace ExceptionHandling
                 Dim typeLoadException = TryCast(ex, Reflection.ReflectionTypeLoadException)
                 Dim loaderExceptions = typeLoadException.LoaderExceptions
                 ' Each FileNotFoundException message is cut after its first double quote and up to
-                ' the next comma, then ".dll" is appended: text "Foo, Version=1.0 gives Foo.dll.
+                ' the next comma or its end, then ".dll" is appended: text "Foo, Version=1.0 gives
+                ' Foo.dll.
                 Dim loaderMessage As String = [String].Join(",", loaderExceptions.Where(Function(exe) TypeOf exe Is System.IO.FileNotFoundException).[Select](Function(exe) New With {
                 .OriginalException = exe,
                 .name = exe.Message.Substring(exe.Message.IndexOf("""") + 1)
-            }).[Select](Function(a) a.name.Substring(0, a.name.IndexOf(",")) & ".dll").ToArray())
+            }).[Select](Function(a) a.name.Substring(0, If(a.name.IndexOf(",") >= 0, a.name.IndexOf(","), a.name.Length)) & ".dll").ToArray())
 
                 ' The missing-DLL dialog appears only if at least one loader exception was a
                 ' FileNotFoundException; otherwise all loader messages are joined.
