@@ -374,9 +374,9 @@ Public Class clsDocument
         Dim sFileName As String
         Dim bSaved As Boolean = False
 
-        mlDokID = glGetTAN("DAT_Dokumente")
         sFileName = Path.Combine(msDateiPfad, msDateiName)
         If File.Exists(sFileName) Then
+            mlDokID = glGetTAN("DAT_Dokumente")
             'Dokument in DB speichern
             sSQL = "INSERT INTO DAT_Dokumente "
             sSQL &= "(DokID, Titel, Beschreibung, DokNr, Version, Revision, Autor, GueltigAb, "

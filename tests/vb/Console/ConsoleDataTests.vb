@@ -17,8 +17,10 @@ Namespace ConsoleShared
         Public Sub Document_SavedAttachedUpdatedRestoredAndRemoved()
             Dim sDir As String = Path.Combine(Path.GetTempPath(), "p001doc_" & Guid.NewGuid.ToString("N"))
             Directory.CreateDirectory(sDir)
-            File.WriteAllBytes(Path.Combine(sDir, "Angebot.txt"), {1, 2, 3, 250})
             Dim oDoc As New clsDocument With {.sTitel = "Angebot", .sAutor = "mm", .sDateiPfad = sDir, .sDateiName = "Angebot.txt"}
+            ' Without its file nothing is saved, and the document stays new for the next try.
+            Assert.False(oDoc.bSave())
+            File.WriteAllBytes(Path.Combine(sDir, "Angebot.txt"), {1, 2, 3, 250})
             Assert.True(oDoc.bSave())
             Assert.True(oDoc.lDokID > 0)
 
