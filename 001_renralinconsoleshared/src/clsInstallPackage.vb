@@ -45,63 +45,69 @@ Public Class clsInstallPackage
             oScriptFiles = New List(Of String)
 
             zippedfile = New ZipInputStream(File.OpenRead(sFileName))
-            Dim ze As ZipEntry
-            ze = zippedfile.GetNextEntry()
-            Do Until ze Is Nothing
-
-
-                If ze.IsFile Then
-                    If sPathName <> Path.GetDirectoryName(ze.Name) Then
-                        ' Plugin installieren
-                        If Not mProceedPlugin(sPathName, sActivePlugin, sLicenseFile, oFiles, oScriptFiles) Then
-                            result = False
-                        End If
-                        oFiles.Clear()
-                        oScriptFiles.Clear()
-                        sActivePlugin = ""
-                        sLicenseFile = ""
-                        sPathName = Path.GetDirectoryName(ze.Name)
-                    End If
-
-                    ' Ziele
-                    sEntryFilename = Path.GetFileName(ze.Name)
-                    sTargetname = Path.Combine(sPath, sEntryFilename)
-
-                    ' Zielpfad Eintrag zugefügt, Verzeichnis anlegen
-                    If Not Directory.Exists(sPath) Then
-                        Directory.CreateDirectory(sPath)
-                    End If
-
-                    ' Violá, Datei kopieren
-                    target = New FileStream(sTargetname, FileMode.Create)
-                    Do
-                        lRead = zippedfile.Read(oBuffer, 0, oBuffer.Length)
-                        target.Write(oBuffer, 0, lRead)
-                    Loop While lRead > 0
-                    target.Close()
-                    target.Dispose()
-                    target = Nothing
-
-                    If sEntryFilename.ToLower = sPathName.ToLower & ".dll" Then
-                        sActivePlugin = sTargetname
-                    ElseIf sEntryFilename.ToLower = sPathName.ToLower & ".abxl" Or sEntryFilename.ToLower = "licenses.abxl" Or sEntryFilename.ToLower = "licenses.xml" Then
-                        ' Achtung..in den nächsten Versionen wurde die .abxl auf "licenses.abxl" oder "licenses.xml" geändert.
-                        sLicenseFile = sTargetname
-                    Else
-                        If Path.GetExtension(sTargetname).ToLower = ".sql" Then
-                            oScriptFiles.Add(sTargetname)
-                        End If
-                        oFiles.Add(sTargetname)
-                    End If
-                End If
-
+            Try
+                Dim ze As ZipEntry
                 ze = zippedfile.GetNextEntry()
-            Loop
-            ' Plugin installieren
-            If Not mProceedPlugin(sPathName, sActivePlugin, sLicenseFile, oFiles, oScriptFiles) Then
-                result = False
-            End If
-            zippedfile.Close()
+                Do Until ze Is Nothing
+
+
+                    If ze.IsFile Then
+                        If sPathName <> Path.GetDirectoryName(ze.Name) Then
+                            ' Plugin installieren
+                            If Not mProceedPlugin(sPathName, sActivePlugin, sLicenseFile, oFiles, oScriptFiles) Then
+                                result = False
+                            End If
+                            oFiles.Clear()
+                            oScriptFiles.Clear()
+                            sActivePlugin = ""
+                            sLicenseFile = ""
+                            sPathName = Path.GetDirectoryName(ze.Name)
+                        End If
+
+                        ' Ziele
+                        sEntryFilename = Path.GetFileName(ze.Name)
+                        sTargetname = Path.Combine(sPath, sEntryFilename)
+
+                        ' Zielpfad Eintrag zugefügt, Verzeichnis anlegen
+                        If Not Directory.Exists(sPath) Then
+                            Directory.CreateDirectory(sPath)
+                        End If
+
+                        ' Violá, Datei kopieren
+                        target = New FileStream(sTargetname, FileMode.Create)
+                        Try
+                            Do
+                                lRead = zippedfile.Read(oBuffer, 0, oBuffer.Length)
+                                target.Write(oBuffer, 0, lRead)
+                            Loop While lRead > 0
+                        Finally
+                            target.Close()
+                            target.Dispose()
+                            target = Nothing
+                        End Try
+
+                        If sEntryFilename.ToLower = sPathName.ToLower & ".dll" Then
+                            sActivePlugin = sTargetname
+                        ElseIf sEntryFilename.ToLower = sPathName.ToLower & ".abxl" Or sEntryFilename.ToLower = "licenses.abxl" Or sEntryFilename.ToLower = "licenses.xml" Then
+                            ' Achtung..in den nächsten Versionen wurde die .abxl auf "licenses.abxl" oder "licenses.xml" geändert.
+                            sLicenseFile = sTargetname
+                        Else
+                            If Path.GetExtension(sTargetname).ToLower = ".sql" Then
+                                oScriptFiles.Add(sTargetname)
+                            End If
+                            oFiles.Add(sTargetname)
+                        End If
+                    End If
+
+                    ze = zippedfile.GetNextEntry()
+                Loop
+                ' Plugin installieren
+                If Not mProceedPlugin(sPathName, sActivePlugin, sLicenseFile, oFiles, oScriptFiles) Then
+                    result = False
+                End If
+            Finally
+                zippedfile.Close()
+            End Try
         Else
             ' Kein Modul, kein erweiterbares nichts
             result = False
