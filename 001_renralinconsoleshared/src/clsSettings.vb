@@ -174,6 +174,7 @@ Public Class clsSettings
             mbChanged = False
             Return True
         Catch ex As Exception
+            oXMLWriter.Close()
             Return False
         End Try
     End Function
@@ -224,6 +225,7 @@ Public Class clsSettings
                 .Close()
             End With
         Catch
+            oXMLReader.Close()
             gbReadSettings = False
         End Try
 
