@@ -130,15 +130,16 @@ Public Class clsConsolePickList
         If oPickList.Modified Then
           LoadPickList()
 
-          If oPickList.NewestItem <> "" Then gbSelectItem(oCombo, oPickList.NewestItem)
-
           If e.Button.Tag IsNot Nothing Then
             LoadPickList()
           End If
+
+          If oPickList.NewestItem <> "" Then gbSelectItem(oCombo, oPickList.NewestItem)
         End If
       Else
         mbClosing = False
       End If
+      oPickList.Dispose()
 
     End If
   End Sub
