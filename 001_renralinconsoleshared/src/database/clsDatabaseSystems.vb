@@ -119,44 +119,49 @@ Namespace database
             End If
 
             oAppDomain = AppDomain.CreateDomain("renralin.temp.dbdomain")
-            sPluginFiles = IO.Directory.GetFiles(sPluginDirectory, "*.shared.database.connectors.*.dll")
+            Try
+                sPluginFiles = IO.Directory.GetFiles(sPluginDirectory, "*.shared.database.connectors.*.dll")
 
-            '*
-            '* Zunächst die Database-Connectors laden
-            '*
-            For Each sAssemblyFileName As String In sPluginFiles
-                Try
-                    sAssemblyFullFileName = sAssemblyFileName
+                '*
+                '* Zunächst die Database-Connectors laden
+                '*
+                For Each sAssemblyFileName As String In sPluginFiles
+                    Try
+                        sAssemblyFullFileName = sAssemblyFileName
 
-                    '*
-                    '* Load only the lightweight assembly into the separate AppDomain
-                    '*
-                    oTempDll = oAppDomain.Load(AssemblyName.GetAssemblyName(sAssemblyFullFileName))
-                    ExamineAssembly(oTempDll, oDatabaseEngine)
-                Catch ex As Exception
-                End Try
-            Next
+                        '*
+                        '* Load only the lightweight assembly into the separate AppDomain
+                        '*
+                        oTempDll = oAppDomain.Load(AssemblyName.GetAssemblyName(sAssemblyFullFileName))
+                        ExamineAssembly(oTempDll, oDatabaseEngine)
+                    Catch ex As Exception
+                        Diagnostics.Trace.TraceError("Database connector assembly could not be registered: " & sAssemblyFileName & ": " & ex.ToString())
+                    End Try
+                Next
 
-            '* Then look for Database connector editor assemblies...
-            sPluginFiles = IO.Directory.GetFiles(sPluginDirectory, "*.win.database.connectors.*.dll")
+                '* Then look for Database connector editor assemblies...
+                sPluginFiles = IO.Directory.GetFiles(sPluginDirectory, "*.win.database.connectors.*.dll")
 
-            '*
-            '* Jetzt die Database-Connector-Editoren laden
-            '*
-            For Each sAssemblyFileName As String In sPluginFiles
-                Try
-                    sAssemblyFullFileName = sAssemblyFileName
+                '*
+                '* Jetzt die Database-Connector-Editoren laden
+                '*
+                For Each sAssemblyFileName As String In sPluginFiles
+                    Try
+                        sAssemblyFullFileName = sAssemblyFileName
 
-                    '*
-                    '* Load only the lightweight assembly into the separate AppDomain
-                    '*
-                    oTempDll = oAppDomain.Load(AssemblyName.GetAssemblyName(sAssemblyFullFileName))
-                    ExamineEditorAssembly(oTempDll, oDatabaseEngine)
-                Catch ex As Exception
-                End Try
-            Next
+                        '*
+                        '* Load only the lightweight assembly into the separate AppDomain
+                        '*
+                        oTempDll = oAppDomain.Load(AssemblyName.GetAssemblyName(sAssemblyFullFileName))
+                        ExamineEditorAssembly(oTempDll, oDatabaseEngine)
+                    Catch ex As Exception
+                        Diagnostics.Trace.TraceError("Database connector editor assembly could not be registered: " & sAssemblyFileName & ": " & ex.ToString())
+                    End Try
+                Next
 
-            AppDomain.Unload(oAppDomain)
+            Finally
+                AppDomain.Unload(oAppDomain)
+            End Try
         End Sub
 
         Private Sub ExamineAssembly(ByVal oTempDLL As [Assembly], _
