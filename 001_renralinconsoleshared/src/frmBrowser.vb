@@ -68,9 +68,9 @@ Public Class frmBrowser
         'check that the host answers
         Ergebnis = True
         Try
-            ' Any exception from the ping marks the host unreachable. The ping runs on the UI
-            ' thread and waits at most 1000 ms per navigation.
-            My.Computer.Network.Ping(e.Url.DnsSafeHost, 1000)
+            ' A ping without answer, or any exception from it, marks the host unreachable. The
+            ' ping runs on the UI thread and waits at most 1000 ms per navigation.
+            Ergebnis = My.Computer.Network.Ping(e.Url.DnsSafeHost, 1000)
 
         Catch ex As Exception
             Ergebnis = False
