@@ -114,7 +114,7 @@ Public Class frmDokumentNeu
         ' Only with a user filter does each row carry Mandant and Adresse. These come from a link
         ' ObjectID containing "_" or otherwise from the linked contact entry.
         If _userFilter <> "" Then
-            sSQL &= " ,case when charindex('_',dl.ObjektID)> 0 then RIGHT(dl.ObjektID,charindex('_',dl.ObjektID)+1) else dk.Adresse end  as Adresse "
+            sSQL &= " ,case when charindex('_',dl.ObjektID)> 0 then RIGHT(dl.ObjektID,LEN(dl.ObjektID)-charindex('_',dl.ObjektID)) else dk.Adresse end  as Adresse "
             sSQL &= " ,case when charindex('_',dl.ObjektID)> 0 then LEFT(dl.ObjektID,charindex('_',dl.ObjektID)-1) else dk.Mandant end   as Mandant "
         End If
         sSQL &= " FROM DAT_Dokumente D "
@@ -199,8 +199,12 @@ Public Class frmDokumentNeu
         End If
 
         Dim di As New IO.DirectoryInfo(sPath)
-        ' Only files directly in the folder are listed. A missing folder makes
-        ' DirectoryInfo.GetFiles throw.
+        ' Only files directly in the folder are listed. A missing folder would make
+        ' DirectoryInfo.GetFiles throw, so it is reported instead.
+        If Not di.Exists Then
+            MessageBox.Show("Der hinterlegte Dokumentenpfad existiert nicht.", "Fehlende Pfade", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
         Dim aryFi As IO.FileInfo() = di.GetFiles()
         Dim fileDatasource = GetFileData(aryFi.ToList())
         Me.LibraryDocumentBindingSource.DataSource = fileDatasource
@@ -241,7 +245,9 @@ Public Class frmDokumentNeu
         oRow("DateiName") = sFileName
         ' The icon is extracted from the file returned for the extension, not from the document
         ' file itself.
-        oRow("Icon") = System.Drawing.Icon.ExtractAssociatedIcon(gsGetTempFileByExtension(IO.Path.GetExtension(sFileName))).ToBitmap()
+        Using oIcon As System.Drawing.Icon = System.Drawing.Icon.ExtractAssociatedIcon(gsGetTempFileByExtension(IO.Path.GetExtension(sFileName)))
+            oRow("Icon") = oIcon.ToBitmap()
+        End Using
     End Sub
 
     Private Sub txtDatei_EditorButtonClick(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinEditors.EditorButtonEventArgs) Handles txtDatei.EditorButtonClick
