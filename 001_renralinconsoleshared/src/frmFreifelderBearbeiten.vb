@@ -167,10 +167,12 @@ Public Class frmFreifelderBearbeiten
         Dim voNewRow As UltraDataRow
 
         For Each voSourceRow In udsFreifelder.Rows
+            If voSourceRow("Tabelle") = uceTabellen.SelectedItem.DisplayText Then
 
-            voNewRow = udsFields.Rows.Add
-            voNewRow("ItemText") = voSourceRow("Feldname")
-            voNewRow("Bezeichnung") = voSourceRow("Bezeichnung")
+                voNewRow = udsFields.Rows.Add
+                voNewRow("ItemText") = voSourceRow("Feldname")
+                voNewRow("Bezeichnung") = voSourceRow("Bezeichnung")
+            End If
         Next
         udsFreifelder.Rows.Clear()
     End Sub
