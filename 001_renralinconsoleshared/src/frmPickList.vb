@@ -192,13 +192,13 @@ Public Class frmPickList
                         uceGruppen.SelectedItem = ovli
                     End If
                 Next
-                cmdAdd.Enabled = uceGruppen.SelectedItem IsNot Nothing
+                cmdAdd.Enabled = uceGruppen.SelectedItem IsNot Nothing AndAlso Not CBool(uceGruppen.SelectedItem.Tag)
             Else
                 'eerste in liste
                 If uceGruppen.Items.Count > 0 Then
                     uceGruppen.SelectedItem = uceGruppen.Items(0)
                 End If
-                cmdAdd.Enabled = uceGruppen.Items.Count > 0
+                cmdAdd.Enabled = uceGruppen.Items.Count > 0 AndAlso Not CBool(uceGruppen.Items(0).Tag)
             End If
         Else
             'Nur eine Gruppe beim Aufruf übergeben (Mandanten-Gruppe)
@@ -394,6 +394,7 @@ Public Class frmPickList
                     Else
                         'nur Bearbeiten
                         udr = Me.udsListItems.Rows(oGridRow.ListIndex)
+                        If ofrmEditItem.txtItem.ReadOnly Then udr.Item("ItemData") = ofrmEditItem.txtItem.Text
                         udr.Item("ItemText") = ofrmEditItem.txtValue.Text
                         udr.Item("ItemTag") = ofrmEditItem.txtTag.Text
                         Me.mbModified = True
@@ -552,6 +553,8 @@ Public Class frmPickList
             ' adding to that group.
             cmdAdd.Enabled = Not uceGruppen.SelectedItem.Tag
             mEinlesenElemente()
+            Me.cmdEdit.Enabled = False
+            Me.cmdDel.Enabled = False
         End If
     End Sub
 

@@ -51,6 +51,8 @@ Namespace Forms
                                                         Return True
                                                     End Function)
                     oFind(Of Button)(f, "cmdEdit").PerformClick()
+                    ' The edited row keys on its new item, as the table does.
+                    Assert.Equal("Rosa", CStr(oGrid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(1).Value) = "Rosa").Cells(0).Value))
                     Choose(oGrid, "Blau")
                     AnswerMessage("Yes")
                     oFind(Of Button)(f, "cmdDel").PerformClick()
