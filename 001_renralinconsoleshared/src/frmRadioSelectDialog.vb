@@ -113,7 +113,8 @@ Public Class frmRadioSelectDialog
     End Sub
 
     ''' <summary>
-    ''' Only an OK close overwrites miResult. Cancel, Escape or the close box leave -1.
+    ''' Only an OK close with items overwrites miResult. Cancel, Escape, the close box or an
+    ''' empty list leave -1.
     ''' </summary>
     Private Sub frmRadioSelectDialog_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         '**********************************************************
@@ -123,7 +124,7 @@ Public Class frmRadioSelectDialog
         '
         '**********************************************************
         '
-        If Me.DialogResult = DialogResult.OK Then
+        If Me.DialogResult = DialogResult.OK AndAlso Me.uosItems.Items.Count > 0 Then
             'Wert abziehen
             Me.miResult = CInt(Me.uosItems.Value)
         End If
