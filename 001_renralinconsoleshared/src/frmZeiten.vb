@@ -176,8 +176,8 @@ Public Class frmZeiten
             Next drData
         End If
 
-        'Nach StartTime sortieren.
-        ugZeiten.DisplayLayout.Bands(0).Columns("StartTime").SortIndicator = SortIndicator.Descending
+        'Reihenfolge der Abfrage (nach StartTime) beibehalten.
+        ugZeiten.DisplayLayout.Bands(0).Columns("StartTime").SortIndicator = SortIndicator.None
     End Sub
 
     Private Sub cmdAddTime_Click(sender As Object, e As EventArgs) Handles cmdAddTime.Click
