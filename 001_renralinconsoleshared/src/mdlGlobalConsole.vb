@@ -83,9 +83,9 @@ Public Module mdlGlobalConsole
             sSQL = sSQL & "AND G.UserID = " & nUserID & " "
             sSQL = sSQL & "WHERE R.IndexID = " & nCmdIndex & " "
             sSQL = sSQL & "AND R.Plugin = " & mdlGlobalDatabase.gsSQLString(sPlugin) & " "
-            ' This limits the result to rights rows whose ObjectID equals the user id, for
-            ' both object types.
-            sSQL = sSQL & "AND R.ObjectID = " & nUserID
+            ' This limits the result to the user's own rights rows and the rows of the
+            ' groups the user belongs to.
+            sSQL = sSQL & "AND ((R.ObjectType = 0 AND R.ObjectID = " & nUserID & ") OR G.UserID = " & nUserID & ")"
             oTable = goData.oAppData.oGetQueryData(sSQL)
 
             For Each oRow In oTable.Rows
@@ -255,8 +255,8 @@ Public Module mdlGlobalConsole
         If goData.oAppData.bCheckConnection() = True Then
             If Not goUserData.IstSuperUser Then
                 lRights = glGetUserRights(goUserData.UserID, GetType(clsMenuItem).Name, lIndex, sPlugin, True)
-                ' Access is refused only when bit 1 is clear and the result is not -1.
-                If ((lRights And 1) = 0) And ((lRights <> -1)) Then
+                ' Access is refused when bit 1 is clear or the result is -1.
+                If ((lRights And 1) = 0) Or (lRights = -1) Then
                     Return False
                 End If
             End If
@@ -556,7 +556,7 @@ Public Module mdlGlobalConsole
     ''' </summary>
     Public Sub ShowPromotionInfo(oPromotionCodes As Dictionary(Of String, String))
         Dim lstKeys As New List(Of String)
-        Dim oForm As frmPromotion = New frmPromotion()
+        Dim oForm As frmPromotion = Nothing
         Dim sShowCodes As String = ""
 
         For Each plugin_key As String In oPromotionCodes.Keys

@@ -66,7 +66,7 @@ Namespace ConsoleShared
         <Fact>
         Public Sub Rights_OfUsersGroupsAndMenus()
             Dim sInsert As String = "INSERT INTO SYS_Rights (Plugin, IndexID, ObjectID, ObjectType, AuthID, AuthType, Class, Object, ObjectTag, Flags) VALUES "
-            goData.oAppData.bExecSQL(sInsert & "('demo', 4, 1, 0, NULL, NULL, NULL, NULL, NULL, 2), ('demo', 4, 1, 1, NULL, NULL, NULL, NULL, NULL, 1)")
+            goData.oAppData.bExecSQL(sInsert & "('demo', 4, 1, 0, NULL, NULL, NULL, NULL, NULL, 2), ('demo', 4, 10, 1, NULL, NULL, NULL, NULL, NULL, 1)")
             goData.oAppData.bExecSQL(sInsert & "(NULL, NULL, NULL, NULL, 1, 0, 'clsMenuItem', '7', 'demo', 0), (NULL, NULL, NULL, NULL, 10, 1, 'clsMenuItem', '7', 'demo', 1)")
             goData.oAppData.bExecSQL(sInsert & "(NULL, NULL, NULL, NULL, 1, 0, 'clsMenuItem', '8', 'demo', 0)")
             ' Without a detail row, the group's GlobalAccess 1 gives it no rights (0) rather than -1.
@@ -79,6 +79,9 @@ Namespace ConsoleShared
             Assert.Equal(1L, glGetUserRights(1, "clsMenuItem", "7", "demo", True))
             Assert.True(gbCheckMenuRights(7, "demo"))
             Assert.False(gbCheckMenuRights(8, "demo"))
+            ' A user whose global rights forbid everything (-1) is refused every menu item.
+            goData.oAppData.bExecSQL("UPDATE SYS_Users SET GlobalRights = 0 WHERE UserID = 1")
+            Assert.False(gbCheckMenuRights(7, "demo"))
         End Sub
 
         <Fact>
