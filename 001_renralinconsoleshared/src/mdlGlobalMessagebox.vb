@@ -91,6 +91,8 @@ Public Module mdlGlobalMessagebox
             sMessage &= sFooter
         End If
 
+        If bBeep Then System.Media.SystemSounds.Beep.Play()
+
         Return DevExpress.XtraEditors.XtraMessageBox.Show(sMessage, sCaption, oButton, oIcon, oDefaultButton)
     End Function
 
