@@ -46,6 +46,7 @@ Public Module mdlGlobalMisc
     ''' </history>
     Public Function gbContains(ByVal listbox As ListBox, ByVal id As Long) As Boolean
         Dim ItemIDs() As Long = listbox.Items.Cast(Of Object) _
+                                          .Select(Function(item) If(TypeOf item Is clsListItem, CObj(DirectCast(item, clsListItem).ItemData), item)) _
                                           .Where(Function(item) InternalExtensions.IsNumber(item)) _
                                           .Select(Function(item) Convert.ToInt64(item)) _
                                           .ToArray()
@@ -104,11 +105,11 @@ Public Module mdlGlobalMisc
 
         ' Ergebnis zurückgeben aber Ursprungswert für den Fall
         ' keines gültigen Ergebnisses NICHT löschen.
-        If Not String.IsNullOrWhiteSpace(value) Then
+        If Not String.IsNullOrWhiteSpace(parseResult) Then
             value = parseResult
         End If
 
-        Return Not String.IsNullOrWhiteSpace(value)
+        Return Not String.IsNullOrWhiteSpace(parseResult)
     End Function
 
     Private Function ParseTimeSpanString(ByVal value As String, ByVal baseChar As Char, ByVal hoursPerDay As Integer) As String

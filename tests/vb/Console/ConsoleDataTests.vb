@@ -108,6 +108,7 @@ Namespace ConsoleShared
             Assert.Equal("90", sValue)
             sValue = "abc"
             Assert.False(gbParseDauer(sValue))
+            Assert.Equal("abc", sValue)
         End Sub
 
     End Class
