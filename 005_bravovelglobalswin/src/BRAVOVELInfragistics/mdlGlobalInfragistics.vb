@@ -157,7 +157,8 @@ Namespace BRAVOVELInfragistics
                         .SelectedItem = oItem
                         bReturnValue = True
                         Exit For
-                    ElseIf oItem.DataValue.ToString = oValue.ToString Then
+                    ElseIf oValue IsNot Nothing AndAlso oItem.DataValue IsNot Nothing AndAlso _
+                           oItem.DataValue.ToString = oValue.ToString Then
                         .SelectedItem = oItem
                         bReturnValue = True
                         Exit For
@@ -268,7 +269,7 @@ Namespace BRAVOVELInfragistics
             End If
             If oTable IsNot Nothing Then
                 For Each oRow In oTable.Rows
-                    oReturnValue.ValueListItems.Add(oRow(sDataValue), CStr(oRow(sDataText)))
+                    oReturnValue.ValueListItems.Add(oRow(sDataValue), oRow(sDataText).ToString)
                 Next
             End If
             Return oReturnValue
