@@ -9,6 +9,7 @@ Namespace Communication
         Private moConnectionID As Guid
         Private moIPAddress As IPAddress
         Private mbOpen As Boolean = False
+        Private mbLocalClose As Boolean = False
         Private moThread As Thread
         ''' <summary>
         ''' Handlers of these events run on the thread that raised them; for AfterRecieve and
@@ -84,8 +85,9 @@ Namespace Communication
             If Not bCancel Then
                 ' Cleared first so the reader loop ends if it gets past its blocking Read.
                 mbOpen = False
+                mbLocalClose = True
                 Try
-                    moThread.Abort()
+                    If Thread.CurrentThread IsNot moThread Then moThread.Abort()
                 Catch ex As Exception
                 End Try
                 moClient.Close()
@@ -130,8 +132,8 @@ Namespace Communication
         End Function
 
         ''' <summary>
-        ''' Runs until mbOpen is cleared; ends by closing the client and raising AfterDisconnect
-        ''' with 0, 1 or 2.
+        ''' Runs until mbOpen is cleared; unless Disconnect has already done so, ends by closing
+        ''' the client and raising AfterDisconnect with 0, 1 or 2.
         ''' </summary>
         Private Sub mHandleClientComm()
             Dim oStream As NetworkStream = moClient.GetStream()
@@ -169,8 +171,10 @@ Namespace Communication
                     RaiseEvent AfterRecieve(Me, moASCIIEncoding.GetString(recieveBuffer, 0, iNumberOfBytesRead))
                 End If
             End While
-            moClient.Close()
-            RaiseEvent AfterDisconnect(Me, iCloseType)
+            If Not mbLocalClose Then
+                moClient.Close()
+                RaiseEvent AfterDisconnect(Me, iCloseType)
+            End If
         End Sub
 
     End Class
