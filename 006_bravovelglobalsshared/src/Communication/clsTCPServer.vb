@@ -71,13 +71,15 @@ Public Class clsTCPServer
         Get
             Dim oResults As New System.Collections.Generic.List(Of clsTCPConnection)
 
-            Dim oEnumerator As IDictionaryEnumerator = Me.moClients.GetEnumerator()
+            SyncLock Me.moClients.SyncRoot
+                Dim oEnumerator As IDictionaryEnumerator = Me.moClients.GetEnumerator()
 
-            While oEnumerator.MoveNext()
-                Dim oClient As clsTCPConnection = CType(oEnumerator.Value, clsTCPConnection)
-                ' IPAddress.Any acts as a wildcard and returns every connection.
-                If oClient.RemoteIPAddress.Equals(oIPAddress) Or oIPAddress.Equals(System.Net.IPAddress.Any) Then oResults.Add(oClient)
-            End While
+                While oEnumerator.MoveNext()
+                    Dim oClient As clsTCPConnection = CType(oEnumerator.Value, clsTCPConnection)
+                    ' IPAddress.Any acts as a wildcard and returns every connection.
+                    If oClient.RemoteIPAddress.Equals(oIPAddress) Or oIPAddress.Equals(System.Net.IPAddress.Any) Then oResults.Add(oClient)
+                End While
+            End SyncLock
 
             Return oResults.ToArray()
 
