@@ -80,7 +80,8 @@ Public Class clsTCPClient
             ' the earlier connection no longer forwards events.
             moConnection = New clsTCPConnection(tc)
         Catch ex As Exception
-
+            tc.Close()
+            Throw
         End Try
     End Sub
     ''' <summary>

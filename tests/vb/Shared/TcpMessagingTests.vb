@@ -38,7 +38,11 @@ Public Class TcpMessagingTests
             Dim clientReceived As String = Nothing
             AddHandler client.AfterRecieve, Sub(s, msg) clientReceived = msg
             WaitFor(Function()
-                        If Not client.IsConnected Then client.Connect()
+                        Try
+                            If Not client.IsConnected Then client.Connect()
+                        Catch ex As SocketException
+                            ' The server may not listen yet.
+                        End Try
                         Return client.IsConnected
                     End Function)
             WaitFor(Function() connected IsNot Nothing)
@@ -66,6 +70,8 @@ Public Class TcpMessagingTests
     <Fact>
     Public Sub ClientRefusesTheWildcardAddress()
         Assert.ThrowsAny(Of Exception)(Sub() Call New clsTCPClient().Connect(IPAddress.Any, 1))
+        ' A port where nobody listens is reported, not passed over.
+        Assert.Throws(Of SocketException)(Sub() Call New clsTCPClient().Connect(IPAddress.Loopback, FreePort()))
     End Sub
 
 End Class
