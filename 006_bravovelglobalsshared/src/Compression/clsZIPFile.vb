@@ -51,6 +51,12 @@ Public Class clsZIPFile
             gsZipStatusMessage = String.Format(Thread.CurrentThread.CurrentUICulture, "Opened new archive {0} for editing", sName)
         Catch ioEx As IOException
             RaiseEvent ZipError(Me, "An IO error has occured")
+            If moBaseStream IsNot Nothing Then moBaseStream.Close()
+            Throw
+
+        Catch argEx As ArgumentOutOfRangeException
+            If moBaseStream IsNot Nothing Then moBaseStream.Close()
+            Throw
 
         End Try
 
@@ -75,9 +81,13 @@ Public Class clsZIPFile
 
         Catch ioEx As IOException
             RaiseEvent ZipError(Me, "Error opening the file")
+            If moBaseStream IsNot Nothing Then moBaseStream.Close()
+            Throw
 
         Catch argException As ArgumentOutOfRangeException
             RaiseEvent ZipError(Me, "Trying to read a corrupted xip file")
+            If moBaseStream IsNot Nothing Then moBaseStream.Close()
+            Throw
 
         End Try
     End Sub
@@ -217,7 +227,7 @@ Public Class clsZIPFile
         If index > moEntries.Count Then
             Return -1
         Else
-            Dim lOffset As Integer = 3
+            Dim lOffset As Long = 3
 
             For nIndex As Integer = 0 To index - 2
                 Dim oEntry As clsZIPFileEntry = moEntries.Item(nIndex)

@@ -83,12 +83,9 @@ Public Class ZipFileTests
         Assert.Equal("ZipReader: Checksum error", errors.Last())
         Assert.False(File.Exists(sOut & "pack\a.txt"))
 
-        ' A file that is no archive of this format is reported, not read.
+        ' A file that is no archive of this format is refused, not read.
         Dim sBad As String = WriteFile(sDir, "bad.upk", "kein Archiv")
-        errors.Clear()
-        Dim oBad As New clsZIPFile(sBad)
-        oBad.Close()
-        Assert.Null(oBad.oEntries)
+        Assert.Throws(Of ArgumentOutOfRangeException)(Function() New clsZIPFile(sBad))
     End Sub
 
     <Fact>
