@@ -18,6 +18,7 @@ Friend Class clsZIPFileWriter
     Private nOffset As Int64
     Private mnMethod As Byte
     Private moMD5 As MD5CryptoServiceProvider
+    Private mbWriteFailed As Boolean
 
 #End Region
 
@@ -102,8 +103,10 @@ Friend Class clsZIPFileWriter
             moBaseStream.Write(data, 0, data.Length)
         Catch i As IO.IOException
             RaiseEvent ZipWriterError(Me, "An IO error has occured")
+            mbWriteFailed = True
         Catch x As ArgumentException
             RaiseEvent ZipWriterError(Me, "Attempted to seek before the beginning")
+            mbWriteFailed = True
         End Try
     End Sub
 
@@ -130,8 +133,10 @@ Friend Class clsZIPFileWriter
             mWriteCompressedSizeCRC(output.Length, nComputeMD5(data), entry)
         Catch i As IO.IOException
             RaiseEvent ZipWriterError(Me, "An IO error has occured")
+            mbWriteFailed = True
         Catch x As ArgumentException
             RaiseEvent ZipWriterError(Me, "Attempted to seek before the beginning")
+            mbWriteFailed = True
         Finally
             output.Close()
         End Try
@@ -149,8 +154,10 @@ Friend Class clsZIPFileWriter
             moBaseStream.Seek(0, SeekOrigin.End)
         Catch i As IO.IOException
             RaiseEvent ZipWriterError(Me, "An IO error has occured")
+            mbWriteFailed = True
         Catch x As ArgumentException
             RaiseEvent ZipWriterError(Me, "Argument invalid")
+            mbWriteFailed = True
         End Try
     End Sub
 
@@ -169,15 +176,22 @@ Friend Class clsZIPFileWriter
     Public Sub Add(ByVal oEntry As clsZIPFileEntry)
         Dim oFile As FileStream = Nothing
 
+        If mnMethod <> 4 AndAlso mnMethod <> 6 Then
+            RaiseEvent ZipWriterError(Me, "Compression method invalid")
+            Return
+        End If
+
         Try
             oFile = File.OpenRead(oEntry.sName)
             oEntry.nSize = CInt(oFile.Length)
             oEntry.dtModifiedDateTime = File.GetLastWriteTime(oEntry.sName)
+            mbWriteFailed = False
             ' write file header
             mPutNextHeader(oEntry)
+            If mbWriteFailed Then Return
             ' write file data
             mWriteCompressedFile(oFile, oEntry)
-            gsZipStatusMessage = "Added files to the archive."
+            If Not mbWriteFailed Then gsZipStatusMessage = "Added files to the archive."
         Catch xe As ArgumentOutOfRangeException
             RaiseEvent ZipWriterError(Me, "Argument invalid")
         Catch x As ArgumentException
