@@ -755,6 +755,7 @@ Namespace Misc
                 ' this result. A partly broken file therefore yields the entries that come before
                 ' the broken point.
                 bRetVal = False
+                oXMLReader.Close()
             End Try
 
             ' Rückgabewert setzen
@@ -901,6 +902,9 @@ Namespace Misc
                 ' replaces the fallback text.
                 sRetVal = CStr(oKey.GetValue(""))
             Catch
+            Finally
+                mCloseSubKey(oKeyRoot)
+                mCloseSubKey(oKey)
             End Try
 
             ' Retval retour
@@ -937,6 +941,9 @@ Namespace Misc
                 asAppWithParams = Split(CStr(oKey.GetValue("")), """")
                 sRetVal = asAppWithParams(1)
             Catch
+            Finally
+                mCloseSubKey(oKeyRoot)
+                mCloseSubKey(oKey)
             End Try
 
             ' Retval retour
@@ -978,12 +985,19 @@ Namespace Misc
                 End If
 
             Catch
+            Finally
+                mCloseSubKey(oKeyRoot)
+                mCloseSubKey(oKey)
             End Try
 
             ' Retval retour
             gsGetFileExtIcon = sRetVal
 
         End Function
+
+        Private Sub mCloseSubKey(ByVal oKey As RegistryKey)
+            If oKey IsNot Nothing AndAlso oKey IsNot Registry.ClassesRoot Then oKey.Close()
+        End Sub
 
         ''' <summary>
         ''' gibt einen Namen für ein temp.File retour
