@@ -20,7 +20,7 @@ Public Module mdlGlobalWindowsSystem
 
     'Liefert den Benutzernamen
     <DllImport("advapi32.dll")>
-    Public Function GetUserName(ByVal lpBuffer As String, ByVal nSize As Long) As Long
+    Public Function GetUserName(ByVal lpBuffer As StringBuilder, ByRef nSize As Long) As Long
     End Function
 
     ''' <summary>
@@ -252,8 +252,8 @@ Public Module mdlGlobalWindowsSystem
 
     Public Declare Function PlaySound Lib "winmm.dll" Alias "PlaySoundA" ( _
       ByVal lpszName As String, _
-      ByVal hModule As Long, _
-      ByVal dwFlags As Long) As IntPtr
+      ByVal hModule As IntPtr, _
+      ByVal dwFlags As Integer) As IntPtr
 
 
     ''' <summary>
@@ -313,7 +313,7 @@ Public Module mdlGlobalWindowsSystem
 
         ' An empty name skips PlaySound.
         If sSound <> "" Then
-            PlaySound(sSound, 0, SND_ASYNC Or SND_NODEFAULT Or SND_ALIAS)
+            PlaySound(sSound, IntPtr.Zero, CInt(SND_ASYNC Or SND_NODEFAULT Or SND_ALIAS))
         End If
 
     End Sub
