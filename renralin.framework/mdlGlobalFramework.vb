@@ -17,12 +17,12 @@ Public Module mdlGlobalFramework
     Public Function glGetTAN(sKey As String) As Long
         Dim oParams As New Dictionary(Of String, Object) From {{"@Tabelle", sKey}}
 
-        If goQuery("SELECT Tan FROM SYS_Tan WHERE Tabelle = @Tabelle", oParams).Rows.Count = 0 Then
+        If goQuery("SET XACT_ABORT ON; BEGIN TRAN; SELECT Tan FROM SYS_Tan WITH (UPDLOCK, HOLDLOCK) WHERE Tabelle = @Tabelle", oParams).Rows.Count = 0 Then
             gbExec("INSERT INTO SYS_Tan (Tabelle, Tan) VALUES (@Tabelle, 1)", oParams)
         Else
             gbExec("UPDATE SYS_Tan SET Tan = Tan + 1 WHERE Tabelle = @Tabelle", oParams)
         End If
-        Return CLng(goQuery("SELECT Tan FROM SYS_Tan WHERE Tabelle = @Tabelle", oParams).Rows(0)("Tan"))
+        Return CLng(goQuery("SELECT Tan FROM SYS_Tan WHERE Tabelle = @Tabelle; COMMIT TRAN;", oParams).Rows(0)("Tan"))
     End Function
 
     Private Function goParameters(oValues As IDictionary(Of String, Object)) As DbParameter()
