@@ -26,7 +26,7 @@ Namespace ExceptionHandling
                 Dim loaderMessage As String = [String].Join(",", loaderExceptions.Where(Function(exe) TypeOf exe Is System.IO.FileNotFoundException).[Select](Function(exe) New With {
                 .OriginalException = exe,
                 .name = exe.Message.Substring(exe.Message.IndexOf("""") + 1)
-            }).[Select](Function(a) a.name.Substring(0, If(a.name.IndexOf(",") >= 0, a.name.IndexOf(","), a.name.Length)) & ".dll").ToArray())
+            }).[Select](Function(a) a.name.Split(","c)(0) & ".dll").ToArray())
 
                 ' The missing-DLL dialog appears only if at least one loader exception was a
                 ' FileNotFoundException; otherwise all loader messages are joined.
