@@ -147,12 +147,20 @@ Friend Class clsZIPFileReader
             Dim nPos As Int32
             Dim sFile As String
 
-            nPos = oEntry.sName.LastIndexOf("\")
+            ' Only the name after the last separator, "\" or "/", is joined to the target folder.
+            nPos = oEntry.sName.LastIndexOfAny({"\"c, "/"c})
             sFile = sPath + oEntry.sName.Substring(nPos + 1)
 
             oOutput = New FileStream(sFile, FileMode.Create)
             nBuf = New Byte(oEntry.nSize - 1) {}
-            moZipStream.Read(nBuf, 0, oEntry.nSize)
+            ' A single Read may return fewer bytes than asked, so reading goes on until the entry
+            ' is complete or the stream ends.
+            Dim nRead As Int32 = 0
+            Do While nRead < oEntry.nSize
+                Dim nCount As Int32 = moZipStream.Read(nBuf, nRead, oEntry.nSize - nRead)
+                If nCount = 0 Then Exit Do
+                nRead += nCount
+            Loop
             oOutput.Write(nBuf, 0, oEntry.nSize)
             oOutput.Close()
         Catch i As IO.IOException
