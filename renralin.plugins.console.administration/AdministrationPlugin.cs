@@ -43,7 +43,8 @@ namespace renralin.plugins.console.administration
     }
 
     /// <summary>
-    /// The admin menu: the items of the loaded plugins (AdminMenuCreator); a double click opens one.
+    /// The admin menu: the items of the loaded plugins (AdminMenuCreator), each container followed by
+    /// its sub-items; a double click opens one.
     /// </summary>
     public class AdminMenuView : Form
     {
@@ -53,7 +54,7 @@ namespace renralin.plugins.console.administration
         {
             Name = "AdminMenuView";
             Text = "Verwaltung";
-            items.Items.AddRange(new AdminMenuCreator().Create().Cast<object>().ToArray());
+            items.Items.AddRange(new AdminMenuCreator().Create().SelectMany(item => new[] { item }.Concat(item.SubItems)).Cast<object>().ToArray());
             items.DoubleClick += (sender, e) =>
             {
                 if (items.SelectedItem is IAdminExplorerBarItem item)

@@ -46,9 +46,15 @@ Namespace AdminMenu
 
             For Each container In handler.Container
 
-                ' "{{{0}}}" puts the Guid in braces, which ActivateMenu requires and parses.
-                exploreBarItems.Add(New AdminExplorerBarItem With {.Key = String.Format("{{{0}}}", container.Identifier),
-                                                                   .Name = container.Name})
+                ' "{{{0}}}" puts the Guid in braces, which ActivateMenu requires and parses. The
+                ' items registered into the container become its sub-items.
+                Dim containerItem As New AdminExplorerBarItem With {.Key = String.Format("{{{0}}}", container.Identifier),
+                                                                   .Name = container.Name}
+                For Each item In container.MenuItems
+                    containerItem.SubItems.Add(New AdminExplorerBarItem With {.Key = String.Format("{{{0}}}", item.Identifier),
+                                                                              .Name = item.Name})
+                Next
+                exploreBarItems.Add(containerItem)
 
             Next
 

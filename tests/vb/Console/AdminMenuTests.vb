@@ -68,7 +68,9 @@ Namespace ConsoleShared
             Dim oContainer = AdminMenuSettings.Handler.Container.Single()
             Assert.Equal("Rechte", oContainer.MenuItems.Single().Name)
             AdminMenuSettings.Handler.ActivateMenu(oItems(0).Key)
-            Assert.Equal({"Lizenzen"}, TestAdminItem.Shown)
+            ' The item registered into the container is the container's sub-item and opens too.
+            AdminMenuSettings.Handler.ActivateMenu(oItems(1).SubItems.Single().Key)
+            Assert.Equal({"Lizenzen", "Rechte"}, TestAdminItem.Shown)
         End Sub
 
     End Class
