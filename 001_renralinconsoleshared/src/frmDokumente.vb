@@ -103,7 +103,8 @@ Public Class frmDokumente
                 sSQL = sSQL & "ORDER BY D.Titel"
 
             Case 2 '-- Einlesen für ObjektKlasse, ObjektID und Objekttext
-                sSQL = "SELECT D.DokID, O." & msObjectTextField & " FROM DAT_DokumenteLinks L "
+                ' The object text is selected only with the object table joined below.
+                sSQL = "SELECT D.DokID" & If(msObjectTable <> "", ", O." & msObjectTextField, "") & " FROM DAT_DokumenteLinks L "
                 sSQL = sSQL & "INNER JOIN DAT_Dokumente D ON D.DokID = L.DokID "
                 If msObjectTable <> "" Then
                     sSQL = sSQL & "INNER JOIN " & msObjectTable & " O ON "
@@ -134,9 +135,9 @@ Public Class frmDokumente
             For Each oDR As DataRow In oDT.Rows
                 Dim oDocument As New clsDocument(CLng(oDR("DokID")))
 
-                ' Only mode 2 selects the object text column, so reading it in other modes would
-                ' fail.
-                If miMode = 2 Then
+                ' Only mode 2 with an object table selects the object text column, so reading it
+                ' otherwise would fail.
+                If miMode = 2 AndAlso msObjectTable <> "" Then
                     mInsertDocument(oDocument, oDR(msObjectTextField).ToString)
                 Else
                     mInsertDocument(oDocument)

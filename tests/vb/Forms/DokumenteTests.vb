@@ -183,6 +183,11 @@ Namespace Forms
                 Assert.False(oFind(Of Button)(oAll, "cmdAddDoc").Enabled)
                 Dim oRow = oFind(Of DataGridView)(oAll, "ugDokumente").Rows.Cast(Of DataGridViewRow).Single()
                 Assert.Equal("Vertrag|Test Nutzer", oRow.Cells("Titel").Value & "|" & oRow.Cells("Objekt").Value)
+
+                ' The whole class without an object table lists its documents too.
+                Dim oClass As New frmDokumente("Benutzer")
+                Show(oClass)
+                Assert.Equal({"Vertrag"}, asTitles(oClass))
             Finally
                 File.Delete(sFile)
             End Try
