@@ -53,8 +53,9 @@ Public Class frmConfigurationAssistant
 
     Private Sub frmConfigurationAssistant_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Me.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
-            msFileName = ""
             e.Cancel = MessageBox.Show("Sind Sie sicher, dass sie den Konfigurations-Assistenten beenden wollen, ohne die Konfiguration abzuschließen?", Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No
+            ' Only a confirmed cancel clears the result; answering No keeps it.
+            If Not e.Cancel Then msFileName = ""
         End If
     End Sub
 
@@ -167,6 +168,11 @@ Public Class frmConfigurationAssistant
                     Me.utcWizard.SelectedTab = Me.utcWizard.Tabs("openconfigfile")
                 End If
             Case "openconfigfile"
+                ' The chosen file is imported and connected first, so the check runs on its
+                ' database, and the imported file is the result.
+                moSettings.gsConfigFile = RenraLinGlobals.ImportConfigFile(txtKonfigFile.Text)
+                goData.gbConnect(moSettings.oDatabaseSettings)
+                msFileName = moSettings.gsConfigFile
 
                 If gbCheckBasicDatabase(True) Then
                     Me.utcWizard.SelectedTab = Me.utcWizard.Tabs("pluginpackage")

@@ -85,12 +85,12 @@ Public Class frmSetupConfigurationAssistant
     ''' <param name="e"></param>
     Private Sub frmSetupConfigurationAssistant_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Reached through cmdCancel, whose DialogResult is Cancel; cmdClose sets OK and closes
-        ' without asking. Filename reads empty once a cancel is attempted, whatever the answer,
-        ' until dbconnectionabx sets it again.
+        ' without asking. Filename reads empty once the user confirms the cancel; answering No
+        ' keeps it.
         If Me.DialogResult = System.Windows.Forms.DialogResult.Cancel Then
-            msFileName = ""
             e.Cancel = MessageBox.Show("Sind Sie sicher, dass sie den Konfigurations-Assistenten beenden wollen, ohne die Konfiguration abzuschließen?", _
                                        Me.Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No
+            If Not e.Cancel Then msFileName = ""
         End If
     End Sub
 
@@ -222,6 +222,11 @@ Public Class frmSetupConfigurationAssistant
                 End If
 
             Case "openconfigfile"
+                ' The chosen file is imported and connected first, so the check runs on its
+                ' database, and the imported file is the result.
+                moSettings.gsConfigFile = RenraLinGlobals.ImportConfigFile(txtKonfigFile.Text)
+                goData.gbConnect(moSettings.oDatabaseSettings)
+                msFileName = moSettings.gsConfigFile
 
                 'Kontrollieren, ob Datenbankverbindung neu
                 If gbCheckBasicDatabase(True) Then
@@ -280,7 +285,8 @@ Public Class frmSetupConfigurationAssistant
         Dim sOLInstK As String
         Dim sOLInst As String
 
-        oAppSettings = moFormServer.oDatabaseSettings
+        ' The settings of the configuration, whether entered on the app.box tab or imported.
+        oAppSettings = moSettings.oDatabaseSettings
 
         oConnector = goData.goGetDatabaseConnector(moFormServerOL.oDatabaseSettings.sServerSystem)
         oConn = New clsDatabaseConnection(oConnector, moFormServerOL.oDatabaseSettings.ToString)

@@ -252,6 +252,64 @@ Namespace Forms
             End Try
         End Sub
 
+        ''' <summary>
+        ''' At the console's first start, with no database connected: the imported .cfg is checked
+        ''' on Next, the Office Line database is linked in its database, and the imported file is
+        ''' the result, also after a cancel that the user takes back.
+        ''' </summary>
+        <Fact>
+        Public Sub SetupAssistant_ImportedCfg_CheckedLinkedAndKept()
+            Dim sCfg As String = sPrepare()
+            Dim sCopy As String = Path.Combine(Application.StartupPath, "cfg", Path.GetFileName(sCfg))
+            Directory.CreateDirectory(Path.GetDirectoryName(sCopy))
+            Assert.True(New clsSettings With {.oDatabaseSettings = oSettings("forms001"), .gsConfigName = "Import"}.SaveFile(sCfg))
+            gbWriteRegistry(0, "*", "System", "Fremddatenbanken\Type", "Administration", "OfficeLine 8.1", "Sage Office Line 8.1")
+            Dim ToOfficeLine = Sub(f As Form)
+                                   Dim oNext = oFind(Of Button)(f, "cmdNext")
+                                   oNext.PerformClick()
+                                   oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
+                                   oNext.PerformClick()
+                                   oFind(Of RadioButton)(f, "rbKonfigDatei").PerformClick()
+                                   oNext.PerformClick()
+                                   oFind(Of Control)(f, "txtKonfigFile").Text = sCfg
+                                   oNext.PerformClick()
+                                   Assert.Equal("dbconnectionol", oFind(Of UltraTabControl)(f, "utcWizard").SelectedTab.Key)
+                               End Sub
+            Try
+                For Each bCancel In {False, True}
+                    Assert.False(goData.gbConnect(oSettings("forms001_fehlt")))
+                    OnDialog("frmSetupConfigurationAssistant",
+                        Function(f)
+                            ToOfficeLine(f)
+                            If bCancel Then
+                                ' Under Mono the dialog closes after the No all the same.
+                                AnswerMessage("No")
+                                oFind(Of Button)(f, "cmdCancel").PerformClick()
+                                Return True
+                            End If
+                            Dim oOL = oFind(Of Panel)(f, "pnlOLServer")
+                            EnterDatabase(oOL, "forms001_ol")
+                            AnswerMessage("OK")
+                            AllControls(oOL).OfType(Of Button).Single().PerformClick()
+                            oFind(Of Control)(f, "txtBezeichnungOL").Text = "Office Line"
+                            oFind(Of Button)(f, "cmdNext").PerformClick()
+                            oFind(Of Button)(f, "cmdClose").PerformClick()
+                            Return True
+                        End Function)
+                    Using oWizard As New frmSetupConfigurationAssistant
+                        oWizard.ShowDialog()
+                        Assert.Equal(sCopy, oWizard.Filename)
+                    End Using
+                    If Not bCancel Then Assert.Equal("OfficeLine 8.1", gsGetRegistry("System", "Fremddatenbanken\Connection", "Administration", "Office Line", ""))
+                Next
+            Finally
+                File.Delete(sCfg)
+                File.Delete(sCopy)
+                Assert.True(goData.gbConnect(oSettings("forms001")))
+                goData.oAppData.bExecSQL("DELETE FROM APP_Registry WHERE Section LIKE 'Fremddat%'")
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
