@@ -64,6 +64,9 @@ Public Class frmZeitenEintragen
             If chkDatumEnde.Checked = True Or uccDatumEnde.EditValue IsNot Nothing Then
                 If uccDatumEnde.EditValue IsNot Nothing And dteEnde.EditValue IsNot Nothing Then
                     vStopzeit = uccDatumEnde.DateTime.Add(dteEnde.TimeSpan)
+                    ' With the box unchecked the end date is filled in from the start date, so an
+                    ' end before the start still means the next day.
+                    If chkDatumEnde.Checked = False And CDate(vStopzeit) < CDate(dtStartzeit) Then vStopzeit = CDate(vStopzeit).AddDays(1)
                 Else
                     vStopzeit = Nothing
                 End If
@@ -119,8 +122,8 @@ Public Class frmZeitenEintragen
             Dim d As Object = dtGetNextFreeTime(uccDatum.DateTime)
             If d IsNot Nothing Then dteBeginn.TimeSpan = CDate(d).TimeOfDay
         End If
-        ' Fills the disabled end date only when it is empty. CloseUp always overwrites it.
-        If uccDatumEnde.Enabled = False And uccDatumEnde.EditValue Is Nothing Then uccDatumEnde.DateTime = uccDatum.DateTime
+        ' The disabled end date follows the start date, as after CloseUp.
+        If uccDatumEnde.Enabled = False Then uccDatumEnde.DateTime = uccDatum.DateTime
         mAnzeigeZeitspanne()
 
     End Sub
@@ -179,6 +182,7 @@ Public Class frmZeitenEintragen
             Else
                 If chkDatumEnde.Checked = True Or uccDatumEnde.EditValue IsNot Nothing Then
                     dtStop = uccDatumEnde.DateTime.Add(dteEnde.TimeSpan)
+                    If chkDatumEnde.Checked = False And dtStop < dtStart.Value Then dtStop = dtStop.AddDays(1)
                 Else
                     dtStop = uccDatum.DateTime.Add(dteEnde.TimeSpan)
                     If dteEnde.TimeSpan < dteBeginn.TimeSpan Then dtStop = dtStop.AddDays(1)
@@ -240,6 +244,7 @@ Public Class frmZeitenEintragen
                 dtStart = uccDatum.DateTime.Add(dteBeginn.TimeSpan)
                 If chkDatumEnde.Checked = True Or uccDatumEnde.EditValue IsNot Nothing Then
                     dtStop = uccDatumEnde.DateTime.Add(dteEnde.TimeSpan)
+                    If chkDatumEnde.Checked = False And dtStop < dtStart Then dtStop = dtStop.AddDays(1)
                 Else
                     dtStop = uccDatum.DateTime.Add(dteEnde.TimeSpan)
                     If dteEnde.TimeSpan < dteBeginn.TimeSpan Then dtStop = dtStop.AddDays(1)

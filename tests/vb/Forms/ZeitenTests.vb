@@ -66,6 +66,23 @@ Namespace Forms
             oFind(Of Button)(oForm, "cmdDelTime").PerformClick()
             Assert.Equal(0, oGrid.Rows.Count)
             Assert.Equal(0, CInt(goData.oAppData.oLookup("COUNT(*)", "DAT_Zeiterfassung", "ClassID = 'Kunde'")))
+
+            ' Without an end date the end date follows the start date, also when that is entered
+            ' again, and an end before the begin falls on the next day.
+            OnDialog("frmZeitenEintragen", Function(d)
+                                               Dim oDatum = oFind(Of DateEdit)(d, "uccDatum")
+                                               For Each dtTag In {#2024-03-05#, #2024-03-06#}
+                                                   oDatum.EditValue = dtTag
+                                                   d.ActiveControl = oDatum
+                                                   d.ActiveControl = oFind(Of TimeSpanEdit)(d, "dteBeginn")
+                                               Next
+                                               oFind(Of TimeSpanEdit)(d, "dteBeginn").EditValue = New TimeSpan(22, 0, 0)
+                                               oFind(Of TimeSpanEdit)(d, "dteEnde").EditValue = New TimeSpan(2, 0, 0)
+                                               oFind(Of Button)(d, "SimpleButton1").PerformClick()
+                                               Return True
+                                           End Function)
+            oFind(Of Button)(oForm, "cmdAddTime").PerformClick()
+            Assert.Equal("06.03.2024 22:00|07.03.2024 02:00|240", String.Join("|", {"StartTime", "StopTime", "Duration"}.Select(Function(c) oGrid.Rows(0).Cells(c).Value)))
         End Sub
 
     End Class
