@@ -102,9 +102,10 @@ Public Class clsEditableGridFields
                 Exit Sub
             End If
 
-            ' This round trip rejects anything that CInt alters: "12.5" becomes "12" and "007"
-            ' becomes "7", so both fail. Values beyond the Integer range make CInt throw.
-            If CInt(e.NewValue).ToString <> e.NewValue.ToString Then
+            ' This round trip rejects anything that is no Integer as written: "12.5", "007" and
+            ' values beyond the Integer range all fail.
+            Dim nValue As Integer
+            If Not Integer.TryParse(e.NewValue.ToString, nValue) OrElse nValue.ToString <> e.NewValue.ToString Then
                 e.Cancel = True
                 sMsg = String.Format(Translate("{0} ist keine ganze Zahl!"), e.NewValue)
                 Exit Sub

@@ -43,6 +43,16 @@ Namespace Forms
             oFind(Of Button)(oForm, "cmdSave").PerformClick()
             Assert.Equal(0.5D, CDec(goData.oOLData.oLookup("USER_Gewicht", "KHKArtikel", "Artikelnummer = 'A-100'")))
             Assert.False(oFind(Of Button)(oForm, "cmdSave").Enabled)
+
+            ' A free combo on an Integer field refuses a typed number beyond the Integer range.
+            Dim oData As clsEditableGridFieldData = oGrid.Rows(0).Cells("Entity").Value
+            oData.iType = 4
+            oData.iComboBoxMode = 1
+            Dim oUpdate As New BeforeCellUpdateEventArgs(oGrid.Rows(0).Cells("Wert"), "3000000000")
+            Dim sMessage As String = ""
+            Call New clsEditableGridFields().BeforeCellUpdate(oUpdate, sMessage)
+            Assert.True(oUpdate.Cancel)
+            Assert.Equal("3000000000 ist keine ganze Zahl!", sMessage)
         End Sub
 
         ''' <summary>A yes/no free field stored as 0 is unchecked: a click checks it and saves -1.</summary>
