@@ -76,13 +76,12 @@ namespace renralin.core.Extensions
         }
 
         /// <summary>
-        /// Returns an empty dictionary whenever nothing is selected, even if the list has items;
-        /// otherwise every KeyTextPair of type T is returned, and a duplicate key makes
-        /// ToDictionary throw.
+        /// Returns every KeyTextPair of type T, selected or not; an empty list gives an empty
+        /// dictionary, and a duplicate key makes ToDictionary throw.
         /// </summary>
         public static Dictionary<T, string> GetAllItems<T>(this ListBoxControl control)
         {
-            if (control.SelectedItem == null) return new Dictionary<T, string>();
+            if (control.Items.Count == 0) return new Dictionary<T, string>();
 
             var auswahl = control.Items.OfType<KeyTextPair<T>>();
 

@@ -133,7 +133,7 @@ namespace tests.cs.Core
             {
                 list.AddItem(9, "weg");
                 list.AddItems(new Dictionary<int, string> { { 1, "eins" }, { 2, "zwei" } }, false);
-                Assert.Empty(list.GetAllItems<int>());
+                Assert.Equal(new Dictionary<int, string> { { 9, "weg" }, { 1, "eins" }, { 2, "zwei" } }, list.GetAllItems<int>());
                 list.SelectedIndices.Add(0);
                 list.SelectedIndices.Add(2);
                 Assert.Equal(new[] { "weg", "eins", "zwei" }, list.Items.Cast<object>().Select(i => i.ToString()));
