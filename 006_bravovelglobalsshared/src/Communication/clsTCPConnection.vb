@@ -23,14 +23,20 @@ Namespace Communication
 
 
         ''' <summary>
-        ''' Reading starts on its own thread here, before the caller can attach handlers, so data
-        ''' that arrives at once may be raised with no listener.
+        ''' Reading starts with StartReading, once the caller has attached its handlers, so data
+        ''' that arrives at once is not raised with no listener.
         ''' </summary>
         Public Sub New(ByVal oClient As TcpClient)
             moConnectionID = Guid.NewGuid()
             moClient = oClient
             mbOpen = True
             moThread = New Thread(AddressOf mHandleClientComm)
+        End Sub
+
+        ''' <summary>
+        ''' Starts reading on its own thread.
+        ''' </summary>
+        Friend Sub StartReading()
             moThread.Start()
         End Sub
 

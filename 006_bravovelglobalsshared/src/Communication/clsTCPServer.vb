@@ -198,6 +198,7 @@ Public Class clsTCPServer
                 ' Raised on the listener thread, so Windows Forms handlers must marshal to the UI
                 ' thread before touching controls.
                 RaiseEvent AfterClientConnected(Me, oClient)
+                oClient.StartReading()
 
             End If
 

@@ -77,8 +77,9 @@ Public Class clsTCPClient
         Try
             tc.Connect(ep)
             ' Assigning the WithEvents field moves the handlers below onto the new connection, so
-            ' the earlier connection no longer forwards events.
+            ' the earlier connection no longer forwards events. Reading starts once they are on.
             moConnection = New clsTCPConnection(tc)
+            moConnection.StartReading()
         Catch ex As Exception
             tc.Close()
             Throw
