@@ -277,7 +277,7 @@ Namespace Misc
 			Else
 				Dim luminance As Single = HSBColor.Luminance
 
-				HSBColor.Hue = (HSBColor.Hue + 120) Mod 240
+				HSBColor.Hue = (HSBColor.Hue + 180) Mod 360
 
 				' Runs at most 20 steps and stops as soon as the luminance difference reaches
 				' Threshold. Otherwise the last adjusted color is returned.

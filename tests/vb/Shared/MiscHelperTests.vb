@@ -51,10 +51,10 @@ Public Class MiscHelperTests
         Assert.Equal(0.0F, hsb.Hue, 1)
         Dim back As Color = clsHSBColor.FromHSB(hsb)
         Assert.Equal(Color.FromArgb(255, 200, 40, 40).ToArgb(), back.ToArgb())
-        ' Reds and greys (hue 0) get black or white, other hues move by a third of the circle.
+        ' Reds and greys (hue 0) get black or white, other hues move by half the circle.
         Assert.Equal(Color.Black.ToArgb(), clsHSBColor.GetComplementaryColor(Color.Red).Color.ToArgb())
         Assert.Equal(Color.White.ToArgb(), clsHSBColor.GetComplementaryColor(Color.DimGray).Color.ToArgb())
-        Assert.Equal(Color.Lime.ToArgb(), clsHSBColor.GetComplementaryColor(Color.Blue).Color.ToArgb())
+        Assert.Equal(Color.Yellow.ToArgb(), clsHSBColor.GetComplementaryColor(Color.Blue).Color.ToArgb())
     End Sub
 
     Public Class Sample
