@@ -147,8 +147,8 @@ Public Class clsResourceManager
                 objResourcesFilterd = resources.Where(Function(x) x.PropertyName.Split(".").First.StartsWith(oListKey)).Select(Function(res) res).ToList
                 For Each objResourceItem As ResourceSettings In objResourcesFilterd
                     Try
-                        objProperty = oGetObj(control, objResourceItem.PropertyName)
-                        objProperty.SetValue(control, objResourceItem.Value, Nothing)
+                        objProperty = oGetObj(oDevExItem, objResourceItem.PropertyName)
+                        objProperty.SetValue(oDevExItem, objResourceItem.Value, Nothing)
                     Catch ex As Exception
 
                     End Try
@@ -163,8 +163,8 @@ Public Class clsResourceManager
                 objResourcesFilterd = resources.Where(Function(x) x.PropertyName.Split(".").First.StartsWith(oListKey)).Select(Function(res) res).ToList
                 For Each objResourceItem As ResourceSettings In objResourcesFilterd
                     Try
-                        objProperty = oGetObj(control, objResourceItem.PropertyName)
-                        objProperty.SetValue(control, objResourceItem.Value, Nothing)
+                        objProperty = oGetObj(oDevExItem, objResourceItem.PropertyName)
+                        objProperty.SetValue(oDevExItem, objResourceItem.Value, Nothing)
                     Catch ex As Exception
 
                     End Try
@@ -298,10 +298,11 @@ Public Class clsResourceManager
 
         If sComponentPath.Contains(".") Then
             sComponentName = sComponentPath.Substring(0, sComponentPath.IndexOf("."))
+            ' The rest of the path is resolved on the object that the property holds.
             If sComponentName = "SharedPropsInternal" Then
-                oPropInfo = oGetObj(oParent.GetType.GetProperty("Caption"), sComponentPath)
+                oPropInfo = oGetObj(oParent.GetType.GetProperty("Caption").GetValue(oParent, Nothing), sComponentPath)
             Else
-                oPropInfo = oGetObj(oParent.GetType.GetProperty(sComponentName), sComponentPath)
+                oPropInfo = oGetObj(oParent.GetType.GetProperty(sComponentName).GetValue(oParent, Nothing), sComponentPath)
             End If
         Else
             oPropInfo = oParent.GetType.GetProperty(sComponentPath)
