@@ -440,6 +440,7 @@ Public Class clsZeiteintrag
         If args.Cancel Then Return False
 
         ' An ID of 0 or less means the entry has never been saved, so it is inserted.
+        Dim bNew As Boolean = (_timeID <= 0)
         If _timeID > 0 Then
 
             If smcTableExists AndAlso smcPermission Then
@@ -464,6 +465,8 @@ Public Class clsZeiteintrag
         If Not bOK Then
             MessageBox.Show(ex.Message, "Achtung",
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
+            ' A failed insert leaves the entry new, so saving again inserts it.
+            If bNew Then _timeID = 0
         End If
 
         If bOK Then
@@ -485,8 +488,8 @@ Public Class clsZeiteintrag
         Dim sqlStr As String
 
         ' This is not filtered by user, so it returns the most recently started open entry of
-        ' anyone.
-        sqlStr = "SELECT TOP 1 TimeID FROM DAT_Zeiterfassung WHERE StopTime IS NULL ORDER BY StartTime DESC"
+        ' anyone. As with bIsOpen, an entry stopped by a duration is closed.
+        sqlStr = "SELECT TOP 1 TimeID FROM DAT_Zeiterfassung WHERE StopTime IS NULL AND Duration IS NULL ORDER BY StartTime DESC"
         Dim TimeID As Integer = goData.oAppData.oExecScalar(sqlStr, 0)
 
         If TimeID <= 0 Then Return Nothing

@@ -125,6 +125,17 @@ Namespace ConsoleShared
             Assert.Equal(#3/4/2024 10:30:00 AM#, oDone.dtEnde)
             Assert.Equal(2.25, oDone.nDauer)
             Assert.Equal(7, oDone.OrderID)
+
+            ' A failed insert (its number already taken) leaves the entry new: saving again inserts
+            ' it. An entry stopped by a duration alone is not the last open one.
+            Dim lTaken As Long = CLng(goData.oAppData.oExecScalar("SELECT Tan FROM SYS_Tan WHERE Tabelle = 'DAT_Zeiterfassung'", 0)) + 1
+            Assert.True(goData.oAppData.bExecSQL("INSERT INTO DAT_Zeiterfassung (TimeID, UserID) VALUES (" & lTaken & ", -1)"))
+            Dim oRetry As New clsZeiteintrag("clsKontakteintrag", 42, 1, #1/1/2030 9:00:00 AM#) With {.nDauer = 15}
+            Forms.AnswerMessage("OK")
+            Assert.False(oRetry.bSave())
+            Assert.True(oRetry.bSave())
+            Assert.Equal(1, CInt(goData.oAppData.oLookup("COUNT(*)", "DAT_Zeiterfassung", "TimeID = " & oRetry.lTimeID & " AND Duration = 15")))
+            Assert.NotEqual(oRetry.lTimeID, If(clsZeiteintrag.dtGetLastOpen()?.lTimeID, 0))
         End Sub
 
     End Class
