@@ -430,6 +430,9 @@ Public Module mdlGlobalComm
                     oMail.BCC = bcc
                     oMail.SaveSentMessageFolder = goOutboxFolder
                     SendMail(oMail)
+                Else
+                    ' Without the template no mail is sent.
+                    Return False
                 End If
             End If
 

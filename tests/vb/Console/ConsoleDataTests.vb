@@ -96,6 +96,8 @@ Namespace ConsoleShared
 
             Dim sMail As String = Directory.GetFiles(sSink, "*.eml").Select(Function(f) File.ReadAllText(f)).Single(Function(t) t.Contains(sSubject))
             Assert.Contains("From: ""Vertrieb"" <console@example.test>", sMail)
+            ' Through Outlook, a template that is not there sends nothing and says so.
+            Assert.False(gbSendOutlookMail("kunde@example.test", "", "", sSubject, "Fehlt"))
         End Sub
 
         <Fact>
