@@ -530,7 +530,7 @@ namespace renralin.core.FSQL
 
         public int Delete(string clause, Dictionary<string, object> parameter)
         {
-            var sql = new SQLCombiner("DELETE FROM " + _table);
+            var sql = new SQLCombiner("DELETE FROM " + SetInBracets(_table));
             // As with reads, an empty clause means no filter, so every row is deleted.
             if (!string.IsNullOrWhiteSpace(clause))
             {

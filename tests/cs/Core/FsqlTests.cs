@@ -80,6 +80,19 @@ namespace tests.cs.Core
         }
 
         [Fact]
+        public void Provider_DeletesFromATableNamedLikeAKeyword()
+        {
+            var db = CoreFixture.App;
+            db.ExecuteSQL("IF OBJECT_ID('Order') IS NOT NULL DROP TABLE [Order]");
+            db.ExecuteSQL("CREATE TABLE [Order] (ID int NOT NULL, Name nvarchar(50) NULL, Mandant smallint NOT NULL, PRIMARY KEY (ID, Mandant))");
+            var p = new ProviderImplementer<FsqlRow>(new ProviderConstructor(IDType.None, "Order", "ID", new List<string> { "Mandant" }), db);
+            var a = p.Create(new FsqlRow { ID = 1, Name = "A", Mandant = 2 });
+
+            Assert.Equal(1, p.Delete(a));
+            Assert.Empty(p.Read(""));
+        }
+
+        [Fact]
         public void SQLCombiner_JoinsTextAndKeepsTheFirstValueOfAParameter()
         {
             SQLCombiner sql = "SELECT * FROM T";
