@@ -100,6 +100,17 @@ Namespace Forms
             End Try
         End Sub
 
+        ''' <summary>From the start of the setup assistant to its file tab, with sCfg entered there.</summary>
+        Private Shared Sub ChooseConfigFile(f As Form, sCfg As String)
+            Dim oNext = oFind(Of Button)(f, "cmdNext")
+            oNext.PerformClick()
+            oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
+            oNext.PerformClick()
+            oFind(Of RadioButton)(f, "rbKonfigDatei").PerformClick()
+            oNext.PerformClick()
+            oFind(Of Control)(f, "txtKonfigFile").Text = sCfg
+        End Sub
+
         Private Shared Sub Answer(sFile As String)
             OnDialog("DialogForm", Function(d)
                                        AllControls(d).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
@@ -227,13 +238,8 @@ Namespace Forms
             Try
                 OnDialog("frmSetupConfigurationAssistant",
                     Function(f)
+                        ChooseConfigFile(f, sCfg)
                         Dim oNext = oFind(Of Button)(f, "cmdNext")
-                        oNext.PerformClick()
-                        oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
-                        oNext.PerformClick()
-                        oFind(Of RadioButton)(f, "rbKonfigDatei").PerformClick()
-                        oNext.PerformClick()
-                        oFind(Of Control)(f, "txtKonfigFile").Text = sCfg
                         oFind(Of Button)(f, "cmdPrev").PerformClick()
                         oNext.PerformClick()
                         oNext.PerformClick()
@@ -264,23 +270,14 @@ Namespace Forms
             Directory.CreateDirectory(Path.GetDirectoryName(sCopy))
             Assert.True(New clsSettings With {.oDatabaseSettings = oSettings("forms001"), .gsConfigName = "Import"}.SaveFile(sCfg))
             gbWriteRegistry(0, "*", "System", "Fremddatenbanken\Type", "Administration", "OfficeLine 8.1", "Sage Office Line 8.1")
-            Dim ToOfficeLine = Sub(f As Form)
-                                   Dim oNext = oFind(Of Button)(f, "cmdNext")
-                                   oNext.PerformClick()
-                                   oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
-                                   oNext.PerformClick()
-                                   oFind(Of RadioButton)(f, "rbKonfigDatei").PerformClick()
-                                   oNext.PerformClick()
-                                   oFind(Of Control)(f, "txtKonfigFile").Text = sCfg
-                                   oNext.PerformClick()
-                                   Assert.Equal("dbconnectionol", oFind(Of UltraTabControl)(f, "utcWizard").SelectedTab.Key)
-                               End Sub
             Try
                 For Each bCancel In {False, True}
                     Assert.False(goData.gbConnect(oSettings("forms001_fehlt")))
                     OnDialog("frmSetupConfigurationAssistant",
                         Function(f)
-                            ToOfficeLine(f)
+                            ChooseConfigFile(f, sCfg)
+                            oFind(Of Button)(f, "cmdNext").PerformClick()
+                            Assert.Equal("dbconnectionol", oFind(Of UltraTabControl)(f, "utcWizard").SelectedTab.Key)
                             If bCancel Then
                                 ' Under Mono the dialog closes after the No all the same.
                                 AnswerMessage("No")
