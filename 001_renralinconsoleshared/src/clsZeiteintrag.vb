@@ -515,11 +515,11 @@ Public Class clsZeiteintrag
             If dt Is Nothing OrElse dt.Rows.Count = 0 Then Return Nothing
 
             Dim freestartDatum As Date
-            ' A NULL StopTime becomes DateTime.MinValue. Only the date part is kept, so a match
-            ' returns midnight of startDatum.
-            freestartDatum = dt.Rows(0).Field(Of DateTime?)("StopTime").GetValueOrDefault.Date
+            ' A NULL StopTime becomes DateTime.MinValue. A stop on the day of startDatum is
+            ' returned with its time, the end of the latest entry.
+            freestartDatum = dt.Rows(0).Field(Of DateTime?)("StopTime").GetValueOrDefault
 
-            If freestartDatum = startDatum.Date Then Return freestartDatum
+            If freestartDatum.Date = startDatum.Date Then Return freestartDatum
         End Using
 
         ' Result is Nothing when the day has no entries, otherwise DateTime.MinValue when the

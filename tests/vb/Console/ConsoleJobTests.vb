@@ -125,6 +125,11 @@ Namespace ConsoleShared
             Assert.Equal(#3/4/2024 10:30:00 AM#, oDone.dtEnde)
             Assert.Equal(2.25, oDone.nDauer)
             Assert.Equal(7, oDone.OrderID)
+            ' The next free time of a day is the end of its latest entry.
+            Dim oDay As New clsZeiteintrag("clsKontakteintrag", 42, 1, #3/11/2024 8:00:00 AM#)
+            oDay.gStop(#3/11/2024 11:15:00 AM#)
+            Assert.True(oDay.bSave())
+            Assert.Equal(#3/11/2024 11:15:00 AM#, clsZeiteintrag.dtGetNextFreeTime(#3/11/2024#))
 
             ' A failed insert (its number already taken) leaves the entry new: saving again inserts
             ' it. An entry stopped by a duration alone is not the last open one.
