@@ -260,9 +260,11 @@ Public Module mdlGlobalComm
 
     ''' <summary>
     ''' The state for the background send lives in module-level fields. Callers are serialized with
-    ''' _async_lock so that one send cannot overwrite another's mail or result.
+    ''' _async_lock, and _async_busy refuses a second send on the thread that waits for the first,
+    ''' so that one send cannot overwrite another's mail or result.
     ''' </summary>
     Private _async_lock As Object = New Object
+    Private _async_busy As Boolean
     Private _async_mail As Models.Mail
     Private _async_overridefrom As String
     Private _async_server As Provider.SimpleSettingsProvider
@@ -276,6 +278,8 @@ Public Module mdlGlobalComm
     ''' </summary>
     Public Sub SendAsyncMail(sFrom As String, sRecipients As String, sCC As String, sBCC As String, sSubject As String, sMailBody As String, files() As String, Optional oServer As Provider.SimpleSettingsProvider = Nothing)
         SyncLock _async_lock
+            ' The lock lets the waiting thread in again, through a window message pumped below.
+            If _async_busy Then Throw New InvalidOperationException("Es wird bereits eine E-Mail versendet.")
             ' The result fields are reset before each send so that a previous outcome cannot leak
             ' into this one.
             _async_overridefrom = String.Empty
@@ -317,14 +321,19 @@ Public Module mdlGlobalComm
             _async_overridefrom = sFrom
             _async_server = oServer
 
-            Dim t As New Threading.Thread(New Threading.ThreadStart(AddressOf SendMail))
-            t.Start()
+            _async_busy = True
+            Try
+                Dim t As New Threading.Thread(New Threading.ThreadStart(AddressOf SendMail))
+                t.Start()
 
-            ' DoEvents keeps the UI responsive while waiting. The loop ends only when SendMail
-            ' sets _async_done in its Finally block.
-            Do
-                Application.DoEvents()
-            Loop Until _async_done
+                ' DoEvents keeps the UI responsive while waiting. The loop ends only when SendMail
+                ' sets _async_done in its Finally block.
+                Do
+                    Application.DoEvents()
+                Loop Until _async_done
+            Finally
+                _async_busy = False
+            End Try
 
             ' The worker's exception is rethrown here, which lets the retry logic in
             ' gbSendMailWithAttachmentWaited catch it.

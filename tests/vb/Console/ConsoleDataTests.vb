@@ -91,10 +91,25 @@ Namespace ConsoleShared
             Dim sSink As String = If(Environment.GetEnvironmentVariable("SMTPSINK_DIR"), "/tmp/smtpsink")
             Dim sSubject As String = "Test " & Guid.NewGuid.ToString("N")
 
-            ' The database names no mail server: the server and port handed in are used.
-            Assert.True(gbSendMail("127.0.0.1", "", "", "console@example.test", "Vertrieb", "kunde@example.test", "", "", sSubject, "Hallo", Nothing, CInt(If(Environment.GetEnvironmentVariable("SMTPSINK_PORT"), "2525"))))
+            ' The database names no mail server: the server and port handed in are used. A second
+            ' send, started from a window message that the wait pumps, fails and leaves this one.
+            Dim nPort As Integer = CInt(If(Environment.GetEnvironmentVariable("SMTPSINK_PORT"), "2525"))
+            Dim bSecondFailed As Boolean
+            Using oControl As New Control
+                oControl.CreateControl()
+                oControl.BeginInvoke(New Action(Sub()
+                                                    Try
+                                                        gbSendMail("127.0.0.1", "", "", "console@example.test", "Vertrieb", "kunde@example.test", "", "", "Zweite " & sSubject, "Hallo", Nothing, nPort)
+                                                    Catch
+                                                        bSecondFailed = True
+                                                    End Try
+                                                End Sub))
+                Assert.True(gbSendMail("127.0.0.1", "", "", "console@example.test", "Vertrieb", "kunde@example.test", "", "", sSubject, "Hallo", Nothing, nPort))
+            End Using
+            Assert.True(bSecondFailed)
 
             Dim sMail As String = Directory.GetFiles(sSink, "*.eml").Select(Function(f) File.ReadAllText(f)).Single(Function(t) t.Contains(sSubject))
+            Assert.Contains("Subject: " & sSubject, sMail)
             Assert.Contains("From: ""Vertrieb"" <console@example.test>", sMail)
             ' Through Outlook, a template that is not there sends nothing and says so.
             Assert.False(gbSendOutlookMail("kunde@example.test", "", "", sSubject, "Fehlt"))
