@@ -100,14 +100,20 @@ Namespace Forms
             End Try
         End Sub
 
-        ''' <summary>From the start of the setup assistant to its file tab, with sCfg entered there.</summary>
-        Private Shared Sub ChooseConfigFile(f As Form, sCfg As String)
+        ''' <summary>From the start of the setup assistant, for an existing database, to the tab of the source sSource; returns the Next button.</summary>
+        Private Shared Function oChooseSource(f As Form, sSource As String) As Button
             Dim oNext = oFind(Of Button)(f, "cmdNext")
             oNext.PerformClick()
             oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
             oNext.PerformClick()
-            oFind(Of RadioButton)(f, "rbKonfigDatei").PerformClick()
+            oFind(Of RadioButton)(f, sSource).PerformClick()
             oNext.PerformClick()
+            Return oNext
+        End Function
+
+        ''' <summary>From the start of the setup assistant to its file tab, with sCfg entered there.</summary>
+        Private Shared Sub ChooseConfigFile(f As Form, sCfg As String)
+            oChooseSource(f, "rbKonfigDatei")
             oFind(Of Control)(f, "txtKonfigFile").Text = sCfg
         End Sub
 
@@ -193,12 +199,7 @@ Namespace Forms
             Try
                 OnDialog("frmSetupConfigurationAssistant",
                     Function(f)
-                        Dim oNext = oFind(Of Button)(f, "cmdNext")
-                        oNext.PerformClick()
-                        oFind(Of RadioButton)(f, "rbBestehendeDB").PerformClick()
-                        oNext.PerformClick()
-                        oFind(Of RadioButton)(f, "rbVerbindungsdaten").PerformClick()
-                        oNext.PerformClick()
+                        Dim oNext = oChooseSource(f, "rbVerbindungsdaten")
                         Dim oApp = oFind(Of Panel)(f, "pnlAppServer")
                         EnterDatabase(oApp, "forms001_ol")
                         AnswerMessage("OK", lsMessages)
