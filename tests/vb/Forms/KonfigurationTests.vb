@@ -100,6 +100,14 @@ Namespace Forms
             End Try
         End Sub
 
+        ''' <summary>Saves a .cfg named "Import" for forms001 as sCfg; returns where the assistant imports it to.</summary>
+        Private Shared Function sSaveImport(sCfg As String) As String
+            Dim sCopy As String = Path.Combine(Application.StartupPath, "cfg", Path.GetFileName(sCfg))
+            Directory.CreateDirectory(Path.GetDirectoryName(sCopy))
+            Assert.True(New clsSettings With {.oDatabaseSettings = oSettings("forms001"), .gsConfigName = "Import"}.SaveFile(sCfg))
+            Return sCopy
+        End Function
+
         ''' <summary>From the start of the setup assistant, for an existing database, to the tab of the source sSource; returns the Next button.</summary>
         Private Shared Function oChooseSource(f As Form, sSource As String) As Button
             Dim oNext = oFind(Of Button)(f, "cmdNext")
@@ -233,9 +241,7 @@ Namespace Forms
         <Fact>
         Public Sub SetupAssistant_ImportsACfg_AlsoAfterGoingBack()
             Dim sCfg As String = sPrepare()
-            Dim sCopy As String = Path.Combine(Application.StartupPath, "cfg", Path.GetFileName(sCfg))
-            Directory.CreateDirectory(Path.GetDirectoryName(sCopy))
-            Assert.True(New clsSettings With {.oDatabaseSettings = oSettings("forms001"), .gsConfigName = "Import"}.SaveFile(sCfg))
+            Dim sCopy As String = sSaveImport(sCfg)
             Try
                 OnDialog("frmSetupConfigurationAssistant",
                     Function(f)
@@ -267,9 +273,7 @@ Namespace Forms
         <Fact>
         Public Sub SetupAssistant_ImportedCfg_CheckedLinkedAndKept()
             Dim sCfg As String = sPrepare()
-            Dim sCopy As String = Path.Combine(Application.StartupPath, "cfg", Path.GetFileName(sCfg))
-            Directory.CreateDirectory(Path.GetDirectoryName(sCopy))
-            Assert.True(New clsSettings With {.oDatabaseSettings = oSettings("forms001"), .gsConfigName = "Import"}.SaveFile(sCfg))
+            Dim sCopy As String = sSaveImport(sCfg)
             gbWriteRegistry(0, "*", "System", "Fremddatenbanken\Type", "Administration", "OfficeLine 8.1", "Sage Office Line 8.1")
             Try
                 For Each bCancel In {False, True}
